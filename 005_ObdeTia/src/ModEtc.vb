@@ -1,0 +1,535 @@
+Option Strict Off
+Option Explicit On
+Module ModEtc
+	
+	Sub FenvovexEtcExOutMain()
+		Dim objExcel As Object
+		If System.IO.File.Exists(szgSrcFullPath) = False Then
+            MsgBox("元になるエクセルファイルがありませんでした", MsgBoxStyle.Information)
+			Exit Sub
+		End If
+		If System.IO.File.Exists(szgDstFullPath) = True Then
+            If MsgBox("すでにファイルがあります。上書きしていいですか？", MsgBoxStyle.OkCancel, "エクセル出力") = MsgBoxResult.Cancel Then
+                Exit Sub
+            End If
+            ' The old output is deleted only after the user confirms. Cancel leaves it untouched.
+            System.IO.File.Delete(szgDstFullPath)
+		End If
+		'元ファイルをコピーして出力するエクセルファイルを作る
+		System.IO.File.Copy(szgSrcFullPath, szgDstFullPath)
+		Try 
+            objExcel = CreateObject("Excel.Application")
+			objExcel.workbooks.open(szgDstFullPath) 
+			FenvovexEtcExOutH27(objExcel, True)
+		Catch ex As Exception
+            MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+			Exit Sub
+        Finally
+        End Try
+    End Sub
+
+    Function getHokenResult(ByVal szTmp As String) As String
+        ' Only the first character decides the code, so text like "有り" still maps to "1". An empty
+        ' string returns "".
+        If szTmp.Length > 1 Then
+            szTmp = szTmp.Substring(0, 1)
+        End If
+        Select Case szTmp
+            Case "1", "有"
+                getHokenResult = "1"
+            Case "2", "無"
+                getHokenResult = "2"
+            Case "3", "適"
+                getHokenResult = "3"
+            Case Else
+                getHokenResult = ""
+        End Select
+    End Function
+
+    Function getJyakunenResult(ByVal szTmp As String) As String
+        If szTmp.Length > 1 Then
+            szTmp = szTmp.Substring(0, 1)
+        End If
+        Select Case szTmp
+            Case "1", "該"
+                getJyakunenResult = "1"
+            Case "2", "非"
+                getJyakunenResult = "2"
+            Case "3"
+                getJyakunenResult = "3"
+            Case Else
+                getJyakunenResult = ""
+        End Select
+    End Function
+
+    Function getKansaResult(ByVal szTmp As String) As String
+        Dim szFirst As String = ""
+        If szTmp.Length > 0 Then
+            szFirst = szTmp.Substring(0, 1)
+        End If
+        Select Case szFirst
+            Case "1"
+                getKansaResult = "1"
+            Case "2"
+                getKansaResult = "2"
+            Case "3"
+                getKansaResult = "3"
+            Case "4"
+                getKansaResult = "4"
+            Case Else
+                ' A leading digit 1 to 4 wins. Otherwise the whole text must equal one of these
+                ' labels exactly, or the result is "".
+                Select Case szTmp
+                    Case "会計監査人設置"
+                        getKansaResult = "1"
+                    Case "会計参与設置"
+                        getKansaResult = "2"
+                    Case "自主監査"
+                        getKansaResult = "3"
+                    Case "監査無し"
+                        getKansaResult = "4"
+                    Case Else
+                        getKansaResult = ""
+                End Select
+
+        End Select
+
+    End Function
+	Sub FenvovexEtcExOut(ByRef objExcel As Object, ByVal bVisible As Boolean)
+		Dim sheet As Object = Nothing
+		Dim szFilePath As String = ModFolder.GetTmpFolder()
+		ModFolder.AppendBackslash(szFilePath)
+		szFilePath = szFilePath & "tempSjis.txt"
+		' All answers are read from this temp file. Without it, nothing is written to the
+		' workbook.
+		If System.IO.File.Exists(szFilePath) = False Then
+            MsgBox("ファイルがありません（" & szFilePath & "）", MsgBoxStyle.Information, "エクセル出力")
+			Exit Sub
+		End If
+		
+		
+		Dim szData As String = ""
+		Dim izen As String = ""
+		Dim sonzai As String = ""
+		Dim szKoumokuName As String = ""
+		
+        szKoumokuName = "その他の審査項目"
+        ' Miyagi uses a sheet with a different name. Any other prefecture uses the default sheet.
+        Select Case szgTodo
+            Case "宮城県"
+                szKoumokuName = "H27.4改正"
+        End Select
+		
+		Try 
+            sheet = objExcel.sheets(szKoumokuName)
+			' This runs before any circle is drawn, so circles added in this pass come after it.
+			DeleteAddShape(sheet)
+			With sheet
+
+                With New System.Globalization.CultureInfo("ja-JP", True)
+                    .DateTimeFormat.Calendar = New System.Globalization.JapaneseCalendar()
+
+                End With
+                Dim today As Date = Now
+
+                '         厚生年金保険等への加入状況
+                If bgKani Then
+                    sonzai = "P4_雇用保険"
+                Else
+                    sonzai = "koyoHoken"
+                End If
+                izen = ModExcel.getItemData(szFilePath, sonzai)
+                .Cells(11, "CG").Value = getHokenResult(izen)
+                If bgKani Then
+                    sonzai = "P4_健康保険"
+                Else
+                    sonzai = "kenkoHoken"
+                End If
+                izen = ModExcel.getItemData(szFilePath, sonzai)
+                .Cells(14, "CG").Value = getHokenResult(izen)
+
+                If bgKani Then
+                    sonzai = "P4_厚生年金"
+                Else
+                    sonzai = "koseNenkin"
+                End If
+                izen = ModExcel.getItemData(szFilePath, sonzai)
+                .Cells(17, "CG").Value = getHokenResult(izen)
+
+                If bgKani Then
+                    sonzai = "P4_退職金共済制度"
+                Else
+                    sonzai = "kentaikyo"
+                End If
+                izen = ModExcel.getItemData(szFilePath, sonzai)
+                .Cells(20, "CG").Value = getHokenResult(izen)
+
+                If bgKani Then
+                    sonzai = "P4_退職一時金制度"
+                Else
+                    sonzai = "taishokuichiji"
+                End If
+                izen = ModExcel.getItemData(szFilePath, sonzai)
+                .Cells(23, "CG").Value = getHokenResult(izen)
+
+                If bgKani Then
+                    sonzai = "P4_法定外労働災害補償制度"
+                Else
+                    sonzai = "houteigai"
+                End If
+                izen = ModExcel.getItemData(szFilePath, sonzai)
+                .Cells(26, "CG").Value = getHokenResult(izen)
+
+                If bgKani Then
+                    sonzai = "P4_営業年数"
+                Else
+                    sonzai = "eigyoNensu"
+                End If
+                izen = ModExcel.getItemData(szFilePath, sonzai)
+                izen = izen.Replace(",", "")
+                ' Padding right-aligns the number in three boxes. For example, "5" becomes "  5",
+                ' so only the third box (offset 8 from CG) gets "5". Only the first three
+                ' characters are ever written, so "1234" shows as "123".
+                izen = izen.PadLeft(3, " ")
+                SetStrCol(sheet, izen, "CG", 32, 0, 3, 4)
+                izen = ModExcel.getItemData(szFilePath, "hatuKyoka")
+                If ModExcel.isYukoDate(izen) Then
+                    If izen.Length > 2 Then
+                        ' The era prefix is circled on the form and removed from the text. An era
+                        ' other than 昭和 or 平成 is left in the text and nothing is circled.
+                        Select Case izen.Substring(0, 2)
+                            Case "昭和"
+                                drawShouwaHeisei(sheet, "CG36")
+                                izen = izen.Replace("昭和", "")
+                            Case "平成"
+                                drawShouwaHeisei(sheet, "CG37")
+                                izen = izen.Replace("平成", "")
+                        End Select
+                        izen = Trim(izen)
+                        .Cells(36, "CL").Value = izen
+                    End If
+                End If
+
+                '休業のあった場合にも手入力
+                izen = ModExcel.getItemData(szFilePath, "kyugyoNen")
+                szData = ModExcel.getItemData(szFilePath, "kyugyoTuki")
+                ' The text is written if either part is present. A missing year or month is left
+                ' blank between the 年 and か月 labels.
+                If izen.Length > 0 Or szData.Length > 0 Then
+                    .Cells(36, "DN").Value = izen & "　年　" & szData & "　か月"
+                End If
+                izen = ModExcel.getItemData(szFilePath, "kyugyoBiko")
+                If izen.Length > 0 Then
+                    .Cells(36, "EU").Value = izen
+                End If
+
+                '民事再生法適用の有無
+                If bgKani Then
+                    sonzai = "P4_民事再生法"
+                Else
+                    sonzai = "minjiSaisei"
+                End If
+                izen = ModExcel.getItemData(szFilePath, sonzai)
+                .Cells(39, "CG").Value = getHokenResult(izen)
+                izen = ModExcel.getItemData(szFilePath, "minjiSaisei1")
+                If ModExcel.isYukoDate(izen) Then
+                    If izen.Length > 2 Then
+                        ' Only 平成 is stripped from these dates. No circle is drawn for them.
+                        Select Case izen.Substring(0, 2)
+                            Case "平成"
+                                izen = izen.Replace("平成", "")
+                        End Select
+                        izen = Trim(izen)
+                        .Cells(43, "CL").Value = izen
+                    End If
+                End If
+                izen = ModExcel.getItemData(szFilePath, "minjiSaisei2")
+                If ModExcel.isYukoDate(izen) Then
+                    If izen.Length > 2 Then
+                        Select Case izen.Substring(0, 2)
+                            Case "平成"
+                                izen = izen.Replace("平成", "")
+                        End Select
+                        izen = Trim(izen)
+                        .Cells(43, "DS").Value = izen
+                    End If
+                End If
+                izen = ModExcel.getItemData(szFilePath, "minjiSaisei3")
+                If ModExcel.isYukoDate(izen) Then
+                    If izen.Length > 2 Then
+                        Select Case izen.Substring(0, 2)
+                            Case "平成"
+                                izen = izen.Replace("平成", "")
+                        End Select
+                        izen = Trim(izen)
+                        .Cells(43, "EZ").Value = izen
+                    End If
+                End If
+
+                '      防災協定
+                If bgKani Then
+                    sonzai = "P4_防災協定有無"
+                Else
+                    sonzai = "bosai"
+                End If
+                izen = ModExcel.getItemData(szFilePath, sonzai)
+                .Cells(49, "CG").Value = getHokenResult(izen)
+                '      営業停止
+                If bgKani Then
+                    sonzai = "P4_営業停止"
+                Else
+                    sonzai = "eigyoTeisi"
+                End If
+                izen = ModExcel.getItemData(szFilePath, sonzai)
+                .Cells(55, "CG").Value = getHokenResult(izen)
+                '      指示処分
+                If bgKani Then
+                    sonzai = "P4_指示処分"
+                Else
+                    sonzai = "sijiShobun"
+                End If
+                izen = ModExcel.getItemData(szFilePath, sonzai)
+                .Cells(58, "CG").Value = getHokenResult(izen)
+                '      監査受審状況
+                If bgKani Then
+                    sonzai = "P4_監査受審状況"
+                Else
+                    sonzai = "kansa"
+                End If
+                izen = ModExcel.getItemData(szFilePath, sonzai)
+                .Cells(64, "CG").Value = getKansaResult(izen)
+
+                '一級
+                If bgKani Then
+                    sonzai = "P4_一級経理事務士"
+                Else
+                    sonzai = "konin"
+                End If
+                izen = ModExcel.getItemData(szFilePath, sonzai)
+                ' Commas are removed so "1,234" fills four boxes as single digits.
+                izen = izen.Replace(",", "")
+                izen = izen.PadLeft(4, " ")
+                SetStrColNinzu(sheet, izen, "CG", 67)
+
+                '二級
+                If bgKani Then
+                    sonzai = "P4_二級経理事務士"
+                Else
+                    sonzai = "nikyu"
+                End If
+                izen = ModExcel.getItemData(szFilePath, sonzai)
+                izen = izen.Replace(",", "")
+                izen = izen.PadLeft(4, " ")
+                SetStrColNinzu(sheet, izen, "CG", 70)
+
+                '研究開発費
+                If bgKani Then
+                    sonzai = "P4_研究開発費"
+                Else
+                    sonzai = "kenkyuHekin"
+                End If
+                izen = ModExcel.getItemData(szFilePath, sonzai)
+                izen = izen.Replace(",", "")
+                ' Padded to ten characters so SetStrColKingaku can read every index from 0 to 9.
+                ' With bgKani set, all three R&D cells read the same P4_研究開発費 item.
+                izen = izen.PadLeft(10, " ")
+                SetStrColKingaku(sheet, izen, "CG", 76)
+                If bgKani Then
+                    sonzai = "P4_研究開発費"
+                Else
+                    sonzai = "kenkyuKijyun"
+                End If
+                izen = ModExcel.getItemData(szFilePath, sonzai)
+                izen = izen.Replace(",", "")
+                izen = izen.PadLeft(10, " ")
+                SetStrCol(sheet, izen, "CH", 81, 0, 10, 3)
+                If bgKani Then
+                    sonzai = "P4_研究開発費"
+                Else
+                    sonzai = "kenkyuPre"
+                End If
+                izen = ModExcel.getItemData(szFilePath, sonzai)
+                izen = izen.Replace(",", "")
+                izen = izen.PadLeft(10, " ")
+                SetStrCol(sheet, izen, "DV", 81, 0, 10, 3)
+
+                '機械台数
+                If bgKani Then
+                    sonzai = "P4_建設機械台数"
+                Else
+                    sonzai = "kikai"
+                End If
+                izen = ModExcel.getItemData(szFilePath, sonzai)
+                izen = izen.Replace(",", "")
+                izen = izen.PadLeft(3, " ")
+                SetStrCol(sheet, izen, "CG", 88, 0, 3, 4)
+
+                '取り組み状況
+                If bgKani Then
+                    sonzai = "P4_ISO9001"
+                Else
+                    sonzai = "iso9001"
+                End If
+                izen = ModExcel.getItemData(szFilePath, sonzai)
+                .Cells(94, "CG").Value = getHokenResult(izen)
+                If bgKani Then
+                    sonzai = "P4_ISO14001"
+                Else
+                sonzai = "iso14001"
+                End If
+                izen = ModExcel.getItemData(szFilePath, sonzai)
+                .Cells(97, "CG").Value = getHokenResult(izen)
+
+            End With
+
+            ' The sheet is activated before Excel is made visible, so the user sees this sheet
+            ' first.
+            If bVisible Then
+                sheet.activate()
+                objExcel.visible = True
+            End If
+        Catch ex As Exception
+            MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+            Exit Sub
+        Finally
+        End Try
+    End Sub
+
+    Sub SetStrColNinzu(ByRef sheet As Object, ByVal szStr As String, ByVal szCol As String, ByVal iRow As Long)
+        Dim i As Integer
+        Dim szOut As String = ""
+        Dim szR As String = ""
+        Dim iszCol As Integer
+        If szStr.Length = 0 Then
+            Exit Sub
+        End If
+
+        With sheet
+            iszCol = 0
+            For i = 0 To 3
+                ' Callers pad to at least four characters, so Substring(i, 1) always has a
+                ' character here. Anything past the fourth character is not written.
+                If szStr.Length >= i Then
+                    szOut = szStr.Substring(i, 1)
+                Else
+                    szOut = ""
+                End If
+                szR = ModExcel.GetSzCol(szCol, iszCol)
+                .cells(iRow, szR).Value = szOut
+                .Cells(iRow, szR).font.size = 11
+                If i = 0 Then
+                    ' After the first digit the step is 5, then 4, giving column offsets 0, 5, 9,
+                    ' 13.
+                    iszCol = iszCol + 5
+                Else
+                    iszCol = iszCol + 4
+                End If
+            Next i
+        End With
+    End Sub
+
+    Private Sub SetStrColKingaku(ByRef sheet As Object, ByVal szStr As String, ByVal szCol As String, ByVal iRow As Long)
+        Dim i As Integer
+        Dim szOut As String = ""
+        Dim szR As String = ""
+        Dim iszCol As Integer
+        If szStr.Length = 0 Then
+            Exit Sub
+        End If
+
+        With sheet
+            iszCol = 0
+            For i = 0 To 9
+                If szStr.Length >= i Then
+                    szOut = szStr.Substring(i, 1)
+                Else
+                    szOut = ""
+                End If
+                szR = ModExcel.GetSzCol(szCol, iszCol)
+                .cells(iRow, szR).Value = szOut
+                ' -4142 is Excel's "no underline" style. It clears any underline the template cell
+                ' had.
+                .cells(iRow, szR).Font.Underline = -4142
+                .Cells(iRow, szR).font.size = 11
+                Select Case i
+                    Case 0, 3, 6
+                        iszCol = iszCol + 5
+                    ' After the first, fourth and seventh digits the step is 5 instead of 4, so
+                    ' the column offsets are 0, 5, 9, 13, 18, 22, 26, 31, 35, 39 and the last nine
+                    ' digits sit in groups of three.
+                    Case Else
+                        iszCol = iszCol + 4
+                End Select
+            Next i
+        End With
+    End Sub
+	
+	Sub drawShouwaHeisei(ByRef sheet As Object, ByVal szRange As String)
+		Dim x As Integer
+		Dim y As Integer
+		x = sheet.Range(szRange).Left
+		y = sheet.Range(szRange).Top
+		drawCircleExe(sheet, x, y)
+	End Sub
+	
+	Private Sub drawCircleExe(ByRef sheet As Object, Optional ByVal x1 As Integer = 0, Optional ByVal y1 As Integer = 0)
+		Dim CIRCLE_SIZE_X As Integer = 20
+		Dim circle As Object
+		Dim CIRCLE_SIZE_Y As Integer = 10
+		' Circles are drawn only when bgPrintImage is set. Otherwise the era is dropped from the
+		' text with no mark.
+		If bgPrintImage Then
+			With sheet
+				' AddShape type 9 is the Office oval, 20 by 10 points, placed at the cell's
+				' top-left corner. A fill transparency of 1 keeps the printed era text visible
+				' under the ring.
+				circle = .Shapes.AddShape(9, x1, y1, CIRCLE_SIZE_X, CIRCLE_SIZE_Y)
+				circle.Line.ForeColor.RGB = RGB(0, 0, 0)
+				circle.Fill.Transparency = 1
+				' The name uses the next counter value. The counter is advanced only when a shape
+				' is actually drawn.
+				circle.Name = "KCSHAPE" & Trim(Str(igKousinShpNum + 1))
+				' 線を見える状態に
+				circle.Line.Visible = True
+			End With
+			igKousinShpNum = igKousinShpNum + 1
+		End If
+	End Sub
+	
+    Sub SetStrCol(ByRef sheet As Object, ByVal szStr As String, ByVal szCol As String, ByVal iRow1 As Long, ByVal iRow2 As Long, ByVal iColNum As Long, ByVal iColStep As Long)
+        Dim i As Long
+        Dim szOut As String
+        Dim az As String
+        With sheet
+            ' Writes one character per cell, moving iColStep columns each time. Cells beyond the
+            ' string's length are cleared to "".
+            For i = 1 To iColNum
+                If Len(szStr) >= i Then
+                    szOut = Mid(szStr, i, 1)
+                Else
+                    szOut = ""
+                End If
+                az = ModExcel.GetSzCol(szCol, (i - 1) * iColStep) & Trim(CStr(iRow1))
+                .Range(az).Value = szOut
+                .Range(az).Font.Underline = -4142
+                .Range(az).Font.size = 11
+            Next i
+            ' Characters past iColNum go to the same columns on iRow2. With iRow2 = 0 they are
+            ' dropped.
+            If iRow2 <> 0 Then
+                For i = 1 To iColNum
+                    If Len(szStr) >= i + iColNum Then
+                        szOut = Mid(szStr, i + iColNum, 1)
+                    Else
+                        szOut = ""
+                    End If
+                    az = ModExcel.GetSzCol(szCol, (i - 1) * iColStep) & Trim(CStr(iRow2))
+                    .Range(az).Value = szOut
+                    .Range(az).Font.Underline = -4142
+                    .Range(az).Font.size = 11
+                Next i
+            End If
+        End With
+    End Sub
+
+End Module
