@@ -5,7 +5,7 @@
  *
  * Windows' semantics: sections and keys compared without regard to case, the first match wins,
  * values trimmed (one pair of surrounding quotes dropped), the default used for a missing key,
- * results cut to nSize - 1 characters; writing creates the file, section and key, a NULL value
+ * results cut to fit the caller's buffer; writing creates the file, section and key, a NULL value
  * deletes the key and a NULL key deletes the section. Paths with '\' are mapped to '/'.
  * Mono passes UTF-8 strings; the files are kept in Shift_JIS (CP932) as on a Japanese Windows.
  */
@@ -168,17 +168,22 @@ static char *lookup(const char *app, const char *key, const char *file)
     return found;
 }
 
-/* Copies at most size - 1 characters (UTF-8 sequences kept whole); returns the count copied. */
+/* Copies whole UTF-8 characters into at most size - 1 bytes: Mono hands over a buffer of nSize + 1
+   bytes for a StringBuilder of nSize characters, so Japanese text is cut sooner than on Windows.
+   Returns the count of characters copied. */
 static int copy_out(const char *src, char *buf, int size)
 {
     int chars = 0;
-    const char *p = src;
+    const char *p = src, *q;
     if (!buf || size <= 0)
         return 0;
-    while (*p && chars < size - 1) {
-        p++;
-        while ((*p & 0xC0) == 0x80)
-            p++;
+    while (*p) {
+        q = p + 1;
+        while ((*q & 0xC0) == 0x80)
+            q++;
+        if (q - src > size - 1)
+            break;
+        p = q;
         chars++;
     }
     memcpy(buf, src, p - src);
