@@ -18,7 +18,7 @@ Module ModExcel
     ''' Returns the 1-based position of the first item in shs whose Name equals sheetName exactly,
     ''' or 0 if there is none.
     ''' </summary>
-    Function getSheetIndex(ByVal sheetName As String, ByVal shs) As Integer
+    Function getSheetIndex(ByVal sheetName As String, ByVal shs As Object) As Integer
         Dim iIndex As Integer
         For Each sh In shs
             If (sheetName = sh.Name) Then

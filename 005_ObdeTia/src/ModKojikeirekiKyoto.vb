@@ -47,7 +47,7 @@ Module ModKojikeirekiKyoto
 
     End Sub
 
-    Private Sub 工事経歴書ExOut(ByRef objExcel, ByVal bVisible As Boolean)
+    Private Sub 工事経歴書ExOut(ByRef objExcel As Object, ByVal bVisible As Boolean)
 
 
         Dim iRow As Integer
@@ -475,7 +475,7 @@ Module ModKojikeirekiKyoto
     End Sub
 
 
-    Private Sub drawCircleExe(ByRef sheet, ByVal x1 As Integer, ByVal y1 As Integer, ByVal iWidth As Integer, ByVal iHeight As Integer)
+    Private Sub drawCircleExe(ByRef sheet As Object, ByVal x1 As Integer, ByVal y1 As Integer, ByVal iWidth As Integer, ByVal iHeight As Integer)
         Dim objShp
 
         ' When bgPrintImage is False, no circle is drawn and the shape counter does not advance.
@@ -503,7 +503,7 @@ Module ModKojikeirekiKyoto
     ''' Writes szStr one character per cell across iColNum cells, stepping iColStep columns each
     ''' time. For example, "ABCDE" with iColNum = 3 gives A, B, C on iRow1.
     ''' </summary>
-    Private Sub SetStrCol(ByRef sheet, ByVal szStr As String, ByVal szCol As String, ByVal iRow1 As Long, ByVal iRow2 As Long, ByVal iColNum As Long, ByVal iColStep As Long)
+    Private Sub SetStrCol(ByRef sheet As Object, ByVal szStr As String, ByVal szCol As String, ByVal iRow1 As Long, ByVal iRow2 As Long, ByVal iColNum As Long, ByVal iColStep As Long)
         Dim i As Long, szData As String, szAddress As String
 
 
@@ -537,8 +537,8 @@ Module ModKojikeirekiKyoto
     End Sub
 
     Private Sub 必要なシート数をコピー(ByVal szFnameSjis As String, _
-                                             ByRef objExcel, _
-                                             ByRef sheet, _
+                                             ByRef objExcel As Object, _
+                                             ByRef sheet As Object, _
                                              ByRef iNumSheet As Integer)
 
         Dim i As Integer

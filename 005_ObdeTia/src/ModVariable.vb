@@ -12,6 +12,10 @@ Module ModVariable
     ''' </summary>
     Public Const xlUnderlineStyleNone = -4142 '下線（なし）
     Public Const xlUnderlineStyleSingle = 2 '下線（一重線）
+    Public Enum XlUnderlineStyle
+        xlUnderlineStyleNone = ModVariable.xlUnderlineStyleNone
+    End Enum
+    Public Const msoShapeOval = 9     '楕円
 
 
     ''' <summary>
@@ -25,5 +29,10 @@ Module ModVariable
     Public Const SEIBIKYOKU_KKS As Integer = 1
     Public Const SEIBIKYOKU_CHIHO As Integer = 2
     Public Const SEIBIKYOKU_TODO As Integer = 3
+    Public Enum SEIBIKYOKU
+        Honbu = SEIBIKYOKU_KKS
+        Kantou = SEIBIKYOKU_CHIHO
+        Kensetsu = SEIBIKYOKU_TODO
+    End Enum
 
 End Module
