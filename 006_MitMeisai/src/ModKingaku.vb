@@ -28,7 +28,7 @@ Module ModKingaku
                 If cKingaku > 0 Then
                     cKingaku = Fix(cKingaku + 0.5)
                 Else
-                    cKingaku = Sgn(cKingaku) * Fix(Math.Abs(cKingaku) + 0.5)
+                    cKingaku = Math.Sign(cKingaku) * Fix(Math.Abs(cKingaku) + 0.5)
                 End If
             Case 3
                 If cKingaku > 0 Then

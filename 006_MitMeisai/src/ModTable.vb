@@ -80,7 +80,7 @@ Module ModTable
     ''' Only categories 5 to 7 have a fixed name; the others leave Meisho as the empty text set on
     ''' insert.
     ''' </summary>
-    Private Function GetMeishoFromCategory(ByVal iCategory As Integer) As String
+    Public Function GetMeishoFromCategory(ByVal iCategory As Integer) As String
         Dim szMeisho As String = ""
         Select Case iCategory
             Case 5

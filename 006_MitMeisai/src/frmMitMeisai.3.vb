@@ -256,7 +256,7 @@ Partial Public Class frmMitMeisai
         Dim fmt As String
         Dim szName As String
         Dim szMeisho As String
-        Dim frm As frmMitInputLayName
+        Dim frm As frmMeisho
         Dim i As Integer
 
         If CheckInsertRow() = False Then Exit Sub
@@ -265,14 +265,14 @@ Partial Public Class frmMitMeisai
         rowfirst = currentRow
         szMeisho = ""
         szName = ""
-        frm = New frmMitInputLayName
+        frm = New frmMeisho
         With frm
             ' Cancel, or an empty name below, inserts nothing; Timer1 has not been switched off
             ' yet.
             If .ShowDialog() = System.Windows.Forms.DialogResult.Cancel Then
                 Exit Sub
             End If
-            szName = .txtName.Text
+            szName = .txtMeisho.Text
         End With
         If szName.Length = 0 Then Exit Sub
         Timer1.Enabled = False
