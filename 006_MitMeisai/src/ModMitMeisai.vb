@@ -190,13 +190,13 @@ Module ModMitMeisai
     End Sub
 
     ''' <summary>
-    ''' Gives every font column still NULL on this estimate's rows the default font (numbers right
+    ''' Gives every font column still empty or NULL on this estimate's rows the default font (numbers right
     ''' aligned), so that CopyMitMeisaiData can copy them.
     ''' </summary>
     Public Sub UpdateFontSetting(ByVal iMitID As Integer)
         Dim szColumn() As String = {"MeishoFont", "KikakuFont", "UnitFont", "MitNumFont", "MitTankaFont", "MitKingakuFont", "TekiyoFont"}
         For Each szCol As String In szColumn
-            ExecuteFont("UPDATE tblMeisaiTmp SET " & szCol & " = @Font WHERE MitID = @MitID AND " & szCol & " IS NULL", _
+            ExecuteFont("UPDATE tblMeisaiTmp SET " & szCol & " = @Font WHERE MitID = @MitID AND (" & szCol & " IS NULL OR " & szCol & " = '')", _
                         iMitID, GetDefaultFont(szCol.StartsWith("Mit")))
         Next
     End Sub
