@@ -284,9 +284,19 @@ Namespace Global.System.Data.SqlClient
                 Return Date.Parse(rd.GetString(i), CultureInfo.InvariantCulture)
             End If
             Dim v As Object = rd.GetValue(i)
+            If t Is GetType(Decimal) Then Return WithScale(CDec(v), DeclaredType(i))
             If t IsNot Nothing Then Return Convert.ChangeType(v, t, CultureInfo.InvariantCulture)
             If TypeOf v Is Long AndAlso CLng(v) >= Integer.MinValue AndAlso CLng(v) <= Integer.MaxValue Then Return CInt(v)
             Return v
+        End Function
+
+        ' A decimal with the scale of its column, as SQL Server gives it: 1000 in a money column is
+        ' 1000.0000, 1.5 in a decimal(18,2) column 1.50.
+        Private Shared Function WithScale(ByVal d As Decimal, ByVal szType As String) As Decimal
+            Dim iScale As Integer = If(szType.Contains("money"), 4, 0)
+            Dim iComma As Integer = szType.IndexOf(","c)
+            If iComma > 0 Then iScale = CInt(szType.Substring(iComma + 1).TrimEnd(")"c, " "c))
+            Return Decimal.Round(d + New Decimal(0, 0, 0, False, CByte(iScale)), iScale)
         End Function
 
         ' One row per column: ColumnName, ColumnOrdinal, ColumnSize (the declared length of a
