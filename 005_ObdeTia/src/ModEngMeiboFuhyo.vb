@@ -210,10 +210,10 @@ Module ModEngMeiboFuhyo
         szSheetName = ""
 
         i = 0
-        ' Counting stops at the first missing "r{i}c1" key, so the count is the number of
+        ' Counting stops at the first missing "k{i}c1" key, so the count is the number of
         ' consecutive entries from 0.
         Do While True
-            szItemPrefix = "r" & i & "c" & 1
+            szItemPrefix = "k" & i & "c" & 1
             If existItemData(szFnameSjis, szItemPrefix) = False Then
                 Exit Do
             End If

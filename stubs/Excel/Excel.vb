@@ -170,7 +170,15 @@ Public Class Worksheet
 
     ''' <summary>Copies the sheet beside itself; the copy is named "name (2)", "name (3)"... as Excel does.</summary>
     Public Sub Copy(Optional Before As Object = Nothing, Optional After As Object = Nothing)
+        ' Excel takes off only a last " (n)", keeping any other space (NPOI trims the name)
+        Dim m = Text.RegularExpressions.Regex.Match(Sheet.SheetName, "^(.+) \((\d+)\)$")
+        Dim szBase As String = If(m.Success, m.Groups(1).Value, Sheet.SheetName)
+        Dim k As Integer = If(m.Success, CInt(m.Groups(2).Value) + 1, 2)
+        While Wb.Book.GetSheetIndex(szBase & " (" & k & ")") >= 0
+            k += 1
+        End While
         Dim copied As ISheet = Wb.Book.CloneSheet(Wb.Book.GetSheetIndex(Sheet))
+        If (szBase & " (" & k & ")").Length <= 31 Then Wb.Book.SetSheetName(Wb.Book.GetSheetIndex(copied), szBase & " (" & k & ")")
         Dim pos As Integer
         If After IsNot Nothing Then
             pos = Wb.Book.GetSheetIndex(CType(After, Worksheet).Sheet) + 1
