@@ -66,7 +66,7 @@ Module ModFolder
 
         szAppPath = Assembly.GetExecutingAssembly().Location
 
-        i = InStrRev(szAppPath, "\")
+        i = InStrRev(szAppPath, IO.Path.DirectorySeparatorChar)
 
         If i > 0 Then
             szRet = Left(szAppPath, i - 1)
