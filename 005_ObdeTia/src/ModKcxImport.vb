@@ -14,7 +14,7 @@ Module ModKcxImport
             Return False
         End If
 
-        extractZip(szZipFname, getExtLastBackSlash(szDstPath), "")
+        extractZip(szZipFname, getExtLastBackSlash(GetWorkFolder()), "")
 
         '############ UTFの情報ファイルの場所を設定
         Dim szInfoFnameUTF As String = GetWorkFolder() & "fileUTF.inf"
@@ -25,8 +25,7 @@ Module ModKcxImport
         '############ contents.encを復号化する
         AesDecode(szEncFname, szZipFname2)
 
-        ' Files already in the destination, including any from the outer zip, are removed before
-        ' the decrypted contents are extracted.
+        ' Files already in the destination are removed before the decrypted contents are extracted.
         deleteAllFile(szDstPath)
 
         '############ すべてのファイルを解凍

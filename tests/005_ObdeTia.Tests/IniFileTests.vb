@@ -54,4 +54,17 @@ Public Class IniFileTests
         Assert.Equal(".xls", ObdeTia.ModMain.szgExt)
     End Sub
 
+    <Fact>
+    Public Sub ItemDataIsTheQuotedValueAfterTheFirstComma()
+        Dim szFname As String = NewTempFolder() & "tempSjis.txt"
+        Assert.False(ObdeTia.ModExcel.existItemData(szFname, "a"))
+        Assert.Equal("", ObdeTia.ModExcel.getItemData(szFname, "a"))
+        WriteSjis(szFname, """商号"",""山田建設""", """住所"",""東京都,港区""", """空"",""""", """商号"",""二番目""")
+        Assert.Equal("山田建設", ObdeTia.ModExcel.getItemData(szFname, "商号"))
+        Assert.Equal("東京都,港区", ObdeTia.ModExcel.getItemData(szFname, "住所"))
+        Assert.True(ObdeTia.ModExcel.existItemData(szFname, "空"))
+        Assert.Equal("", ObdeTia.ModExcel.getItemData(szFname, "空"))
+        Assert.False(ObdeTia.ModExcel.existItemData(szFname, "代表者"))
+    End Sub
+
 End Class
