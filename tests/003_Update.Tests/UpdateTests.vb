@@ -1,0 +1,145 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Text
+Imports Xunit
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+' Starts the update-server stand-in on a free loopback port for the tests and stops it after them.
+Public Class ServerFixture
+    Implements IDisposable
+
+    Public ReadOnly Port As Integer
+    Private ReadOnly server As Process
+
+    Public Sub New()
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        Port = CType(l.LocalEndpoint, IPEndPoint).Port
+        l.Stop()
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "UpdateServer.exe") & """ " & Port)
+        psi.UseShellExecute = False
+        server = Process.Start(psi)
+        For i As Integer = 1 To 100
+            Try
+                Using c As New TcpClient("127.0.0.1", Port)
+                End Using
+                Exit For
+            Catch ex As SocketException
+                Threading.Thread.Sleep(200)
+            End Try
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        server.Kill()
+        server.Dispose()
+    End Sub
+End Class
+
+Public Class UpdateTests
+    Implements IClassFixture(Of ServerFixture)
+
+    Private Const URLBASE As String = "http://update1.evbenex.co.jp/update95/MitumoriV125/"
+    Private ReadOnly server As ServerFixture
+    Private ReadOnly szHome As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+
+    Public Sub New(fixture As ServerFixture)
+        server = fixture
+        Directory.CreateDirectory(Path.Combine(szHome, "AlmeVel", "Mitumori", "temp"))
+        Directory.CreateDirectory(Path.Combine(szHome, "tmp"))
+    End Sub
+
+    ' The caller's Patch.ini.
+    Private Sub WritePatchIni(szVersionFrom As String, bCheck As Boolean)
+        File.WriteAllText(Path.Combine(szHome, "AlmeVel", "Patch.ini"), "[Env]" & vbCrLf & "ProductType=Mitumori" & vbCrLf &
+                          "MajorVersion=1" & vbCrLf & "VersionFrom=" & szVersionFrom & vbCrLf & "UserNo=23-123456" & vbCrLf &
+                          "Check=" & bCheck.ToString & vbCrLf, Encoding.GetEncoding("Shift_JIS"))
+    End Sub
+
+    ' Update.exe in this process as ModMain.Main sets it up: the caller's AppData, the server through the proxy.
+    Private Sub UseThisProcess()
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", szHome)
+        Environment.SetEnvironmentVariable("TMPDIR", Path.Combine(szHome, "tmp"))
+        WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:" & server.Port)
+        ModVariable.szgProductType = "Mitumori"
+        ModVariable.bgAllUser = ModRegistry.ExistRegistryEntry()
+    End Sub
+
+    <Fact>
+    Public Sub CheckOnlyWritesWhetherTheServerHasANewerVersion()
+        Dim szCheck As String = Path.Combine(szHome, "AlmeVel", "UpdateCheck.ini")
+        For Each c In {New With {.From = "1.200", .Exist = "True"}, New With {.From = "1.260", .Exist = "False"}}
+            WritePatchIni(c.From, True)
+            Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Update.exe") & """")
+            psi.UseShellExecute = False
+            psi.WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory
+            psi.EnvironmentVariables("HOME") = szHome
+            psi.EnvironmentVariables("XDG_CONFIG_HOME") = szHome
+            psi.EnvironmentVariables("MONO_IOMAP") = "all"
+            psi.EnvironmentVariables("http_proxy") = "http://127.0.0.1:" & server.Port
+            Using p As Process = Process.Start(psi)
+                Assert.True(p.WaitForExit(60000), "Update.exe did not end")
+            End Using
+            Assert.Equal("[Env]" & Environment.NewLine & "Exist UpdateFile=" & c.Exist & Environment.NewLine, File.ReadAllText(szCheck))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub NextDownloadsTheInstallerAndTheCabsAndStartsTheInstaller()
+        UseThisProcess()
+        Dim iNum As Integer = 0
+        Dim szHeader As String = ""
+        Assert.Equal("1.260", ModXml.GetUpdateFileVersionNum(URLBASE, iNum, szHeader))
+        Assert.Equal(2, iNum)
+        Assert.Equal("MitumoriCD", szHeader)
+
+        Dim frm As New frmMain With {.szgProductType = "Mitumori", .szgUrl = URLBASE, .igNum = iNum, .szHeader = szHeader}
+        frm.Show()
+        frm.btnNext.PerformClick()
+
+        Dim szTemp As String = Path.Combine(szHome, "AlmeVel", "Mitumori", "temp")
+        Assert.Equal({"Mitumori.msi", "MitumoriCD1.CAB", "MitumoriCD2.CAB"}, Directory.GetFiles(szTemp).Select(AddressOf Path.GetFileName).OrderBy(Function(s) s, StringComparer.Ordinal))
+        Assert.Equal(100, frm.pb1.Value)
+        Assert.True(File.Exists(Path.Combine(szHome, "AlmeVel", "Mitumori", "Update.inf")))
+        Assert.True(frm.IsDisposed)
+        Dim szLog As String = Path.Combine(szHome, "tmp", "products.log")
+        For i As Integer = 1 To 150
+            If File.Exists(szLog) Then Exit For
+            Threading.Thread.Sleep(200)
+        Next
+        Assert.Equal("Mitumori.msi", File.ReadAllText(szLog).Trim())
+    End Sub
+
+    <Fact>
+    Public Sub CancelDeletesUpdateInfAndCloses()
+        UseThisProcess()
+        Dim szInf As String = Path.Combine(szHome, "AlmeVel", "Mitumori", "Update.inf")
+        File.WriteAllText(szInf, "Update")
+        Dim frm As New frmMain With {.szgProductType = "Mitumori", .szgUrl = URLBASE}
+        frm.Show()
+        frm.btnCancel.PerformClick()
+        Assert.False(File.Exists(szInf))
+        Assert.True(frm.IsDisposed)
+    End Sub
+
+    <Fact>
+    Public Sub UpdateXmlRules()
+        Dim iNum As Integer = 0
+        Dim szHeader As String = ""
+        Assert.Equal("1.000", ModXml.GetUpdateFileVersionNum("", iNum, szHeader))
+        Assert.Equal(0, iNum)
+
+        File.WriteAllText(Path.Combine(szHome, "Update.xml"), "<Update><Product version=""new""><Cab num=""3""/><File header=""XCD""/></Product></Update>")
+        Assert.Equal("1.000", ModXml.GetUpdateFileVersionNum(szHome & "/", iNum, szHeader))
+        Assert.Equal(3, iNum)
+        Assert.Equal("XCD", szHeader)
+    End Sub
+
+    <Fact>
+    Public Sub AppPathIsUpdateExesFolder()
+        Assert.Equal(Path.GetDirectoryName(GetType(frmMain).Assembly.Location), ModFolder.GetAppPath())
+    End Sub
+
+End Class
