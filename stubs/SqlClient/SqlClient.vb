@@ -66,7 +66,9 @@ Namespace Global.System.Data.SqlClient
             Dim szDb As String = Path.Combine(szDir, Database & ".db")
             Try
                 If Not File.Exists(szDb) Then CreateStore(szDb)
-                Store = New SqliteConnection("Data Source=" & szDb & ";Default Timeout=30")
+                ' Write-ahead logging lets one connection write while another still reads, as the
+                ' programs do (SQL Server's row locks allow it).
+                Store = New SqliteConnection("Data Source=" & szDb & ";Default Timeout=30;Journal Mode=WAL")
                 Store.Open()
             Catch ex As SqlException
                 Throw
