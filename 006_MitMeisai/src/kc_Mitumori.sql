@@ -18,8 +18,8 @@ CREATE TABLE t_Mitumori (
     Kingaku money NOT NULL DEFAULT 0,
     Tax money NOT NULL DEFAULT 0,
     KingakuTax money NOT NULL DEFAULT 0,
-    Arari money NULL,
-    ArariRitu decimal(18,4) NULL,
+    Arari money NOT NULL DEFAULT 0,
+    ArariRitu decimal(18,4) NOT NULL DEFAULT 0,
     ZenkaiSeikyuKingaku money NOT NULL DEFAULT 0,
     NyukinKingaku money NOT NULL DEFAULT 0,
     KurikosiKingaku money NOT NULL DEFAULT 0,
@@ -106,8 +106,8 @@ CREATE TABLE t_Mitumori (
     ExcelYosiki int NOT NULL DEFAULT 0,
     ExcelNo int NOT NULL DEFAULT 0,
     ExcelPageNoFlag int NOT NULL DEFAULT 0,
-    Menseki decimal(18,2) NULL DEFAULT 0,
-    TuboTanka money NULL DEFAULT 0
+    Menseki decimal(18,2) NOT NULL DEFAULT 0,
+    TuboTanka money NOT NULL DEFAULT 0
 );
 
 CREATE TABLE t_tMitumori (
@@ -124,8 +124,8 @@ CREATE TABLE t_tMitumori (
     Kingaku money NOT NULL DEFAULT 0,
     Tax money NOT NULL DEFAULT 0,
     KingakuTax money NOT NULL DEFAULT 0,
-    Arari money NULL,
-    ArariRitu decimal(18,4) NULL,
+    Arari money NOT NULL DEFAULT 0,
+    ArariRitu decimal(18,4) NOT NULL DEFAULT 0,
     ZenkaiSeikyuKingaku money NOT NULL DEFAULT 0,
     NyukinKingaku money NOT NULL DEFAULT 0,
     KurikosiKingaku money NOT NULL DEFAULT 0,
@@ -212,8 +212,8 @@ CREATE TABLE t_tMitumori (
     ExcelYosiki int NOT NULL DEFAULT 0,
     ExcelNo int NOT NULL DEFAULT 0,
     ExcelPageNoFlag int NOT NULL DEFAULT 0,
-    Menseki decimal(18,2) NULL DEFAULT 0,
-    TuboTanka money NULL DEFAULT 0
+    Menseki decimal(18,2) NOT NULL DEFAULT 0,
+    TuboTanka money NOT NULL DEFAULT 0
 );
 
 -- Rows of saved estimates.
