@@ -318,7 +318,6 @@ Module ModMitMeisai
                     Next
                 End If
             Next
-            iLayNo(1) = 0
             AddInitRow(cnn, iMitID, ROWNO_KINGAKUNOTAX, MITMCAT_KINGAKUNOTAX, MITMALN_CENTER, GetMeishoFromCategory(MITMCAT_KINGAKUNOTAX), 1, iLayNo)
             AddInitRow(cnn, iMitID, ROWNO_TAX, MITMCAT_TAX, MITMALN_CENTER, GetMeishoFromCategory(MITMCAT_TAX), 1, iLayNo)
             AddInitRow(cnn, iMitID, ROWNO_KINGAKUTAX, MITMCAT_KINGAKUTAX, MITMALN_CENTER, GetMeishoFromCategory(MITMCAT_KINGAKUTAX), 1, iLayNo)
