@@ -11,7 +11,7 @@ Module ModMain
         Call ReadIniFile()
         Select Case szgCmd
             Case "MakeZip"  'バックアップファイルを作成する処理
-                blRtn = createZipFileFromFile(szgZipSrcFolder, szgZipFname)   'ver 1.4.0.0 ADD
+                blRtn = makeZip(szgZipSrcFolder, szgZipFname, "")   'ver 1.4.0.0 ADD
                 If blRtn = False Then
                     MsgBox("メモリ不足などの理由で、ZIPファイルの作成に失敗しました。拡張子「bak」の通常のバックアップファイルを作成します。")
                     ' Removes any ZIP file left at that path after the failure.
@@ -21,7 +21,7 @@ Module ModMain
                 End If
                 End      'ちゃんとしたコマンドラインだった場合のみ、工程を終了する
             Case "ExtractZip"   '素材パックの制作に関するコマンドラインの時
-                blRtn = extractZip(szgZipFname, szgZipDstFolder)
+                blRtn = extractZip(szgZipFname, szgZipDstFolder, False, "")
                 If blRtn = False Then
                     MsgBox("ZIPファイルの解凍に失敗しました。")
                 End If

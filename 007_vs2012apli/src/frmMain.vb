@@ -10,9 +10,9 @@ Public Class frmMain
 
         szSrcFullPath = txtSrcFname.Text
         szZipFullPath = txtZipFname.Text
-        ' createZipFileFromFile signals failure by returning False, so the result only decides
+        ' makeZip signals failure by returning False, so the result only decides
         ' which message box is shown.
-        blRtn = createZipFileFromFile(szSrcFullPath, szZipFullPath)
+        blRtn = makeZip(szSrcFullPath, szZipFullPath, "")
         If blRtn = False Then
             MsgBox("圧縮に失敗しました。")
         Else
@@ -28,7 +28,7 @@ Public Class frmMain
         szZipFullPath = txtZipFname.Text
         ' Extraction always goes to this fixed folder, whatever archive is chosen.
         szDstFolder = "D:\testExtract"
-        blRtn = extractZip(szZipFullPath, szDstFolder)
+        blRtn = extractZip(szZipFullPath, szDstFolder, False, "")
         If blRtn = False Then
             MsgBox("解凍に失敗しました")
         Else
@@ -46,15 +46,15 @@ Public Class frmMain
             Exit Sub
         End If
         ' Kept in the global so the next dialog opens at this file and folder.
-        szgSrcFullPath = szSrcFullPath
-        txtSrcFname.Text = szgSrcFullPath
+        szgZipSrcFolder = szSrcFullPath
+        txtSrcFname.Text = szgZipSrcFolder
     End Sub
 
     Public Function getSrcFname() As String
         Dim openFileDialog1 As New OpenFileDialog
 
-        openFileDialog1.FileName = System.IO.Path.GetFileName(szgSrcFullPath)
-        openFileDialog1.InitialDirectory = System.IO.Path.GetDirectoryName(szgSrcFullPath)
+        openFileDialog1.FileName = System.IO.Path.GetFileName(szgZipSrcFolder)
+        openFileDialog1.InitialDirectory = System.IO.Path.GetDirectoryName(szgZipSrcFolder)
         openFileDialog1.Filter = _
             "bakファイル(*.bak)|*.bak|すべてのファイル(*.*)|*.*"
         openFileDialog1.FilterIndex = 0
@@ -77,19 +77,19 @@ Public Class frmMain
         If szZipFullPath.Length = 0 Then
             Exit Sub
         End If
-        szgZipFullPath = szZipFullPath
-        txtZipFname.Text = szgZipFullPath
+        szgZipFname = szZipFullPath
+        txtZipFname.Text = szgZipFname
     End Sub
 
     Private Function getZipFname() As String
         Dim saveFileDialog1 As New SaveFileDialog
 
-        ' The file name comes from the text box but the start folder from szgZipFullPath, so a
+        ' The file name comes from the text box but the start folder from szgZipFname, so a
         ' typed-in path only affects the name.
         saveFileDialog1.FileName = System.IO.Path.GetFileName(txtZipFname.Text)
         ' はじめのファイル名を指定する
         ' はじめに表示されるフォルダを指定する
-        saveFileDialog1.InitialDirectory = System.IO.Path.GetDirectoryName(szgZipFullPath)
+        saveFileDialog1.InitialDirectory = System.IO.Path.GetDirectoryName(szgZipFname)
         ' [ファイルの種類]に表示されるオプションを指定する
         saveFileDialog1.Filter = _
                 "zipファイル(*.zip)|*.zip|すべてのファイル(*.*)|*.*"
@@ -119,7 +119,7 @@ Public Class frmMain
     Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         '画面を表示したときの初期設定処理
         '　元ファイル名、ZIPファイル名を画面に表示する
-        txtSrcFname.Text = szgSrcFullPath
-        txtZipFname.Text = szgZipFullPath
+        txtSrcFname.Text = szgZipSrcFolder
+        txtZipFname.Text = szgZipFname
     End Sub
 End Class
