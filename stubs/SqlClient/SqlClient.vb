@@ -21,8 +21,6 @@ Namespace Global.System.Data.SqlClient
     End Class
 
     Public Class SqlConnection
-        Implements IDisposable
-
         Public Property ConnectionString As String
         Friend Store As SqliteConnection
         ' The connection whose statement is running, for IDENT_CURRENT.
@@ -40,7 +38,7 @@ Namespace Global.System.Data.SqlClient
             Me.ConnectionString = connectionString
         End Sub
 
-        Public ReadOnly Property Database As String
+        Friend ReadOnly Property Database As String
             Get
                 For Each szPart As String In (ConnectionString & "").Split(";"c)
                     Dim i As Integer = szPart.IndexOf("="c)
@@ -104,10 +102,6 @@ Namespace Global.System.Data.SqlClient
             If Store IsNot Nothing Then Store.Close()
             Store = Nothing
         End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Close()
-        End Sub
     End Class
 
     Public Class SqlParameter
@@ -138,8 +132,6 @@ Namespace Global.System.Data.SqlClient
     End Class
 
     Public Class SqlCommand
-        Implements IDisposable
-
         Public Property CommandText As String
         Public Property Connection As SqlConnection
         Public ReadOnly Property Parameters As New SqlParameterCollection
@@ -188,26 +180,16 @@ Namespace Global.System.Data.SqlClient
             End Try
         End Function
 
-        Public Function ExecuteScalar() As Object
-            Using dr As SqlDataReader = ExecuteReader()
-                Return If(dr.Read(), dr(0), Nothing)
-            End Using
-        End Function
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-        End Sub
     End Class
 
     Public Class SqlDataReader
-        Implements IDisposable
-
         Private ReadOnly rd As SqliteDataReader
 
         Friend Sub New(ByVal reader As SqliteDataReader)
             rd = reader
         End Sub
 
-        Public ReadOnly Property FieldCount As Integer
+        Friend ReadOnly Property FieldCount As Integer
             Get
                 Return rd.FieldCount
             End Get
@@ -225,11 +207,7 @@ Namespace Global.System.Data.SqlClient
             rd.Close()
         End Sub
 
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Close()
-        End Sub
-
-        Public Function GetName(ByVal i As Integer) As String
+        Friend Function GetName(ByVal i As Integer) As String
             Return rd.GetName(i)
         End Function
 
@@ -253,10 +231,6 @@ Namespace Global.System.Data.SqlClient
             End Get
         End Property
 
-        Public Function IsDBNull(ByVal i As Integer) As Boolean
-            Return rd.IsDBNull(i)
-        End Function
-
         Public Function GetBoolean(ByVal i As Integer) As Boolean
             Return DirectCast(GetValue(i), Boolean)
         End Function
@@ -278,7 +252,7 @@ Namespace Global.System.Data.SqlClient
             Return Nothing
         End Function
 
-        Public Function GetValue(ByVal i As Integer) As Object
+        Friend Function GetValue(ByVal i As Integer) As Object
             If rd.IsDBNull(i) Then Return DBNull.Value
             Dim t As Type = GetFieldType(i)
             If t Is GetType(Date) Then
@@ -345,7 +319,8 @@ Namespace Global.System.Data.SqlClient
             Dim bOpened As Boolean = cn.State = ConnectionState.Closed
             If bOpened Then cn.Open()
             Try
-                Using dr As SqlDataReader = SelectCommand.ExecuteReader()
+                Dim dr As SqlDataReader = SelectCommand.ExecuteReader()
+                Try
                     For i As Integer = 0 To dr.FieldCount - 1
                         If Not dataTable.Columns.Contains(dr.GetName(i)) Then
                             dataTable.Columns.Add(dr.GetName(i), If(dr.GetFieldType(i), GetType(Object)))
@@ -361,7 +336,9 @@ Namespace Global.System.Data.SqlClient
                         n += 1
                     End While
                     Return n
-                End Using
+                Finally
+                    dr.Close()
+                End Try
             Finally
                 If bOpened Then cn.Close()
             End Try
