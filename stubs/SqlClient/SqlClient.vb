@@ -166,15 +166,18 @@ Namespace Global.System.Data.SqlClient
         Public Function ExecuteReader() As SqlDataReader
             Dim cm As SqliteCommand = Prepare()
             Try
-                Return New SqlDataReader(cm.ExecuteReader())
+                Return New SqlDataReader(cm, cm.ExecuteReader())
             Catch ex As SqliteException
+                cm.Dispose()
                 Throw New SqlException(ex.Message, ex)
             End Try
         End Function
 
         Public Function ExecuteNonQuery() As Integer
             Try
-                Return Prepare().ExecuteNonQuery()
+                Using cm As SqliteCommand = Prepare()
+                    Return cm.ExecuteNonQuery()
+                End Using
             Catch ex As SqliteException
                 Throw New SqlException(ex.Message, ex)
             End Try
@@ -183,9 +186,11 @@ Namespace Global.System.Data.SqlClient
     End Class
 
     Public Class SqlDataReader
+        Private ReadOnly cm As SqliteCommand
         Private ReadOnly rd As SqliteDataReader
 
-        Friend Sub New(ByVal reader As SqliteDataReader)
+        Friend Sub New(ByVal command As SqliteCommand, ByVal reader As SqliteDataReader)
+            cm = command
             rd = reader
         End Sub
 
@@ -205,6 +210,7 @@ Namespace Global.System.Data.SqlClient
 
         Public Sub Close()
             rd.Close()
+            cm.Dispose()
         End Sub
 
         Friend Function GetName(ByVal i As Integer) As String
