@@ -190,7 +190,7 @@ Public Class frmMitAtena
 
             .igmOrdID = KeyID
             .SetCmbAtena(KeyID)
-            .SetAtenaFromID(KeyID, True)
+            .SetAtenaFromID(KeyID, rbAdr1.Checked)
             .変更あり(True)
         End With
 

@@ -13,7 +13,7 @@ Public Class frmMitHyosi
     ''' Set by 変更あり. FormClosing saves only when this is True.
     ''' </summary>
     Private bgmChgFlag As Boolean = False
-    Private igmMitID As Integer = 0
+    Friend igmMitID As Integer = 0
     Private frmgMitMeisai As frmMitMeisai
 
     ''' <summary>

@@ -76,7 +76,7 @@ Partial Public Class frmMitMeisai
         Dim iWidthKingaku As Integer = 0
         Dim iKeisanHouhou As Integer = 0
         Dim iMaxRowHyouji As Integer = 0
-        strCategory = dv1.Rows(iRowUp).Cells("Category").Value.ToString
+        strCategory = dv1.Rows(iRowUp).Cells("Format").Value.ToString
         GetMitMeisaiEnv(strCategory, bAutoSetCRLF, iWidthShoubin, iWidthTanka, iWidthKingaku, iKeisanHouhou, iMaxRowHyouji)
         ' Only calculation method 9 means a category-15 row holds a discount amount. The other
         ' settings read here are not used.

@@ -469,10 +469,17 @@ Partial Public Class frmMitMeisai
         iTmpMitID = igMitID
         CreateNewRecord("", False, "", "", "", 1)       '空レコード追加
         UpdateEditFlag(igMitID, True)                   '環境情報の更新フラグを新規保存時は更新済みとする
-        ' The old record's flag is cleared, then its Tmp detail rows and font settings are moved
-        ' to the new ID before the save writes them.
+        ' The old record's flag is cleared, then its Tmp detail rows, its Tmp cover row, the cover
+        ' form and the font settings are moved to the new ID before the save writes them.
         UpdateEditFlag(iTmpMitID, False)
         UpdateMitMeisaiTmpMitID(iTmpMitID, igMitID)
+        Dim cm As New SqlCommand("UPDATE t_tMitumori SET ID = @NewID WHERE ID = @ID", New SqlConnection(GetCnStringMitumori(True)))
+        cm.Parameters.AddWithValue("@NewID", igMitID)
+        cm.Parameters.AddWithValue("@ID", iTmpMitID)
+        cm.Connection.Open()
+        cm.ExecuteNonQuery()
+        cm.Connection.Close()
+        frmgMitHyo.igmMitID = igMitID
         CopyFontIniFile(iTmpMitID, igMitID)
         UpdateMitumoriData(True)
         変更あり(False)
