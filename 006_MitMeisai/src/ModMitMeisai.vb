@@ -374,6 +374,11 @@ Module ModMitMeisai
         oValue("Unit") = ""
         oValue("Format") = ""
         oValue("Tekiyo") = ""
+        ' A parent row's amount is its children's sum times its own quantity, 1 here.
+        If iCategory = MITMCAT_OYA Then
+            oValue("MitNum") = 1
+            oValue("GenNum") = 1
+        End If
         InsertMeisaiTmpRow(cnn, iMitID, ROWCAT_MIT, iRowNo, oValue)
         oValue("Meisho") = ""
         InsertMeisaiTmpRow(cnn, iMitID, ROWCAT_GEN, iRowNo, oValue)
