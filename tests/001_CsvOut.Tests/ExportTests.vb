@@ -102,28 +102,56 @@ Public Class ExportTests
         Assert.Empty(Export(szTemp, "Category=emp"))
     End Sub
 
+    ' Starts CsvOut.exe from its folder as README's start line does, for the current application data.
+    Private Shared Function StartCsvOut(szArgs As String) As Process
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CsvOut.exe") & """ " & szArgs)
+        psi.UseShellExecute = False
+        psi.RedirectStandardError = True
+        psi.WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory
+        psi.EnvironmentVariables("MONO_IOMAP") = "all"
+        Return Process.Start(psi)
+    End Function
+
     ' The start line: CsvOut.exe Super reads the MitumoriSuper folder's CsvOut.ini, exports and ends.
     <Fact>
     Public Sub TheExeWithSuperExportsFromTheSuperFolder()
         IniFileTests.NewTempFolder()
-        Dim szHome As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
-        Dim szTemp As String = Path.Combine(szHome, "AlmeVel", "MitumoriSuper", "temp")
+        Dim szTemp As String = Path.Combine(Environment.GetEnvironmentVariable("XDG_CONFIG_HOME"), "AlmeVel", "MitumoriSuper", "temp")
         Directory.CreateDirectory(szTemp)
         Dim szCsv As String = Path.Combine(szTemp, "emp.csv")
         IniFileTests.WriteIni(Path.Combine(szTemp, "CsvOut.ini"), "[Env]", "Category=EMP", "CsvFname=" & szCsv)
         Exec("INSERT INTO t_MasEmploy (No, Name) VALUES (1, 'a')")
 
-        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CsvOut.exe") & """ Super")
-        psi.UseShellExecute = False
-        psi.RedirectStandardError = True
-        psi.WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory
-        psi.EnvironmentVariables("XDG_CONFIG_HOME") = szHome
-        psi.EnvironmentVariables("MONO_IOMAP") = "all"
-        Using p As Process = Process.Start(psi)
+        Using p As Process = StartCsvOut("Super")
             p.StandardError.ReadToEnd()
             Assert.True(p.WaitForExit(60000), "CsvOut.exe did not end")
         End Using
         Assert.Equal({"""1"",""a"","""","""","""","""""}, File.ReadAllLines(szCsv))
+    End Sub
+
+    ' A database error (here a missing table) shows the code's message box, titled as the program,
+    ' which the test closes as the user would; nothing is exported.
+    <Fact>
+    Public Sub ADatabaseErrorShowsTheMessageAndExportsNothing()
+        Dim szTemp As String = IniFileTests.NewTempFolder()
+        Dim szCsv As String = Path.Combine(szTemp, "emp.csv")
+        IniFileTests.WriteIni(Path.Combine(szTemp, "CsvOut.ini"), "[Env]", "Category=EMP", "CsvFname=" & szCsv)
+        Exec("DROP TABLE t_MasEmploy")
+
+        Using p As Process = StartCsvOut("")
+            Dim bClosed As Boolean = False
+            For i As Integer = 1 To 120
+                Using x As Process = Process.Start(New ProcessStartInfo("xdotool", "search --name ^CsvOut$ key Return") With {.UseShellExecute = False})
+                    x.WaitForExit()
+                    bClosed = x.ExitCode = 0
+                End Using
+                If bClosed OrElse p.HasExited Then Exit For
+                Threading.Thread.Sleep(500)
+            Next
+            Assert.True(bClosed, "no message box")
+            Assert.True(p.WaitForExit(60000), "CsvOut.exe did not end")
+        End Using
+        Assert.Equal(0, New FileInfo(szCsv).Length)
     End Sub
 
 End Class
