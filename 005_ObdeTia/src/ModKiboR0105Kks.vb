@@ -592,7 +592,7 @@ Module ModKiboR0105Kks
                 ' callers).
                 szRange = "r" & Trim(row) & "c" & Trim(col)
                 szKey = GetItemData(szFnameSjis, szRange)
-                szCol = GetSzCol(szCol, col * 4)
+                szCol = GetSzCol("AU", col * 4)
                 If szKey.Length > 0 Then
                     .cells(exRow, szCol).Value = (szKey.Substring(0, 1))
                 End If

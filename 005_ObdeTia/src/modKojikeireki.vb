@@ -29,6 +29,7 @@ Module ModKojiKeireki
                 Exit Sub
             Case "京都府"
                 Call 工事経歴書京都府ExOutMain()
+                Exit Sub
             Case "兵庫県"
                 Call 工事経歴書兵庫県ExOutMain()
                 Exit Sub
