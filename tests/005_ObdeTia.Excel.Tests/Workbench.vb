@@ -70,31 +70,26 @@ Friend Class Workbench
     End Sub
 
     ''' <summary>
-    ''' Saves the template and runs the job; message boxes are closed (Cancel where there is one)
-    ''' and their text kept in Messages, exceptions raised on the way are kept in Errors.
+    ''' Saves the template and runs the job. A timer that ticks inside the message box's loop closes
+    ''' each box (Cancel where there is one) and keeps its text in Messages, and in Errors the
+    ''' exception the code had caught when it showed the box.
     ''' </summary>
     Friend Sub Run(job As Action)
         SaveTemplate()
-        Dim handler As EventHandler(Of Runtime.ExceptionServices.FirstChanceExceptionEventArgs) =
-            Sub(o, e) Errors.Add(e.Exception.GetType().Name & ": " & e.Exception.Message)
-        AddHandler AppDomain.CurrentDomain.FirstChanceException, handler
-        Dim closer As New Threading.Timer(AddressOf CloseMessageBoxes, Nothing, 200, 200)
-        Try
+        Using closer As New Timer With {.Interval = 100}
+            AddHandler closer.Tick, AddressOf CloseMessageBoxes
+            closer.Start()
             job()
-        Finally
-            closer.Dispose()
-            RemoveHandler AppDomain.CurrentDomain.FirstChanceException, handler
-        End Try
+        End Using
     End Sub
 
-    Private Sub CloseMessageBoxes(state As Object)
+    Private Sub CloseMessageBoxes(sender As Object, e As EventArgs)
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
             If f.GetType().Name.Contains("MessageBox") Then
-                Dim text As Object = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)
-                SyncLock Messages
-                    Messages.Add(CStr(text))
-                End SyncLock
-                f.BeginInvoke(New Action(AddressOf f.Close))
+                Messages.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)))
+                Dim ex As Exception = Err.GetException()
+                If ex IsNot Nothing Then Errors.Add(ex.GetType().Name & ": " & ex.Message & " " & ex.StackTrace.Split(CChar(vbLf)).FirstOrDefault(Function(l) l.Contains("ObdeTia.Mod")))
+                f.Close()
             End If
         Next
     End Sub
@@ -123,5 +118,11 @@ Friend Class Workbench
         Dim d As XSSFDrawing = TryCast(Result().GetSheet(szSheet).DrawingPatriarch, XSSFDrawing)
         If d Is Nothing Then Return New List(Of String)
         Return d.GetShapes().Select(Function(s) s.ShapeName).ToList()
+    End Function
+
+    ''' <summary>The text of a named shape on a sheet of the saved workbook.</summary>
+    Friend Function ShapeText(szSheet As String, szName As String) As String
+        Dim d As XSSFDrawing = CType(Result().GetSheet(szSheet).DrawingPatriarch, XSSFDrawing)
+        Return CType(d.GetShapes().First(Function(s) s.ShapeName = szName), XSSFSimpleShape).Text
     End Function
 End Class
