@@ -77,6 +77,24 @@ Public Class WorkbookJobs10to20Tests
         Assert.Equal("株式会社テスト建設", w.Cell("都知事", "C6"))
     End Sub
 
+    ' The message box is answered Cancel: the old workbook stays. A missing template writes nothing.
+    <Fact>
+    Public Sub TokyoBetutojiKeepsAnExistingWorkbookOnCancelAndNeedsItsTemplate()
+        Dim w As New Workbench("東京都別とじ用表紙", "東京都", "都知事")
+        IO.File.WriteAllText(ObdeTia.ModMain.szgDstFullPath, "old")
+        w.Run(AddressOf ObdeTia.ModTokyoBetutoji.TokyoBetutojiExOutMain)
+        Assert.Equal({"すでにファイルがあります。上書きしていいですか？"}, w.Messages)
+        Assert.Equal("old", IO.File.ReadAllText(ObdeTia.ModMain.szgDstFullPath))
+
+        w = New Workbench("東京都別とじ用表紙", "東京都")
+        w.Run(Sub()
+                  IO.File.Delete(ObdeTia.ModMain.szgSrcFullPath)
+                  ObdeTia.ModTokyoBetutoji.TokyoBetutojiExOutMain()
+              End Sub)
+        Assert.Equal({"元になるエクセルファイルがありませんでした"}, w.Messages)
+        Assert.False(IO.File.Exists(ObdeTia.ModMain.szgDstFullPath))
+    End Sub
+
     <Fact>
     Public Sub SaitamaGiryakuFillsNineWorksASheet()
         Dim w As New Workbench("埼玉県技術職員略歴書", "埼玉県", "Sheet1")
