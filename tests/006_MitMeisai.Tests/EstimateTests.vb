@@ -63,4 +63,90 @@ Public Class EstimateTests
         Assert.Empty(Rows("SELECT ID FROM tblMeisaiTmp"))
     End Sub
 
+    ' An estimate: layer 内装 with two rows priced and costed, its total, then the tax rows.
+    Private Shared Sub AddEstimate()
+        ModTable.UpdateRecord("INSERT INTO t_Mitumori (FileInfo, No, Kenmei, TaxKubun, TaxRate, TaxDecimal, HasuDecimal, RowNoAuto, SetShiftAuto, MeishoKikaku, TankaNo) " &
+                              "VALUES ('改修', '1101', '改修工事', 1, 10, 1, 1, 0, 0, 1, 1)", True)
+        ModTable.UpdateRecord("INSERT INTO t_MitMeisai (MitID, LayNo1, LayNo, NoInLay, Category, Align, No, Meisho, MitNum, MitTanka, MitKingaku, GenNum, GenTanka, GenKingaku, Format, Arari, ArariRitu, MeishoFont) VALUES " &
+                              "(1, 1, 1, 1, 2, 1, 1, '内装', 1, NULL, NULL, 1, NULL, NULL, '', NULL, NULL, 'ＭＳ 明朝,太字,12,中央,True'), " &
+                              "(1, 1, 2, 1, 1, 1, 2, 'クロス', 2, 5000, 10000, 2, 4000, 8000, '0,2,0,0,3,0', 2000, 0.2, ''), " &
+                              "(1, 1, 2, 2, 1, 1, 3, '塗装', 3, 2000, 6000, 3, 1500, 4500, '', 1500, 0.25, ''), " &
+                              "(1, 1, 2, 3, 4, 2, 4, '内装　合計', NULL, NULL, NULL, NULL, NULL, NULL, '', NULL, NULL, ''), " &
+                              "(1, 2, 1, 2, 5, 2, 30100, '税抜合計金額', NULL, NULL, NULL, NULL, NULL, NULL, '', NULL, NULL, ''), " &
+                              "(1, 3, 1, 3, 6, 2, 30200, '消費税', NULL, NULL, NULL, NULL, NULL, NULL, '', NULL, NULL, ''), " &
+                              "(1, 4, 1, 4, 7, 2, 30300, '税込合計金額', NULL, NULL, NULL, NULL, NULL, NULL, '', NULL, NULL, '')", True)
+    End Sub
+
+    ' frmStart's steps for Mode 2, then frmMitMeisai shown until it has loaded.
+    Private Shared Function OpenEditor() As frmMitMeisai
+        InitGlobalVar()
+        ModMitMeisai.DeleteMitMeisaiTmp(igMitID)
+        ModMitumori.DeleteMitumoriTmp(igMitID)
+        ModMitumori.CopyTmpMitumoriTableFromMitumoriTable(False)
+        Dim frm As New frmMitMeisai
+        frm.Show()
+        Dim t As Date = Now.AddSeconds(10)
+        Do
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop Until CBool(GetType(frmMitMeisai).GetField("bgmInitEnd", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm)) OrElse Now > t
+        Return frm
+    End Function
+
+    Private Shared Sub Handler(frm As frmMitMeisai, szName As String, ParamArray args() As Object)
+        GetType(frmMitMeisai).GetMethod(szName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, args)
+        Application.DoEvents()
+    End Sub
+
+    <Fact>
+    Public Sub OpenEditSaveAndReopenAnEstimate()
+        NewStore("Mode=2", "MitID=1")
+        AddEstimate()
+        Dim frm As frmMitMeisai = OpenEditor()
+        Assert.Equal({"1|内装", "1|クロス", "2|", "1|塗装", "2|", "1|内装　合計", "2|"}, frm.dv1.Rows.Cast(Of DataGridViewRow)().Take(8).
+                     Where(Function(r) r.Index <> 1).Select(Function(r) r.Cells("RowCat").Value.ToString & "|" & r.Cells("Meisho").Value.ToString.Trim()).ToArray())
+        Assert.Equal({"3", "1500", "4500"}, {frm.dv1.Rows(5).Cells("Num").Value, frm.dv1.Rows(5).Cells("Tanka").Value, frm.dv1.Rows(5).Cells("Kingaku").Value}.Select(Function(o) CDec(o).ToString("0")).ToArray())
+        Assert.Equal({ModDataBase.GetHostName()}, Rows("SELECT EditPcName FROM t_Mitumori"))
+
+        ' 塗装's quantity 3 -> 4: 8,000; the layer 18,000, tax 1,800.
+        frm.dv1.Rows(4).Cells("Num").Value = 4
+        Handler(frm, "dv1_CellEndEdit", frm.dv1, New DataGridViewCellEventArgs(frm.dv1.Columns("Num").Index, 4))
+        Assert.Equal(8000D, CDec(frm.dv1.Rows(4).Cells("Kingaku").Value))
+        Assert.Equal(18000D, CDec(frm.dv1.Rows(6).Cells("Kingaku").Value))
+        Assert.Equal(18000D, CDec(frm.dv1.Rows(0).Cells("Kingaku").Value))
+        Handler(frm, "保存SToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+        frm.Close()
+        Application.DoEvents()
+
+        Assert.Equal({"18000|1800|19800|"}, Rows("SELECT CAST(Kingaku AS int), CAST(Tax AS int), CAST(KingakuTax AS int), EditPcName FROM t_Mitumori"))
+        Assert.Equal({"塗装|4|2000|8000|3|1500|4500"}, Rows("SELECT Meisho, CAST(MitNum AS int), CAST(MitTanka AS int), CAST(MitKingaku AS int), " &
+                                                       "CAST(GenNum AS int), CAST(GenTanka AS int), CAST(GenKingaku AS int) FROM t_MitMeisai WHERE Meisho LIKE '%塗装'"))
+
+        frm = OpenEditor()
+        Assert.Equal(8000D, CDec(frm.dv1.Rows(4).Cells("Kingaku").Value))
+        Assert.Equal(4500D, CDec(frm.dv1.Rows(5).Cells("Kingaku").Value))
+        frm.Close()
+        Application.DoEvents()
+    End Sub
+
+    <Fact>
+    Public Sub MitMeisaiRowsRoundTripThroughTheWorkingTable()
+        NewStore("Mode=2", "MitID=1")
+        AddEstimate()
+        ModTable.UpdateRecord("UPDATE t_MitMeisai SET RomuMitBugake = 0.5, RomuAddGenKingaku = 300, Tekiyo = '別途', TekiyoFont = 'x,標準,9,右寄せ,False' WHERE No = 3", True)
+        Dim szCols As String = "LayNo1, LayNo, NoInLay, Category, Align, Meisho, MeishoFont, MitNum, MitTanka, MitKingaku, GenNum, GenTanka, GenKingaku, " &
+                               "RomuMitBugake, RomuAddGenKingaku, Format, Arari, ArariRitu, Tekiyo, TekiyoFont"
+        Dim before() As String = Rows("SELECT " & szCols & " FROM t_MitMeisai ORDER BY No")
+
+        ModMitMeisai.CopyTableFromMitMeisai(1)
+        ' Each row is a pair: the estimate figures, then the cost figures (and the margin rate) in the same columns.
+        Assert.Equal({"3|1|塗装|3|2000|6000|1500.0000", "3|2||3|1500|4500|0.2500"},
+                     Rows("SELECT RowNo, RowCat, Meisho, CAST(MitNum AS int), CAST(MitTanka AS int), CAST(MitKingaku AS int), Arari FROM tblMeisaiTmp WHERE RowNo = 3 ORDER BY RowCat"))
+        Assert.Equal(14, Rows("SELECT ID FROM tblMeisaiTmp WHERE MitID = 1").Length)
+
+        ModMitMeisai.DeleteMitMeisai(1)
+        ModMitumori.CopyMitMeisaiData(1)
+        Assert.Equal(before, Rows("SELECT " & szCols & " FROM t_MitMeisai ORDER BY No"))
+    End Sub
+
 End Class
