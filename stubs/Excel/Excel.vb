@@ -271,6 +271,8 @@ Public Class Range
             End Select
         End Get
         Set(value As Object)
+            ' A cell of the file cannot hold a NUL character (the code pads digits with them)
+            If TypeOf value Is String Then value = CStr(value).Replace(vbNullChar, "")
             For Each cell In EachCell()
                 If value Is Nothing OrElse IsDBNull(value) OrElse (TypeOf value Is String AndAlso CStr(value) = "") Then
                     cell.SetBlank()
