@@ -11,11 +11,14 @@ Public Class EstimateTests
 
     ' A new user folder and estimate store, MitMeisai.ini with these [Env] keys and one company,
     ' as the product leaves them before it starts MitMeisai.exe.
+    Private Shared ReadOnly szTmp As String = Path.GetTempPath()
+
     Private Shared Function NewStore(ParamArray keys() As String) As String
-        Dim szHome As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Dim szHome As String = Path.Combine(szTmp, Path.GetRandomFileName())
         Environment.SetEnvironmentVariable("HOME", szHome)
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(szHome, ".config"))
         Environment.SetEnvironmentVariable("SQLCLIENT_STORE_DIR", Path.Combine(szHome, "store"))
+        Environment.SetEnvironmentVariable("TMPDIR", szHome)
         Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
         bgSuper = False
         Dim szTemp As String = Path.Combine(szHome, ".config", "AlmeVel", "Mitumori", "temp")
@@ -122,11 +125,20 @@ Public Class EstimateTests
         Assert.Equal({"塗装|4|2000|8000|3|1500|4500"}, Rows("SELECT Meisho, CAST(MitNum AS int), CAST(MitTanka AS int), CAST(MitKingaku AS int), " &
                                                        "CAST(GenNum AS int), CAST(GenTanka AS int), CAST(GenKingaku AS int) FROM t_MitMeisai WHERE Meisho LIKE '%塗装'"))
 
+        Dim szUpdated() As String = Rows("SELECT UpdateDate FROM t_Mitumori")
+        Assert.NotEqual("", szUpdated(0))
+
+        ' Reopened: the saved figures; the save that keeps UpdateDate.
         frm = OpenEditor()
         Assert.Equal(8000D, CDec(frm.dv1.Rows(4).Cells("Kingaku").Value))
         Assert.Equal(4500D, CDec(frm.dv1.Rows(5).Cells("Kingaku").Value))
+        frm.dv1.Rows(4).Cells("Num").Value = 5
+        Handler(frm, "dv1_CellEndEdit", frm.dv1, New DataGridViewCellEventArgs(frm.dv1.Columns("Num").Index, 4))
+        Handler(frm, "最終更新日時を更新しないで上書き保存UToolStripMenuItem_Click", Nothing, EventArgs.Empty)
         frm.Close()
         Application.DoEvents()
+        Assert.Equal({"5"}, Rows("SELECT CAST(MitNum AS int) FROM t_MitMeisai WHERE Meisho LIKE '%塗装'"))
+        Assert.Equal(szUpdated, Rows("SELECT UpdateDate FROM t_Mitumori"))
     End Sub
 
     <Fact>
