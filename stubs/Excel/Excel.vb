@@ -405,29 +405,32 @@ Public Class Font
         Me.Rng = rng
     End Sub
 
-    ' Gives each cell the font it has with one thing changed, found among the book's fonts or made.
-    Private Sub Change(setter As Action(Of IFont))
+    ' Gives each cell its font with the size or the underline changed: one of the book's fonts, or a new one
+    Private Sub Change(dPoints As Double, u As FontUnderlineType?)
         Dim book As IWorkbook = Rng.Ws.Wb.Book
         For Each cell In Rng.EachCell()
             Dim f As IFont = cell.CellStyle.GetFont(book)
-            Dim nf As IFont = book.CreateFont()
-            nf.FontName = f.FontName
-            nf.FontHeight = f.FontHeight
-            nf.IsBold = f.IsBold
-            nf.IsItalic = f.IsItalic
-            nf.IsStrikeout = f.IsStrikeout
-            nf.Color = f.Color
-            nf.TypeOffset = f.TypeOffset
-            nf.Underline = f.Underline
-            setter(nf)
-            Dim same As IFont = book.FindFont(nf.IsBold, nf.Color, CShort(nf.FontHeight), nf.FontName, nf.IsItalic, nf.IsStrikeout, nf.TypeOffset, nf.Underline)
-            CellUtil.SetFont(cell, If(same IsNot Nothing AndAlso same.Index <> nf.Index, same, nf))
+            Dim height As Short = If(dPoints > 0, CShort(dPoints * 20), CShort(f.FontHeight))
+            Dim ul As FontUnderlineType = If(u, f.Underline)
+            Dim nf As IFont = book.FindFont(f.IsBold, f.Color, height, f.FontName, f.IsItalic, f.IsStrikeout, f.TypeOffset, ul)
+            If nf Is Nothing Then
+                nf = book.CreateFont()
+                nf.FontName = f.FontName
+                nf.FontHeight = height
+                nf.IsBold = f.IsBold
+                nf.IsItalic = f.IsItalic
+                nf.IsStrikeout = f.IsStrikeout
+                nf.Color = f.Color
+                nf.TypeOffset = f.TypeOffset
+                nf.Underline = ul
+            End If
+            CellUtil.SetFont(cell, nf)
         Next
     End Sub
 
     Public WriteOnly Property Size As Object
         Set(value As Object)
-            Change(Sub(f) f.FontHeightInPoints = CDbl(value))
+            Change(CDbl(value), Nothing)
         End Set
     End Property
 
@@ -446,7 +449,7 @@ Public Class Font
                     Case Else : u = FontUnderlineType.None
                 End Select
             End If
-            Change(Sub(f) f.Underline = u)
+            Change(0, u)
         End Set
     End Property
 End Class
