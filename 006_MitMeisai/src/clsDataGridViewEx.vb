@@ -124,6 +124,16 @@ Public Class clsDataGridViewEx
         Return MyBase.ProcessRightKey(keyData)
     End Function
 
+    ''' <summary>
+    ''' A value the code writes into the current cell while it is being edited goes into the open
+    ''' editor too, as on Windows; Mono's grid leaves the editor's old text, which then overwrites
+    ''' the value when the cell is left.
+    ''' </summary>
+    Protected Overrides Sub OnCellValueChanged(ByVal e As DataGridViewCellEventArgs)
+        MyBase.OnCellValueChanged(e)
+        If IsCurrentCellInEditMode AndAlso CurrentCellAddress.X = e.ColumnIndex AndAlso CurrentCellAddress.Y = e.RowIndex Then RefreshEdit()
+    End Sub
+
 End Class
 '=================================================================================
 Class DataSet1

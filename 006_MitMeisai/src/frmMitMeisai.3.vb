@@ -539,7 +539,10 @@ Partial Public Class frmMitMeisai
 
         ' Appends one grid row with its own ID. The RowNo set here is overwritten when
         ' InsertRowProcessAtBody places the pair.
-        newRecord = BindingSource1.AddNew()
+        ' The row goes straight into the table: Mono's DataView reports a record made with AddNew
+        ' as added a second time when it is committed, and the grid then shows it twice.
+        CType(BindingSource1.DataSource, DataTable).Rows.Add(CType(BindingSource1.DataSource, DataTable).NewRow())
+        newRecord = BindingSource1(BindingSource1.Count - 1)
         newRecord("ID") = AddNewRecordtblMeisaiTmp(igMitID)
         rowNum = dv1.Rows.Count - 1
         dv1.Rows(rowNum).Cells("RowNo").Value = Int(dv1.Rows.Count / 2) + 1

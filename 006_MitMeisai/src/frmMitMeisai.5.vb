@@ -485,6 +485,9 @@ Partial Public Class frmMitMeisai
             With dv1
                 'Gridの設定
                 .AutoGenerateColumns = True
+                ' Mono's grid would write a cell still being edited into the newly bound row at its
+                ' index, so the edit is ended on the row it belongs to first.
+                .EndEdit()
                 BindingSource1.DataSource = GetData(ySql, True)
                 .DataSource = BindingSource1
                 ' With bBindOnly the method returns here, inside Try. The column setup, the COL*
