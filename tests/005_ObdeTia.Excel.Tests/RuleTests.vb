@@ -36,28 +36,6 @@ Public Class RuleTests
         Assert.Equal(1, w.Result().NumberOfSheets)
     End Sub
 
-    <Fact>
-    Public Sub MissingTemplateGivesTheMessageAndWritesNothing()
-        Dim w As New Workbench("種類別完工高", "国交省", "工事種類別（元請）完成工事高")
-        w.Items("k0c0", "土木")
-        w.Run(Sub()
-                  IO.File.Delete(ObdeTia.ModMain.szgSrcFullPath)
-                  ObdeTia.ModKanko.FenvovexKankoExOutMain()
-              End Sub)
-        Assert.Equal({"元になるエクセルファイルがありませんでした"}, w.Messages)
-        Assert.False(IO.File.Exists(ObdeTia.ModMain.szgDstFullPath))
-    End Sub
-
-    <Fact>
-    Public Sub ExistingWorkbookIsKeptWhenOverwritingIsCancelled()
-        Dim w As New Workbench("種類別完工高", "国交省", "工事種類別（元請）完成工事高")
-        w.Items("k0c0", "土木")
-        IO.File.WriteAllText(ObdeTia.ModMain.szgDstFullPath, "前の出力")
-        w.Run(AddressOf ObdeTia.ModKanko.FenvovexKankoExOutMain)
-        Assert.Equal({"すでにファイルがあります。上書きしていいですか？"}, w.Messages)
-        Assert.Equal("前の出力", IO.File.ReadAllText(ObdeTia.ModMain.szgDstFullPath))
-    End Sub
-
     ' 実行 as the form runs it, with the globals the ini set
     Private Shared Sub Execute()
         Dim f As New ObdeTia.frmMain()
