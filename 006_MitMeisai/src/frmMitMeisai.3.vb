@@ -495,8 +495,12 @@ Partial Public Class frmMitMeisai
             End If
         End If
         Timer1.Enabled = False
+        ' Mono's grid loses count of its rows, or writes the editor's text into another row, when the
+        ' row of the cell being edited is removed: the selection is kept and the current cell let go.
+        Dim rowsSel As New List(Of DataGridViewRow)(dv1.SelectedRows.Cast(Of DataGridViewRow)())
+        dv1.CurrentCell = Nothing
         selrow = 0
-        For Each rowsel In dv1.SelectedRows
+        For Each rowsel In rowsSel
             If rowsel.Index >= 0 Then
                 selrow = Nz(dv1.Rows(rowsel.Index).Cells("RowCat").Value)
                 ' Only the first row of a pair (RowCat 1) goes to DeleteRow, so a pair is handled
