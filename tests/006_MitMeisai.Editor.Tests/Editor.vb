@@ -61,6 +61,12 @@ Friend Class Editor
                           "[Env]" & vbCrLf & "All User=False" & vbCrLf & "Mode=2" & vbCrLf & "MitID=1" & vbCrLf & "CorpID=1" & vbCrLf & "Server=True" & vbCrLf &
                           "MitumoriFolder=" & Folder & vbCrLf & "ShokeiStr=小計" & vbCrLf & "ZappiStr=雑費" & vbCrLf &
                           "NebikiStr=値引" & vbCrLf & "RomuhiStr=労務費" & vbCrLf, Encoding.GetEncoding("Shift_JIS"))
+        ' The font files FntCnv.exe makes from the estimate (its stand-in only records the call).
+        Directory.CreateDirectory(Path.Combine(szTemp, "MitMeisai"))
+        File.WriteAllText(Path.Combine(szTemp, "MitMeisai", "fntHyo1.ini"), "[宛先]" & vbCrLf & "FntName=ＭＳ 明朝" & vbCrLf & "FntStyle=標準" & vbCrLf &
+                          "FntSize=14" & vbCrLf & "FntAlign=左" & vbCrLf, Encoding.GetEncoding("Shift_JIS"))
+        File.WriteAllText(Path.Combine(szTemp, "MitMeisai", "fntMei1.ini"), "[名称]" & vbCrLf & "FntName=ＭＳ 明朝" & vbCrLf & "FntStyle=標準" & vbCrLf &
+                          "FntSize=10" & vbCrLf, Encoding.GetEncoding("Shift_JIS"))
         For Each szSql As String In Fixture
             ModTable.UpdateRecord(szSql, True)
         Next
@@ -96,6 +102,12 @@ Friend Class Editor
             Application.DoEvents()
             Threading.Thread.Sleep(10)
         Loop Until bDone() OrElse Now > t
+    End Sub
+
+    ' 上書き保存, once the editor's timer has enabled it for the change.
+    Friend Sub Save()
+        Pump(Function() Form.保存SToolStripMenuItem.Enabled)
+        Form.保存SToolStripMenuItem.PerformClick()
     End Sub
 
     Friend Function Field(szName As String) As Object
