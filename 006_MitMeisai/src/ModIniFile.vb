@@ -9,7 +9,11 @@ Module ModIniFile
     ''' VB marshals its strings as ANSI.
     ''' </summary>
     Public Declare Auto Function GetPrivateProfileString Lib "KERNEL32.DLL" (ByVal lpAppName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As StringBuilder, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
-    Public Declare Function WritePrivateProfileString Lib "KERNEL32.DLL" (ByVal lpAppName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Integer
+    ' DllImport, not Declare: a Declare copies each ByVal String back after the call, which Mono fails
+    ' to do for Japanese text ("Partial byte sequence") once the value is written.
+    <Runtime.InteropServices.DllImport("KERNEL32.DLL", CharSet:=Runtime.InteropServices.CharSet.Ansi)>
+    Public Function WritePrivateProfileString(ByVal lpAppName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Integer
+    End Function
     Public Declare Auto Function GetPrivateProfileInt Lib "KERNEL32.DLL" (ByVal lpAppName As String, ByVal lpKeyName As String, ByVal nDefault As Integer, ByVal lpFileName As String) As Integer
 
     ''***************************************************************

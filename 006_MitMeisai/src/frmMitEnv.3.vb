@@ -462,9 +462,9 @@ Partial Public Class frmMitEnv
 
         Dim T_DataRowStr() As String
 
-        ' Encoding.Default is the system ANSI code page, so the settings file must be saved in
-        ' that code page for Japanese names to read back.
-        T_dstream = New StreamReader(T_szSeqFname, Encoding.Default)
+        ' The font files are ini files, written through the ini API in Shift_JIS (the ANSI code page
+        ' of a Japanese Windows; Mono's default encoding is UTF-8).
+        T_dstream = New StreamReader(T_szSeqFname, Encoding.GetEncoding("Shift_JIS"))
         T_szLine = ""
 
         With DvFntHyo
@@ -620,7 +620,7 @@ Partial Public Class frmMitEnv
 
         Dim T_DataRowStr() As String
 
-        T_dstream = New StreamReader(T_szSeqFname, Encoding.Default)
+        T_dstream = New StreamReader(T_szSeqFname, Encoding.GetEncoding("Shift_JIS"))
         T_szLine = ""
 
         With DvFntMei
