@@ -1,0 +1,59 @@
+Imports Xunit
+Imports MitMeisai
+
+' 6. 設定 (frmMitEnv) and 7. 単票 (frmMeisaiTanpyo) acting on the open estimate.
+Public Class SettingsTests
+
+    <Fact>
+    Public Sub NumberingAndTaxSettingsActOnTheGridAndAreSaved()
+        Using ed As New Editor()
+            Dim env As New frmMitEnv
+            env.ResetAll(ed.Form)
+            env.Show()
+            Editor.Pump(Function() CBool(GetType(frmMitEnv).GetField("bgmInitEnd", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(env)))
+            env.DvNo.Rows(0).Cells("Format").Value = "Ａ．"
+            env.DvNo.Rows(1).Cells("Format").Value = "（１）"
+            env.btnRenum.PerformClick()
+            Assert.Equal({"2:Ａ．建築工事", "1:（１）内装", "1:（２）塗装", "1:", "4:Ａ．建築工事　合計"}, ed.Rows().Take(5).ToArray())
+
+            env.rbTaxIn.Checked = True
+            env.dudTaxRate.SelectedIndex = 20 - 8
+            env.cmbTaxDecimal.SelectedIndex = 1
+            env.btnApply.PerformClick()
+            Assert.Equal({16000D, 14815D, 1185D, 16000D}, {ed.Amount(4), ed.Amount(5), ed.Amount(6), ed.Amount(7)})
+            env.Close()
+            ed.Save()
+            Dim dr As DataRow = Editor.Table("SELECT TaxKubun, TaxRate, TaxDecimal, Kingaku, Tax, KingakuTax, RowNo1, RowNo2 FROM t_Mitumori WHERE ID = 1").Rows(0)
+            Assert.Equal({2D, 8D, 2D, 14815D, 1185D, 16000D, 3D, 5D}, dr.ItemArray.Select(Function(o) CDec(o)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LabourRowTakesThePriceOfPrefectureAndTrade()
+        Using ed As New Editor()
+            ed.SelectPair(3)
+            ed.Form.労務費行挿入RToolStripMenuItem.PerformClick()
+            Assert.Equal("16:(3)労務費", ed.Rows()(3))
+            Dim iID As Integer = CInt(ed.Form.dv1.Rows(6).Cells("ID").Value)
+            Dim t As frmMeisaiTanpyo = MitMeisai.My.MyProject.Forms.frmMeisaiTanpyo
+            t.ResetAll(6, iID, ed.Form)
+            t.Show()
+            t.cmbTodo.SelectedIndex = 26
+            t.cmbRomuCat.SelectedIndex = 33
+            Assert.Equal("大阪府/大工", t.cmbTodo.Text & "/" & t.cmbRomuCat.Text)
+            t.btnRomuSetTanka.PerformClick()
+            Assert.Equal("23,000/19,000", t.txtRomuTanka0.Text & "/" & t.txtRomuTanka1.Text)
+            Dim dr As DataRow = Editor.Table("SELECT RomuMitTanka, RomuGenTanka FROM tblMeisaiTmp WHERE ID = " & iID).Rows(0)
+            Assert.Equal({23000D, 19000D}, dr.ItemArray.Select(Function(o) CDec(o)))
+            ' A prefecture and trade without a price leave the prices as they are.
+            t.cmbTodo.SelectedIndex = 0
+            t.btnRomuSetTanka.PerformClick()
+            Assert.Equal("23,000", t.txtRomuTanka0.Text)
+            ' 次 moves to the next row.
+            t.btnNext.PerformClick()
+            Assert.Equal(CInt(ed.Form.dv1.Rows(8).Cells("ID").Value), CInt(GetType(frmMeisaiTanpyo).GetField("igMeisaiID", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(t)))
+            t.Close()
+        End Using
+    End Sub
+
+End Class
