@@ -471,6 +471,12 @@ Partial Public Class frmMitMeisai
         dv1.CurrentCell = dv1.Rows(iMyRowUp + 2).Cells("Meisho")
         変更あり(True)
     End Sub
+    ' Mono's DataGridView never raises CellContentDoubleClick; there its CellDoubleClick runs the
+    ' copy of the price list and of the stock phrases instead.
+    Private Sub dvTanka_CellDoubleClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dvTanka.CellDoubleClick, dvTeikei.CellDoubleClick
+        If Type.GetType("Mono.Runtime") Is Nothing Or e.RowIndex < 0 Then Exit Sub
+        If sender Is dvTanka Then dvTanka_CellContentDoubleClick(sender, e) Else dvTeikei_CellContentDoubleClick(sender, e)
+    End Sub
     Private Sub 削除DToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 削除DToolStripMenuItem.Click
         DeleteRowProcess()
     End Sub
