@@ -195,6 +195,8 @@ Partial Public Class frmMitEnv
         Else
             bgRowNoAuto = False
         End If
+        ' The grid numbers its rows by bgSetItemNo, which the editor loads from the same RowNoAuto.
+        bgSetItemNo = bgRowNoAuto
 
         If Me.rbTaxOut.Checked Then
             igTaxKubun = 1
