@@ -21,10 +21,17 @@ Public Class SettingsTests
             env.cmbTaxDecimal.SelectedIndex = 1
             env.btnApply.PerformClick()
             Assert.Equal({16000D, 14815D, 1185D, 16000D}, {ed.Amount(4), ed.Amount(5), ed.Amount(6), ed.Amount(7)})
-            env.Close()
+            ' Without automatic numbering a pasted row keeps the number it had.
+            env.chkAutoNo.Checked = False
+            env.btnOK.PerformClick()
+            ed.SelectPair(1)
+            ed.Form.コピーCToolStripMenuItem.PerformClick()
+            ed.SelectPair(3)
+            ed.Form.貼り付けPToolStripMenuItem.PerformClick()
+            Assert.Equal({"1:（１）内装", "1:（２）塗装", "1:（１）内装"}, ed.Rows().Skip(1).Take(3).ToArray())
             ed.Save()
-            Dim dr As DataRow = Editor.Table("SELECT TaxKubun, TaxRate, TaxDecimal, Kingaku, Tax, KingakuTax, RowNo1, RowNo2 FROM t_Mitumori WHERE ID = 1").Rows(0)
-            Assert.Equal({2D, 8D, 2D, 14815D, 1185D, 16000D, 3D, 5D}, dr.ItemArray.Select(Function(o) CDec(o)))
+            Dim dr As DataRow = Editor.Table("SELECT TaxKubun, TaxRate, TaxDecimal, Kingaku, Tax, KingakuTax, RowNo1, RowNo2, RowNoAuto FROM t_Mitumori WHERE ID = 1").Rows(0)
+            Assert.Equal({2D, 8D, 2D, 24074D, 1926D, 26000D, 3D, 5D, 0D}, dr.ItemArray.Select(Function(o) CDec(o)))
         End Using
     End Sub
 
