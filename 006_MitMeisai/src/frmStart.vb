@@ -15,7 +15,8 @@ Public Class frmStart
             DeleteMitMeisaiTmp(igMitID)
             DeleteMitumoriTmp(igMitID)
             CopyTmpMitumoriTableFromMitumoriTable(False)
-            frmMit = New frmMitMeisai
+            ' The default instance: the row font dialog marks it as changed.
+            frmMit = frmMitMeisai
             With frmMit
                 .ShowDialog()
             End With
