@@ -77,7 +77,7 @@ Friend Class Editor
         ModMitMeisai.DeleteMitMeisaiTmp(igMitID)
         ModMitumori.DeleteMitumoriTmp(igMitID)
         ModMitumori.CopyTmpMitumoriTableFromMitumoriTable(False)
-        Form = New frmMitMeisai
+        Form = MitMeisai.My.MyProject.Forms.frmMitMeisai
         Form.Show()
         Pump(Function() CBool(Field("bgmInitEnd")))
     End Sub
