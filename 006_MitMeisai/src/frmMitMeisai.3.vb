@@ -174,6 +174,7 @@ Partial Public Class frmMitMeisai
         ' 6.
         InsertRowProcessAt(Int(dv1.CurrentRow.Index / 2) * 2, Int(dv1.CurrentRow.Index / 2) * 2, _
             szgShokei, 3, "", 2)
+        金額更新後処理()
         Timer1.Enabled = True
     End Sub
 

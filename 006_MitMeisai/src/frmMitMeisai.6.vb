@@ -226,15 +226,15 @@ Partial Public Class frmMitMeisai
     '********************************************************************************
     Public Sub 金額更新後処理()
         ' Order matters. The edited data is written to TblMeisaiTmp, CalcSum sets the cg and dg
-        ' totals, those totals go to the cover screen (or to 全体合計更新Ex when it is not created), and
-        ' only then are all recalculated rows written.
+        ' totals, those totals go to the cover screen when it is created and always to t_tMitumori
+        ' (全体合計更新Ex), which a cover opened later reads them from, and only then are all
+        ' recalculated rows written.
         Call UpdateTblMeisaiTmp(igMitID)
         Call CalcSum()
         If frmgMitHyo.Created Then
             Call frmgMitHyo.合計等表示更新()
-        Else
-            Call 全体合計更新Ex(igMitID, cgGoukeiNoTax, cgTax, cgGoukeiTax, cgGoukeiArari, dgGoukeiArariRitu, cgMenseki, cgTuboTanka)
         End If
+        Call 全体合計更新Ex(igMitID, cgGoukeiNoTax, cgTax, cgGoukeiTax, cgGoukeiArari, dgGoukeiArariRitu, cgMenseki, cgTuboTanka)
         Call UpdateTblMeisaiTmpAllRow()
         Call 変更あり(True)
     End Sub

@@ -17,6 +17,14 @@ Public Class frmStart
             CopyTmpMitumoriTableFromMitumoriTable(False)
             ' The default instance: the row font dialog marks it as changed.
             frmMit = frmMitMeisai
+            ' Mono gives a form shown while another runs a modal loop no mouse input, and the editor
+            ' shows its cover form modelessly: there the editor is shown modelessly and the
+            ' application ends when it closes.
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then
+                AddHandler frmMit.FormClosed, Sub() Me.Close()
+                frmMit.Show()
+                Exit Sub
+            End If
             With frmMit
                 .ShowDialog()
             End With

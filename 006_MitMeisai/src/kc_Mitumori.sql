@@ -231,11 +231,11 @@ CREATE TABLE t_MitMeisai (
     Category int NULL DEFAULT 1,
     Align int NOT NULL DEFAULT 0,
     No int NOT NULL DEFAULT 0,
-    Meisho nvarchar(100) NULL DEFAULT '',
+    Meisho nvarchar(100) NOT NULL DEFAULT '',
     MeishoFont nvarchar(255) NOT NULL DEFAULT '',
-    Kikaku nvarchar(100) NULL DEFAULT '',
+    Kikaku nvarchar(100) NOT NULL DEFAULT '',
     KikakuFont nvarchar(255) NOT NULL DEFAULT '',
-    Unit nvarchar(20) NULL DEFAULT '',
+    Unit nvarchar(20) NOT NULL DEFAULT '',
     UnitFont nvarchar(255) NOT NULL DEFAULT '',
     MitNum decimal(18,4) NULL,
     MitNumFont nvarchar(255) NOT NULL DEFAULT '',
@@ -261,7 +261,7 @@ CREATE TABLE t_MitMeisai (
     Format nvarchar(50) NOT NULL DEFAULT '',
     Arari money NULL,
     ArariRitu decimal(18,4) NULL,
-    Tekiyo nvarchar(100) NULL DEFAULT '',
+    Tekiyo nvarchar(100) NOT NULL DEFAULT '',
     TekiyoFont nvarchar(255) NOT NULL DEFAULT '',
     EditPcName nvarchar(50) NULL
 );
