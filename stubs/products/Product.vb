@@ -12,7 +12,19 @@ Module Product
 
     Function Main(ByVal args() As String) As Integer
         Dim szName As String = Path.GetFileName(System.Reflection.Assembly.GetEntryAssembly().Location)
-        File.AppendAllText(Path.Combine(Path.GetTempPath(), "products.log"), szName & " " & String.Join(" ", args) & Environment.NewLine)
+        Dim szLog As String = Path.Combine(Path.GetTempPath(), "products.log")
+        ' Mono's append is no atomic write, and 006 starts FntCnv.exe and Mitumori.exe together on a
+        ' preview: the programs take turns through a lock file that only one of them can create.
+        For i As Integer = 1 To 200
+            Try
+                Using lck As New FileStream(szLog & ".lock", FileMode.CreateNew, FileAccess.Write, FileShare.None, 1, FileOptions.DeleteOnClose)
+                    File.AppendAllText(szLog, szName & " " & String.Join(" ", args) & Environment.NewLine)
+                End Using
+                Exit For
+            Catch ex As IOException
+                Threading.Thread.Sleep(10)
+            End Try
+        Next
         If szName = "FntCnv.exe" AndAlso args.Length > 0 AndAlso args(0).EndsWith(",Get") Then
             Dim szTemp As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "AlmeVel", If(args(0).StartsWith("SUP"), "MitumoriSuper", "Mitumori"), "temp")
             For Each szLine As String In File.ReadAllLines(Path.Combine(szTemp, "FntCnv.ini"))

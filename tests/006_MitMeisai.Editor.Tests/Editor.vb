@@ -9,8 +9,8 @@ Imports MitMeisai.ModVariable
 
 ' One estimate opened in the editor as the product opens it: a store with masters and estimate 1
 ' (a layer 建築工事 with two priced rows and an empty one, then the tax rows), MitMeisai.ini with
-' Mode 2, then frmStart's steps and frmMitMeisai shown. Message boxes and the layer-name dialog are
-' answered from a timer while the code waits on them.
+' Mode 2, then frmStart shown, which opens the editor (modelessly under Mono). Message boxes and the
+' layer-name dialog are answered from a timer while the code waits on them.
 Friend Class Editor
     Implements IDisposable
 
@@ -61,25 +61,18 @@ Friend Class Editor
                           "[Env]" & vbCrLf & "All User=False" & vbCrLf & "Mode=2" & vbCrLf & "MitID=1" & vbCrLf & "CorpID=1" & vbCrLf & "Server=True" & vbCrLf &
                           "MitumoriFolder=" & Folder & vbCrLf & "ShokeiStr=小計" & vbCrLf & "ZappiStr=雑費" & vbCrLf &
                           "NebikiStr=値引" & vbCrLf & "RomuhiStr=労務費" & vbCrLf, Encoding.GetEncoding("Shift_JIS"))
-        ' The font files FntCnv.exe makes from the estimate (its stand-in only records the call).
-        Directory.CreateDirectory(Path.Combine(szTemp, "MitMeisai"))
-        File.WriteAllText(Path.Combine(szTemp, "MitMeisai", "fntHyo1.ini"), "[宛先]" & vbCrLf & "FntName=ＭＳ 明朝" & vbCrLf & "FntStyle=標準" & vbCrLf &
-                          "FntSize=14" & vbCrLf & "FntAlign=左" & vbCrLf, Encoding.GetEncoding("Shift_JIS"))
-        File.WriteAllText(Path.Combine(szTemp, "MitMeisai", "fntMei1.ini"), "[名称]" & vbCrLf & "FntName=ＭＳ 明朝" & vbCrLf & "FntStyle=標準" & vbCrLf &
-                          "FntSize=10" & vbCrLf, Encoding.GetEncoding("Shift_JIS"))
         For Each szSql As String In Fixture
             ModTable.UpdateRecord(szSql, True)
         Next
         AddHandler closer.Tick, AddressOf Answer
         closer.Start()
-        ' frmStart's steps for Mode 2.
-        InitGlobalVar()
-        ModMitMeisai.DeleteMitMeisaiTmp(igMitID)
-        ModMitumori.DeleteMitumoriTmp(igMitID)
-        ModMitumori.CopyTmpMitumoriTableFromMitumoriTable(False)
-        Form = MitMeisai.My.MyProject.Forms.frmMitMeisai
-        Form.Show()
+        Dim start As New frmStart
+        start.Show()
+        Form = Application.OpenForms.OfType(Of frmMitMeisai)().Single()
         Pump(Function() CBool(Field("bgmInitEnd")))
+        ' The font files that FntCnv.exe (the stand-in) writes as the editor opens; 設定 reads them.
+        Dim szFont As New FileInfo(Path.Combine(szTemp, "MitMeisai", "fntMei1.ini"))
+        Pump(Function() szFont.Exists AndAlso szFont.Length > 0)
     End Sub
 
     ' Answers message boxes with OK (recording their text) and the layer-name dialog with LayerName.
@@ -114,9 +107,16 @@ Friend Class Editor
         Return GetType(frmMitMeisai).GetField(szName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Form)
     End Function
 
-    ' Runs a private method of the editor (a handler or the process a menu command runs).
-    Friend Sub Invoke(szName As String, ParamArray args() As Object)
-        GetType(frmMitMeisai).GetMethod(szName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Form, args)
+    ' A click at point p of control c (its middle by default) through the X server, as a user makes it.
+    Friend Shared Sub Click(c As Control, Optional p As Drawing.Point? = Nothing)
+        Dim pt As Drawing.Point = c.PointToScreen(If(p, New Drawing.Point(c.Width \ 2, c.Height \ 2)))
+        Xdotool("mousemove --sync " & pt.X & " " & pt.Y & " click 1")
+    End Sub
+
+    ' Keys or text typed through the X server (xdotool's own words: "key ctrl+a", "type 2201").
+    Friend Shared Sub Xdotool(szArgs As String)
+        Process.Start(New ProcessStartInfo("xdotool", szArgs) With {.UseShellExecute = False}).WaitForExit()
+        Pump(Function() False, 300)
     End Sub
 
     ' Puts the grid's current cell on the first line of row pair iPair (0-based).

@@ -36,6 +36,38 @@ Public Class EstimateTests
         End Using
     End Sub
 
+    ' Mono gives no mouse input to a form shown while another runs a modal loop.
+    <Fact>
+    Public Sub CoverFormTakesClicksAndTyping()
+        Using ed As New Editor()
+            Dim cover As frmMitHyosi = ed.Form.frmgMitHyo
+            Editor.Click(cover.TabControl1, cover.TabControl1.GetTabRect(1).Location + New Drawing.Size(5, 5))
+            Assert.Equal(1, cover.TabControl1.SelectedIndex)
+            Editor.Click(cover.txtKenmei)
+            Editor.Xdotool("key ctrl+a")
+            Editor.Xdotool("type Warehouse")
+            ed.Save()
+            Assert.Equal("Warehouse", Editor.Table("SELECT Kenmei FROM t_Mitumori WHERE ID = 1").Rows(0)(0))
+        End Using
+    End Sub
+
+    ' Totals go to t_tMitumori as they change, where a cover opened again reads them.
+    <Fact>
+    Public Sub TotalsOfAChangedQuantitySurviveHidingTheCover()
+        Using ed As New Editor()
+            Dim dv As DataGridView = ed.Form.dv1
+            Editor.Click(dv, dv.GetCellDisplayRectangle(dv.Columns("Num").Index, 2, False).Location + New Drawing.Size(10, 8))
+            Editor.Xdotool("type 4")
+            ' A click on another cell ends the edit (a key Return sent here does not reach the grid).
+            Editor.Click(dv, dv.GetCellDisplayRectangle(dv.Columns("Num").Index, 4, False).Location + New Drawing.Size(10, 8))
+            ed.Form.表紙部ToolStripMenuItem.PerformClick()
+            ed.Form.表紙部ToolStripMenuItem.PerformClick()
+            ed.Save()
+            Dim dr As DataRow = Editor.Table("SELECT Kingaku, Tax, KingakuTax FROM t_Mitumori WHERE ID = 1").Rows(0)
+            Assert.Equal({26000D, 2600D, 28600D}, dr.ItemArray.Select(Function(o) CDec(o)))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub NewSaveMakesAnotherEstimateWithTheCoverAndRows()
         Using ed As New Editor()

@@ -56,18 +56,24 @@ Public Class SettingsTests
             t.cmbTodo.SelectedIndex = 0
             t.btnRomuSetTanka.PerformClick()
             Assert.Equal("23,000", t.txtRomuTanka0.Text)
-            ' A font of the row, set through its font button, counts as a change of the estimate.
-            ed.Form.bgmChgFlag = False
-            Dim fnt As frmFontMeisai = MitMeisai.My.MyProject.Forms.frmFontMeisai
-            fnt.ResetAll(iID, ModMitMeisai.FontSetting.MEISHO)
-            fnt.Show()
-            fnt.lstSize.SelectedIndex = 10
-            fnt.btnOK.PerformClick()
-            Assert.True(ed.Form.bgmChgFlag)
             ' 次 moves to the next row.
             t.btnNext.PerformClick()
             Assert.Equal(CInt(ed.Form.dv1.Rows(8).Cells("ID").Value), CInt(GetType(frmMeisaiTanpyo).GetField("igMeisaiID", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(t)))
             t.Close()
+        End Using
+    End Sub
+
+    ' A font of a row, set through 単票's font button, counts as a change of the editor frmStart opened.
+    <Fact>
+    Public Sub RowFontMarksTheEstimateChanged()
+        Using ed As New Editor()
+            ed.Form.bgmChgFlag = False
+            Dim fnt As frmFontMeisai = MitMeisai.My.MyProject.Forms.frmFontMeisai
+            fnt.ResetAll(CInt(ed.Form.dv1.Rows(2).Cells("ID").Value), ModMitMeisai.FontSetting.MEISHO)
+            fnt.Show()
+            fnt.lstSize.SelectedIndex = 10
+            fnt.btnOK.PerformClick()
+            Assert.True(ed.Form.bgmChgFlag)
         End Using
     End Sub
 
