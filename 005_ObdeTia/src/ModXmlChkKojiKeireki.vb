@@ -79,8 +79,8 @@ Module ModXmlChkKojiKeireki
                     If ModXmlWriter.appendXmlFileKk(sw, fname) = False Then
                         MsgBox("「工事経歴書」XML追加に失敗しました", vbInformation)
                     End If
+                    retCnt = retCnt + 1
                 End If
-                retCnt = retCnt + 1
             End If
         Next
         If retCnt > 0 Then
