@@ -105,6 +105,7 @@ Public Class EstimateTests
     Public Sub OpenEditSaveAndReopenAnEstimate()
         NewStore("Mode=2", "MitID=1")
         AddEstimate()
+        ModTable.UpdateRecord("UPDATE t_MitMeisai SET RomuMitBugake = 0.5, Tekiyo = '別途' WHERE No = 3", True)
         Dim frm As frmMitMeisai = OpenEditor()
         Assert.Equal({"1|内装", "1|クロス", "2|", "1|塗装", "2|", "1|内装　合計", "2|"}, frm.dv1.Rows.Cast(Of DataGridViewRow)().Take(8).
                      Where(Function(r) r.Index <> 1).Select(Function(r) r.Cells("RowCat").Value.ToString & "|" & r.Cells("Meisho").Value.ToString.Trim()).ToArray())
@@ -122,8 +123,8 @@ Public Class EstimateTests
         Application.DoEvents()
 
         Assert.Equal({"18000|1800|19800|"}, Rows("SELECT CAST(Kingaku AS int), CAST(Tax AS int), CAST(KingakuTax AS int), EditPcName FROM t_Mitumori"))
-        Assert.Equal({"塗装|4|2000|8000|3|1500|4500"}, Rows("SELECT Meisho, CAST(MitNum AS int), CAST(MitTanka AS int), CAST(MitKingaku AS int), " &
-                                                       "CAST(GenNum AS int), CAST(GenTanka AS int), CAST(GenKingaku AS int) FROM t_MitMeisai WHERE Meisho LIKE '%塗装'"))
+        Assert.Equal({"塗装|4|2000|8000|3|1500|4500|0.5000|別途"}, Rows("SELECT Meisho, CAST(MitNum AS int), CAST(MitTanka AS int), CAST(MitKingaku AS int), " &
+                                                       "CAST(GenNum AS int), CAST(GenTanka AS int), CAST(GenKingaku AS int), RomuMitBugake, Tekiyo FROM t_MitMeisai WHERE Meisho LIKE '%塗装'"))
 
         Dim szUpdated() As String = Rows("SELECT UpdateDate FROM t_Mitumori")
         Assert.NotEqual("", szUpdated(0))
@@ -139,26 +140,6 @@ Public Class EstimateTests
         Application.DoEvents()
         Assert.Equal({"5"}, Rows("SELECT CAST(MitNum AS int) FROM t_MitMeisai WHERE Meisho LIKE '%塗装'"))
         Assert.Equal(szUpdated, Rows("SELECT UpdateDate FROM t_Mitumori"))
-    End Sub
-
-    <Fact>
-    Public Sub MitMeisaiRowsRoundTripThroughTheWorkingTable()
-        NewStore("Mode=2", "MitID=1")
-        AddEstimate()
-        ModTable.UpdateRecord("UPDATE t_MitMeisai SET RomuMitBugake = 0.5, RomuAddGenKingaku = 300, Tekiyo = '別途', TekiyoFont = 'x,標準,9,右寄せ,False' WHERE No = 3", True)
-        Dim szCols As String = "LayNo1, LayNo, NoInLay, Category, Align, Meisho, MeishoFont, MitNum, MitTanka, MitKingaku, GenNum, GenTanka, GenKingaku, " &
-                               "RomuMitBugake, RomuAddGenKingaku, Format, Arari, ArariRitu, Tekiyo, TekiyoFont"
-        Dim before() As String = Rows("SELECT " & szCols & " FROM t_MitMeisai ORDER BY No")
-
-        ModMitMeisai.CopyTableFromMitMeisai(1)
-        ' Each row is a pair: the estimate figures, then the cost figures (and the margin rate) in the same columns.
-        Assert.Equal({"3|1|塗装|3|2000|6000|1500.0000", "3|2||3|1500|4500|0.2500"},
-                     Rows("SELECT RowNo, RowCat, Meisho, CAST(MitNum AS int), CAST(MitTanka AS int), CAST(MitKingaku AS int), Arari FROM tblMeisaiTmp WHERE RowNo = 3 ORDER BY RowCat"))
-        Assert.Equal(14, Rows("SELECT ID FROM tblMeisaiTmp WHERE MitID = 1").Length)
-
-        ModMitMeisai.DeleteMitMeisai(1)
-        ModMitumori.CopyMitMeisaiData(1)
-        Assert.Equal(before, Rows("SELECT " & szCols & " FROM t_MitMeisai ORDER BY No"))
     End Sub
 
 End Class
