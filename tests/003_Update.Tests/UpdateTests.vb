@@ -67,6 +67,16 @@ Public Class UpdateTests
         ModVariable.bgAllUser = ModRegistry.ExistRegistryEntry()
     End Sub
 
+    ' What the installer and product stand-ins started by the program recorded.
+    Private Function ProductsLog() As String
+        Dim szLog As String = Path.Combine(szHome, "tmp", "products.log")
+        For i As Integer = 1 To 150
+            If File.Exists(szLog) Then Exit For
+            Threading.Thread.Sleep(200)
+        Next
+        Return File.ReadAllText(szLog).Trim()
+    End Function
+
     <Fact>
     Public Sub CheckOnlyWritesWhetherTheServerHasANewerVersion()
         Dim szCheck As String = Path.Combine(szHome, "AlmeVel", "UpdateCheck.ini")
@@ -104,12 +114,7 @@ Public Class UpdateTests
         Assert.Equal(100, frm.pb1.Value)
         Assert.True(File.Exists(Path.Combine(szHome, "AlmeVel", "Mitumori", "Update.inf")))
         Assert.True(frm.IsDisposed)
-        Dim szLog As String = Path.Combine(szHome, "tmp", "products.log")
-        For i As Integer = 1 To 150
-            If File.Exists(szLog) Then Exit For
-            Threading.Thread.Sleep(200)
-        Next
-        Assert.Equal("Mitumori.msi", File.ReadAllText(szLog).Trim())
+        Assert.Equal("Mitumori.msi", ProductsLog())
     End Sub
 
     <Fact>
@@ -138,8 +143,22 @@ Public Class UpdateTests
     End Sub
 
     <Fact>
-    Public Sub AppPathIsUpdateExesFolder()
-        Assert.Equal(Path.GetDirectoryName(GetType(frmMain).Assembly.Location), ModFolder.GetAppPath())
+    Public Sub ServerNotNewerPromptsAndOkStartsTheProductBesideUpdateExe()
+        UseThisProcess()
+        WritePatchIni("1.260", False)
+        ' Answers the "nothing to update" prompt with OK.
+        Dim answer As New Threading.Timer(
+            Sub(state)
+                For Each f As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().ToList()
+                    If f.GetType().Name.Contains("MessageBox") Then f.BeginInvoke(Sub() f.DialogResult = Windows.Forms.DialogResult.OK)
+                Next
+            End Sub, Nothing, 200, 200)
+        Try
+            ModMain.Main(New String() {})
+        Finally
+            answer.Dispose()
+        End Try
+        Assert.Equal("Mitumori.exe", ProductsLog())
     End Sub
 
 End Class
