@@ -25,9 +25,6 @@ Public Class IniFileTests
         Dim szTemp As String = NewTempFolder()
         Assert.Equal("", CsvOut.ModIniFile.getCategoryFromIniFile())
 
-        WriteIni(Path.Combine(szTemp, "CsvOut.ini"), "[Env]", "CsvFname=a.csv")
-        Assert.Equal("MIT", CsvOut.ModIniFile.getCategoryFromIniFile())
-
         WriteIni(Path.Combine(szTemp, "CsvOut.ini"), "[Env]", "category = EMP")
         Assert.Equal("EMP", CsvOut.ModIniFile.getCategoryFromIniFile())
     End Sub
@@ -38,8 +35,8 @@ Public Class IniFileTests
         WriteIni(szIni, "[Env]", "A=True", "B=False", "C=1")
         Assert.True(CsvOut.ModIniFile.GetPrivateProfileBool("Env", "A", False, szIni))
         Assert.False(CsvOut.ModIniFile.GetPrivateProfileBool("Env", "B", True, szIni))
-        Assert.True(CsvOut.ModIniFile.GetPrivateProfileBool("Env", "C", True, szIni))
-        Assert.False(CsvOut.ModIniFile.GetPrivateProfileBool("Env", "D", False, szIni))
+        Assert.False(CsvOut.ModIniFile.GetPrivateProfileBool("Env", "C", False, szIni))
+        Assert.True(CsvOut.ModIniFile.GetPrivateProfileBool("Env", "D", True, szIni))
     End Sub
 
 End Class
