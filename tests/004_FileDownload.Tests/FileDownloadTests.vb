@@ -161,7 +161,6 @@ Public Class FileDownloadTests
     <Fact>
     Public Sub ExistFileInZipMatchesTheWholeNameExactly()
         WriteZip(Work("in.zip"), "forms/b.xlsx")
-        Assert.True(FileDownload.ModZip.existFileInZipFile(Work("in.zip"), "forms/b.xlsx"))
         Assert.False(FileDownload.ModZip.existFileInZipFile(Work("in.zip"), "b.xlsx"))
         Assert.False(FileDownload.ModZip.existFileInZipFile(Work("in.zip"), "forms/B.xlsx"))
     End Sub

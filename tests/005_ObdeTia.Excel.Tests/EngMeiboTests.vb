@@ -16,8 +16,10 @@ Public Class EngMeiboTests
     Public Sub H28RosterOfAomoriCopiesASheetPerThirty()
         Const S As String = "技術職員名簿"
         Dim w As New Workbench("職員名簿", "青森県", S)
-        w.Items(People(31))
+        ' r60 stands after a gap: the count stops at the first missing r{n}c1, so no third sheet.
+        w.Items(People(31).Concat({"r60c1", "数えない"}).ToArray())
         w.Run(AddressOf ObdeTia.ModEngMeiboH28.FenvovexEngMeiboExOutMainH28)
+        Assert.Equal(2, w.Result().NumberOfSheets)
         Assert.Equal("技術 1", w.Cell(S, "N16"))
         Assert.Equal("昭和", w.Cell(S, "R16"))
         Assert.Equal("技術 30", w.Cell(S, "N74"))

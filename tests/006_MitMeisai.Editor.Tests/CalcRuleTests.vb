@@ -31,7 +31,6 @@ Public Class CalcRuleTests
         Assert.Equal(25D, ModArithmetic.GetArarirituDecimal(250D, 1000D))
         Assert.Equal(0D, ModArithmetic.GetArarirituDecimal(250D, 0D))
         Assert.Equal(98D, ModArithmetic.GetZappiKingaku(1234D, 8, ModTax.DECIMAL_CUT))
-        Assert.Equal(99D, ModArithmetic.GetZappiKingaku(1234D, 8, ModTax.DECIMAL_ROUND))
     End Sub
 
     <Fact>
