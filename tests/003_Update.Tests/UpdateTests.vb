@@ -1,51 +1,18 @@
 Imports System.IO
 Imports System.Net
-Imports System.Net.Sockets
 Imports System.Text
 Imports Xunit
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-' Starts the update-server stand-in on a free loopback port for the tests and stops it after them.
-Public Class ServerFixture
-    Implements IDisposable
-
-    Public ReadOnly Port As Integer
-    Private ReadOnly server As Process
-
-    Public Sub New()
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        Port = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "UpdateServer.exe") & """ " & Port)
-        psi.UseShellExecute = False
-        server = Process.Start(psi)
-        For i As Integer = 1 To 100
-            Try
-                Using c As New TcpClient("127.0.0.1", Port)
-                End Using
-                Exit For
-            Catch ex As SocketException
-                Threading.Thread.Sleep(200)
-            End Try
-        Next
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        server.Kill()
-        server.Dispose()
-    End Sub
-End Class
-
 Public Class UpdateTests
-    Implements IClassFixture(Of ServerFixture)
+    Implements IClassFixture(Of ServerRun)
 
     Private Const URLBASE As String = "http://update1.evbenex.co.jp/update95/MitumoriV125/"
-    Private ReadOnly server As ServerFixture
+    Private ReadOnly server As ServerRun
     Private ReadOnly szHome As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
 
-    Public Sub New(fixture As ServerFixture)
+    Public Sub New(fixture As ServerRun)
         server = fixture
         Directory.CreateDirectory(Path.Combine(szHome, "AlmeVel", "Mitumori", "temp"))
         Directory.CreateDirectory(Path.Combine(szHome, "tmp"))

@@ -1,42 +1,9 @@
 Imports System.IO
 Imports System.IO.Compression
-Imports System.Net
-Imports System.Net.Sockets
 Imports System.Text
 Imports Xunit
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
-' The update-server stand-in (stubs/update-server) serving a folder on a free loopback port.
-Friend Class ServerRun
-    Implements IDisposable
-
-    Public ReadOnly Port As Integer
-    Private ReadOnly server As Process
-
-    Public Sub New(szFolder As String)
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        Port = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-        Dim szExe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "UpdateServer.exe")
-        server = Process.Start(New ProcessStartInfo("mono", """" & szExe & """ " & Port & " """ & szFolder & """") With {.UseShellExecute = False})
-        For i As Integer = 1 To 100
-            Try
-                Using c As New TcpClient("127.0.0.1", Port)
-                End Using
-                Exit For
-            Catch ex As SocketException
-                Threading.Thread.Sleep(200)
-            End Try
-        Next
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        server.Kill()
-        server.Dispose()
-    End Sub
-End Class
 
 Public Class FileDownloadTests
 
