@@ -102,12 +102,6 @@ Public Class Sheets
         End Get
     End Property
 
-    Public ReadOnly Property Count As Integer
-        Get
-            Return Wb.Book.NumberOfSheets
-        End Get
-    End Property
-
     Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
         Dim list As New List(Of Worksheet)
         For i As Integer = 0 To Wb.Book.NumberOfSheets - 1
@@ -508,12 +502,6 @@ Public Class Shapes
         Next
         Return result
     End Function
-
-    Public ReadOnly Property Count As Integer
-        Get
-            Return List().Count
-        End Get
-    End Property
 
     ''' <summary>A shape by its name or 1-based position; a missing one throws, as in Excel.</summary>
     Default Public ReadOnly Property Item(Index As Object) As Shape

@@ -31,9 +31,6 @@ Namespace Global.System.Data.SqlClient
             SqliteFunction.RegisterFunction(GetType(LenFunction))
         End Sub
 
-        Public Sub New()
-        End Sub
-
         Public Sub New(ByVal connectionString As String)
             Me.ConnectionString = connectionString
         End Sub
