@@ -41,8 +41,8 @@ Public Class ExportTests
         Dim szTemp As String = IniFileTests.NewTempFolder()
         Exec("INSERT INTO t_Mitumori (FileInfo, No, Date, Atena, bSeikyu, Menseki, RowNoAuto, RowNo1) VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7)",
              "info", "A-1", New Date(2024, 5, 6), "宛" & vbCrLf & "名", True, 12.5, -1, 3)
-        Exec("INSERT INTO t_MitMeisai (MitID, No, Meisho, Kikaku, Unit, MitNum, MitTanka, Tekiyo, Align, Format, Category, RomuMitTanka, RomuAddGenBugake) " &
-             "VALUES (1, @p0, @p1, NULL, @p2, @p3, @p4, NULL, 1, @p5, NULL, NULL, NULL)",
+        Exec("INSERT INTO t_MitMeisai (MitID, No, Meisho, Unit, MitNum, MitTanka, Align, Format, Category, RomuMitTanka, RomuAddGenBugake) " &
+             "VALUES (1, @p0, @p1, @p2, @p3, @p4, 1, @p5, NULL, NULL, NULL)",
              20, "上" & vbCrLf & "下", "式", 2, 1000, "F")
         Exec("INSERT INTO t_MitMeisai (MitID, No, Meisho, Align, Format, Category, RomuMitTanka) VALUES (1, 10, @p0, 0, '', 2, 5)", "一")
         Exec("INSERT INTO t_MitMeisai (MitID, No, Meisho, Align, Format) VALUES (2, 1, @p0, 0, '')", "other")
@@ -58,7 +58,7 @@ Public Class ExportTests
         Assert.Equal("""面積"",""12.50""", csv(39))
         Assert.Equal("""行番号自動設定"",""True""", csv(40))
         Assert.Equal("""行番号設定0"",""3""", csv(41))
-        ' Rows in No order, numbered from 0001; null text "", null labour figures "0", null category "1".
+        ' Rows in No order, numbered from 0001; null labour figures "0", null category "1".
         Assert.Equal("""0001"",""一"","""","""","""","""","""","""","""",""0"","""",""2"",""5.0000"",""0.0000"",""0.0000"",""0.0000"",""0.0000"",""0.0000"",""0.0000"",""0.0000""", csv(47))
         Assert.Equal("""0002"",""上<br>下"","""",""式"",""2.0000"",""1000.0000"","""","""","""",""1"",""F"",""1"",""0"",""0.0000"",""0.0000"",""0.0000"",""0.0000"",""0.0000"",""0.0000"",""0""", csv(48))
     End Sub

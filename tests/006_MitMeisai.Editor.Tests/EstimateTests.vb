@@ -42,6 +42,7 @@ Public Class EstimateTests
         Using ed As New Editor()
             Dim cover As frmMitHyosi = ed.Form.frmgMitHyo
             Editor.Click(cover.TabControl1, cover.TabControl1.GetTabRect(1).Location + New Drawing.Size(5, 5))
+            Editor.Pump(Function() cover.TabControl1.SelectedIndex = 1)
             Assert.Equal(1, cover.TabControl1.SelectedIndex)
             Editor.Click(cover.txtKenmei)
             Editor.Xdotool("key ctrl+a")
@@ -60,6 +61,7 @@ Public Class EstimateTests
             Editor.Xdotool("type 4")
             ' A click on another cell ends the edit (a key Return sent here does not reach the grid).
             Editor.Click(dv, dv.GetCellDisplayRectangle(dv.Columns("Num").Index, 4, False).Location + New Drawing.Size(10, 8))
+            Editor.Pump(Function() ed.Amount(1) = 20000D)
             ed.Form.表紙部ToolStripMenuItem.PerformClick()
             ed.Form.表紙部ToolStripMenuItem.PerformClick()
             ed.Save()
@@ -92,7 +94,7 @@ Public Class EstimateTests
         Using ed As New Editor()
             Dim szLog As String = Path.Combine(ed.Folder, "products.log")
             ed.Form.見積書MToolStripMenuItem1.PerformClick()
-            Editor.Pump(Function() File.Exists(szLog))
+            Editor.Pump(Function() File.Exists(szLog) AndAlso Printed(szLog).Length > 0)
             Assert.Equal({"Mitumori.exe PRN MIT 1"}, Printed(szLog))
             ' Unsaved changes are saved first (the question is answered OK); preview waits.
             ed.Form.frmgMitHyo.txtKenmei.Text = "倉庫改修工事"
