@@ -9,8 +9,8 @@ Imports MitMeisai.ModVariable
 
 ' One estimate opened in the editor as the product opens it: a store with masters and estimate 1
 ' (a layer 建築工事 with two priced rows and an empty one, then the tax rows), MitMeisai.ini with
-' Mode 2, then frmStart shown, which opens the editor (modelessly under Mono). Message boxes and the
-' layer-name dialog are answered from a timer while the code waits on them.
+' Mode 2, then frmStart shown, which opens the editor. Message boxes and the layer-name dialog are
+' answered from a timer while the code waits on them.
 Friend Class Editor
     Implements IDisposable
 
@@ -69,7 +69,7 @@ Friend Class Editor
         Dim start As New frmStart
         start.Show()
         Form = Application.OpenForms.OfType(Of frmMitMeisai)().Single()
-        Pump(Function() CBool(Field("bgmInitEnd")))
+        Pump(Function() CBool(GetType(frmMitMeisai).GetField("bgmInitEnd", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Form)))
         ' The font files that FntCnv.exe (the stand-in) writes as the editor opens; 設定 reads them.
         Dim szFont As New FileInfo(Path.Combine(szTemp, "MitMeisai", "fntMei1.ini"))
         Pump(Function() szFont.Exists AndAlso szFont.Length > 0)
@@ -103,17 +103,12 @@ Friend Class Editor
         Form.保存SToolStripMenuItem.PerformClick()
     End Sub
 
-    Friend Function Field(szName As String) As Object
-        Return GetType(frmMitMeisai).GetField(szName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Form)
-    End Function
-
-    ' A click at point p of control c (its middle by default) through the X server, as a user makes it.
-    Friend Shared Sub Click(c As Control, Optional p As Drawing.Point? = Nothing)
-        Dim pt As Drawing.Point = c.PointToScreen(If(p, New Drawing.Point(c.Width \ 2, c.Height \ 2)))
+    ' Input through the X server as a user gives it: a click at point p of c, or xdotool's words.
+    Friend Shared Sub Click(c As Control, p As Drawing.Point)
+        Dim pt As Drawing.Point = c.PointToScreen(p)
         Xdotool("mousemove --sync " & pt.X & " " & pt.Y & " click 1")
     End Sub
 
-    ' Keys or text typed through the X server (xdotool's own words: "key ctrl+a", "type 2201").
     Friend Shared Sub Xdotool(szArgs As String)
         Process.Start(New ProcessStartInfo("xdotool", szArgs) With {.UseShellExecute = False}).WaitForExit()
         Pump(Function() False, 300)

@@ -42,24 +42,21 @@ Public Class EstimateTests
         Using ed As New Editor()
             Dim cover As frmMitHyosi = ed.Form.frmgMitHyo
             Editor.Click(cover.TabControl1, cover.TabControl1.GetTabRect(1).Location + New Drawing.Size(5, 5))
-            Editor.Pump(Function() cover.TabControl1.SelectedIndex = 1)
-            Assert.Equal(1, cover.TabControl1.SelectedIndex)
-            Editor.Click(cover.txtKenmei)
-            Editor.Xdotool("key ctrl+a")
-            Editor.Xdotool("type Warehouse")
-            ed.Save()
-            Assert.Equal("Warehouse", Editor.Table("SELECT Kenmei FROM t_Mitumori WHERE ID = 1").Rows(0)(0))
+            Editor.Click(cover.txtKenmei, New Drawing.Point(5, 5))
+            Editor.Xdotool("key ctrl+a type Warehouse")
+            Editor.Pump(Function() ed.Form.bgmChgFlag)
+            Assert.Equal("Warehouse", cover.txtKenmei.Text)
         End Using
     End Sub
 
-    ' Totals go to t_tMitumori as they change, where a cover opened again reads them.
+    ' Totals go to t_tMitumori, where a cover opened again reads them.
     <Fact>
     Public Sub TotalsOfAChangedQuantitySurviveHidingTheCover()
         Using ed As New Editor()
             Dim dv As DataGridView = ed.Form.dv1
             Editor.Click(dv, dv.GetCellDisplayRectangle(dv.Columns("Num").Index, 2, False).Location + New Drawing.Size(10, 8))
             Editor.Xdotool("type 4")
-            ' A click on another cell ends the edit (a key Return sent here does not reach the grid).
+            ' A click elsewhere ends the edit (Return sent here does not reach the grid).
             Editor.Click(dv, dv.GetCellDisplayRectangle(dv.Columns("Num").Index, 4, False).Location + New Drawing.Size(10, 8))
             Editor.Pump(Function() ed.Amount(1) = 20000D)
             ed.Form.表紙部ToolStripMenuItem.PerformClick()

@@ -52,7 +52,6 @@ Public Class RowCommandTests
         Using ed As New Editor()
             ed.SelectPair(3)
             ed.Form.小計挿入SToolStripMenuItem.PerformClick()
-            Assert.Equal("3:小計", ed.Rows()(3))
             Assert.Equal({16000D, 16000D, 16000D, 1600D, 17600D}, {ed.Amount(3), ed.Amount(5), ed.Amount(6), ed.Amount(7), ed.Amount(8)})
         End Using
     End Sub

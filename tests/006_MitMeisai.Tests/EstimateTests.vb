@@ -80,14 +80,11 @@ Public Class EstimateTests
                               "(1, 4, 1, 4, 7, 2, 30300, '税込合計金額', NULL, NULL, NULL, NULL, NULL, NULL, '', NULL, NULL, '')", True)
     End Sub
 
-    ' frmStart's steps for Mode 2, then frmMitMeisai shown until it has loaded.
+    ' frmStart opens the editor; it is waited for until it has loaded.
     Private Shared Function OpenEditor() As frmMitMeisai
-        InitGlobalVar()
-        ModMitMeisai.DeleteMitMeisaiTmp(igMitID)
-        ModMitumori.DeleteMitumoriTmp(igMitID)
-        ModMitumori.CopyTmpMitumoriTableFromMitumoriTable(False)
-        Dim frm As New frmMitMeisai
-        frm.Show()
+        Dim start As New frmStart
+        start.Show()
+        Dim frm As frmMitMeisai = Application.OpenForms.OfType(Of frmMitMeisai)().Single()
         Dim t As Date = Now.AddSeconds(10)
         Do
             Application.DoEvents()
