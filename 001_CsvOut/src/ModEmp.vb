@@ -44,14 +44,14 @@ Module ModEmp
         ''SQL設定
         szSql = "SELECT * FROM t_MasEmploy ORDER BY No"
 
-        Dim fsRead As StreamWriter
-        ' 文字コードをUTF-8にしてCSVファイルを書き込み用にオープン
-        fsRead = New StreamWriter(szCsvFname, True, System.Text.Encoding.UTF8)
+        Dim fsRead As StreamWriter = Nothing
+        Dim cn As SqlConnection = Nothing
+        Dim sdr As SqlDataReader = Nothing
 
         Try
-            Dim cn As SqlConnection
+            ' 文字コードをUTF-8にしてCSVファイルを書き込み用にオープン
+            fsRead = New StreamWriter(szCsvFname, True, System.Text.Encoding.UTF8)
             Dim cm As SqlCommand
-            Dim sdr As SqlDataReader
             Dim No As Integer
 
             cn = New SqlConnection(GetCnStringMitumori(bgServer))
@@ -71,10 +71,13 @@ Module ModEmp
                 szEmail = IIf(IsDBNull(sdr("Email")) = True, "", sdr("Email"))
                 szBiko = IIf(IsDBNull(sdr("Biko")) = True, "", sdr("Biko"))
 
-                ' Only Name and Biko have CR and LF removed, so each record stays on one line.
-                ' Tel, Fax and Email are written as read.
-                szName = szName.Replace(vbCr, "").Replace(vbLf, "")
-                szBiko = szBiko.Replace(vbCr, "").Replace(vbLf, "")
+                ' CR and LF are removed from every text field, so each record stays on one line.
+                ' Double quotes inside a field are doubled.
+                szName = szName.Replace(vbCr, "").Replace(vbLf, "").Replace("""", """""")
+                szTel = szTel.Replace(vbCr, "").Replace(vbLf, "").Replace("""", """""")
+                szFax = szFax.Replace(vbCr, "").Replace(vbLf, "").Replace("""", """""")
+                szEmail = szEmail.Replace(vbCr, "").Replace(vbLf, "").Replace("""", """""")
+                szBiko = szBiko.Replace(vbCr, "").Replace(vbLf, "").Replace("""", """""")
 
 
                 '１行づつ書き込む処理
@@ -93,7 +96,11 @@ Module ModEmp
             ' Any failure in opening, querying or writing ends the export here with a single
             ' message.
             MsgBox("ReadCsvOutEmp() Error", MsgBoxStyle.Information)
+            If fsRead IsNot Nothing Then fsRead.Close()
             Exit Sub
+        Finally
+            If sdr IsNot Nothing Then sdr.Close()
+            If cn IsNot Nothing Then cn.Close()
         End Try
 
         'ファイル閉じる

@@ -130,7 +130,8 @@ Public Class ExportTests
     End Sub
 
     ' A database error (here a missing table) shows the code's message box, titled as the program,
-    ' which the test closes as the user would; nothing is exported.
+    ' which the test closes as the user would; nothing is exported: the closed file holds only
+    ' UTF-8's byte order mark.
     <Fact>
     Public Sub ADatabaseErrorShowsTheMessageAndExportsNothing()
         Dim szTemp As String = IniFileTests.NewTempFolder()
@@ -151,7 +152,7 @@ Public Class ExportTests
             Assert.True(bClosed, "no message box")
             Assert.True(p.WaitForExit(60000), "CsvOut.exe did not end")
         End Using
-        Assert.Equal(0, New FileInfo(szCsv).Length)
+        Assert.Equal(System.Text.Encoding.UTF8.GetPreamble(), File.ReadAllBytes(szCsv))
     End Sub
 
 End Class
