@@ -48,6 +48,7 @@ Module ModMitumori
 	Private igRowNoFmt3 As Integer = 0
 	Private igRowNoFmt4 As Integer = 0
 	Private igRowNoFmt5 As Integer = 0
+	Private bHyosiError As Boolean = False
 	
     Public Sub csvOutMitumori()
         ' The ini read must come first because it sets igMitID, szgCsvFname and bgServer, which
@@ -56,10 +57,15 @@ Module ModMitumori
 
         Dim szCsvFname As String
         szCsvFname = szgCsvFname
+        If String.IsNullOrEmpty(szCsvFname) Then
+            MsgBox("csvOutMitumori() Error", MsgBoxStyle.Information)
+            Exit Sub
+        End If
 
         ' The cover is read into module fields, written out, and then the item rows are appended
         ' to the same file.
         ReadSqlDataHyosi(igMitID)
+        If bHyosiError Then Exit Sub
         CsvOutHyosi(szCsvFname)
         ReadCsvOutMeisai(igMitID, szCsvFname)
 
@@ -125,10 +131,10 @@ Module ModMitumori
 
 				' CR is dropped and LF becomes <br>, so a CRLF pair yields one <br> and each item
 				' stays on one CSV line. For example, "A" CR LF "B" becomes "A<br>B".
-				Meisho = Meisho.Replace(vbCr, "").Replace(vbLf, "<br>")
-				Kikaku = Kikaku.Replace(vbCr, "").Replace(vbLf, "<br>")
-				Unit = Unit.Replace(vbCr, "").Replace(vbLf, "<br>")
-				Tekiyo = Tekiyo.Replace(vbCr, "").Replace(vbLf, "<br>")
+				Meisho = Meisho.Replace(vbCr, "").Replace(vbLf, "<br>").Replace("""", """""")
+				Kikaku = Kikaku.Replace(vbCr, "").Replace(vbLf, "<br>").Replace("""", """""")
+				Unit = Unit.Replace(vbCr, "").Replace(vbLf, "<br>").Replace("""", """""")
+				Tekiyo = Tekiyo.Replace(vbCr, "").Replace(vbLf, "<br>").Replace("""", """""")
 				
 				RomuMitTanka = CStr(IIf(IsDBNull(Dr.Item("RomuMitTanka")), "0", Dr.Item("RomuMitTanka")))
 				RomuGenTanka = CStr(IIf(IsDBNull(Dr.Item("RomuGenTanka")), "0", Dr.Item("RomuGenTanka")))
@@ -161,6 +167,9 @@ Module ModMitumori
 			Cn.Close()
 
         Catch ex As Exception
+            If Dr IsNot Nothing Then Dr.Close()
+            If Cn IsNot Nothing Then Cn.Close()
+            sw.Close()
             MsgBox("ReadCsvOutMeisai() Error", MsgBoxStyle.Information)
             Exit Sub
 		End Try
@@ -176,6 +185,7 @@ Module ModMitumori
 
 
         szSQL = "SELECT * FROM t_Mitumori WHERE ID=" & iMitID
+        bHyosiError = False
         Try
             Cn = New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
             Cm = New SqlClient.SqlCommand(szSQL, Cn)
@@ -276,6 +286,9 @@ Module ModMitumori
             Dr.Close()
             Cn.Close()
         Catch ex As Exception
+            If Dr IsNot Nothing Then Dr.Close()
+            If Cn IsNot Nothing Then Cn.Close()
+            bHyosiError = True
             MsgBox("csvOut() Error", MsgBoxStyle.Information)
         End Try
     End Sub
