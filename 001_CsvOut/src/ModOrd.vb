@@ -56,11 +56,13 @@ Module ModOrd
         ' Append mode keeps earlier contents, so this file can also hold item rows when the same
         ' CsvFname is used. Encoding.UTF8 writes a byte order mark only when the file starts
         ' empty.
-        Dim sw As New StreamWriter(szCsvFname, True, System.Text.Encoding.UTF8)
+        Dim sw As StreamWriter = Nothing
+        Dim cn As SqlClient.SqlConnection = Nothing
+        Dim dr As SqlClient.SqlDataReader = Nothing
         Try
-            Dim cn As New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
+            sw = New StreamWriter(szCsvFname, True, System.Text.Encoding.UTF8)
+            cn = New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
             Dim cm As New SqlClient.SqlCommand(szSqlstr01, cn)
-            Dim dr As SqlClient.SqlDataReader
 
             cn.Open()
             dr = cm.ExecuteReader()
@@ -96,11 +98,34 @@ Module ModOrd
 
                 'データ中の改行を取り除く
                 sznData3 = sznData3.Replace(vbCr, "").Replace(vbLf, "")
-                ' The name, remarks and both addresses lose CR and LF. The other columns are
-                ' written as read.
+                ' The name, remarks and both addresses lose CR and LF. The other columns keep
+                ' CR and LF.
                 sznData9 = sznData9.Replace(vbCr, "").Replace(vbLf, "")
                 sznData16 = sznData16.Replace(vbCr, "").Replace(vbLf, "")
                 sznData20 = sznData20.Replace(vbCr, "").Replace(vbLf, "")
+                sznData1 = sznData1.Replace("""", """""")
+                sznData2 = sznData2.Replace("""", """""")
+                sznData3 = sznData3.Replace("""", """""")
+                sznData4 = sznData4.Replace("""", """""")
+                sznData5 = sznData5.Replace("""", """""")
+                sznData6 = sznData6.Replace("""", """""")
+                sznData7 = sznData7.Replace("""", """""")
+                sznData8 = sznData8.Replace("""", """""")
+                sznData9 = sznData9.Replace("""", """""")
+                sznData10 = sznData10.Replace("""", """""")
+                sznData11 = sznData11.Replace("""", """""")
+                sznData12 = sznData12.Replace("""", """""")
+                sznData13 = sznData13.Replace("""", """""")
+                sznData14 = sznData14.Replace("""", """""")
+                sznData15 = sznData15.Replace("""", """""")
+                sznData16 = sznData16.Replace("""", """""")
+                sznData17 = sznData17.Replace("""", """""")
+                sznData18 = sznData18.Replace("""", """""")
+                sznData19 = sznData19.Replace("""", """""")
+                sznData20 = sznData20.Replace("""", """""")
+                sznData21 = sznData21.Replace("""", """""")
+                sznData22 = sznData22.Replace("""", """""")
+                sznData23 = sznData23.Replace("""", """""")
 
                 'csvデータを作成 すべてダブルコーテーションで括る
                 szcsvstr = """" & nodeNo.ToString & """,""" _
@@ -146,6 +171,9 @@ Module ModOrd
             ' Any failure while connecting or reading shows only the routine name, not the
             ' exception text.
             MsgBox("ReadCsvOutOrd() Error", MsgBoxStyle.Information)
+            If dr IsNot Nothing Then dr.Close()
+            If cn IsNot Nothing Then cn.Close()
+            If sw IsNot Nothing Then sw.Close()
             Exit Sub
         End Try
         sw.Close()
