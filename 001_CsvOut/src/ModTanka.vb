@@ -62,11 +62,13 @@ Module ModTanka
         ' Append mode keeps earlier contents, so both exports run with the same CsvFname stack
         ' their rows in one file. Encoding.UTF8 writes a byte order mark only when the file starts
         ' empty.
-        Dim sw As New StreamWriter(szCsvFname, True, System.Text.Encoding.UTF8)
+        Dim sw As StreamWriter = Nothing
+        Dim cn As SqlClient.SqlConnection = Nothing
+        Dim dr As SqlClient.SqlDataReader = Nothing
         Try
-            Dim cn As New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
+            sw = New StreamWriter(szCsvFname, True, System.Text.Encoding.UTF8)
+            cn = New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
             Dim cm As New SqlClient.SqlCommand(szSqlstr05, cn)
-            Dim dr As SqlClient.SqlDataReader
 
             cn.Open()
             dr = cm.ExecuteReader()
@@ -95,11 +97,11 @@ Module ModTanka
                 sznData118 = IIf(IsDBNull(dr("Tekiyo")), "", dr("Tekiyo"))         '18:摘要欄
 
                 'データ中の改行を取り除く
-                sznData102 = sznData102.Replace(vbCr, "").Replace(vbLf, "")
+                sznData102 = sznData102.Replace(vbCr, "").Replace(vbLf, "").Replace("""", """""")
                 ' Only the name, spec and remarks lose CR and LF. The other columns are written as
                 ' read.
-                sznData103 = sznData103.Replace(vbCr, "").Replace(vbLf, "")
-                sznData118 = sznData118.Replace(vbCr, "").Replace(vbLf, "")
+                sznData103 = sznData103.Replace(vbCr, "").Replace(vbLf, "").Replace("""", """""")
+                sznData118 = sznData118.Replace(vbCr, "").Replace(vbLf, "").Replace("""", """""")
 
                 'csvデータを作成 すべてダブルコーテーションで括る
                 szcsvstr = """" & nodeNo.ToString & """,""" _
@@ -138,8 +140,11 @@ Module ModTanka
             ' exception text.
             MsgBox("ReadCsvOutTanka() Error", MsgBoxStyle.Information)
             Exit Sub
+        Finally
+            If dr IsNot Nothing Then dr.Close()
+            If cn IsNot Nothing Then cn.Close()
+            If sw IsNot Nothing Then sw.Close()
         End Try
-        sw.Close()
 
     End Sub
     ''' <summary>
@@ -198,9 +203,9 @@ Module ModTanka
         GetPrivateProfileString("Env", "bunrui1id", "", szinistr1, szinistr1.Capacity, sziniFPath)
         ' bunrui1id selects ID1 and bunrui2id selects BunruiSubID in the item query. A bunrui2id
         ' of 0 turns the second filter off.
-        igBunrui1Id = CInt(szinistr1.ToString)   '第一分類id
+        igBunrui1Id = If(szinistr1.Length = 0, 0, CInt(szinistr1.ToString))   '第一分類id
         GetPrivateProfileString("Env", "bunrui2id", "", szinistr1, szinistr1.Capacity, sziniFPath)
-        igBunrui2Id = CInt(szinistr1.ToString)   '第二分類id
+        igBunrui2Id = If(szinistr1.Length = 0, 0, CInt(szinistr1.ToString))   '第二分類id
 
     End Sub
 
