@@ -2,13 +2,16 @@ Module ModGetUrl
 
     Public Function GetUrl(ByVal strSend As String) As String
 
-        On Error GoTo ERR_ROUTIN
+        Dim lastErr As String = ""
+        Try
 
         Dim ip As System.Net.IPAddress
         For Each ip In System.Net.Dns.GetHostEntry("update1.evbenex.co.jp").AddressList '候補
 
+            Dim tcp As System.Net.Sockets.TcpClient = Nothing
+            Try
             'TcpClientオブジェクトを作成する
-            Dim tcp As New System.Net.Sockets.TcpClient(ip.ToString, 9000)
+            tcp = New System.Net.Sockets.TcpClient(ip.ToString, 9000)
 
             Dim stm As System.Net.Sockets.NetworkStream = tcp.GetStream()
             'データを受信する
@@ -31,11 +34,19 @@ Module ModGetUrl
             tcp.Close()
 
             Return resMsg
+            Catch exIp As Exception
+                lastErr = exIp.Message
+            Finally
+                If tcp IsNot Nothing Then tcp.Close()
+            End Try
 
         Next
+        Catch ex As Exception
+            lastErr = ex.Message
+        End Try
 
 ERR_ROUTIN:
-        MsgBox(Err.Description)
+        MsgBox(lastErr)
         Return ""
 
     End Function
