@@ -40,6 +40,7 @@ Public Function GetPrivateProfileBool( _
     Public Sub GetPrivateProfileString(ByVal szSection As String, ByVal szKey As String, ByRef szRet As String, ByVal szIniFname As String)
 
         Dim sr As System.IO.StreamReader = System.IO.File.OpenText(szIniFname)
+        Try
         Dim sLine As String = sr.ReadLine
         Dim i As Long, sKey As String
 
@@ -52,7 +53,7 @@ Public Function GetPrivateProfileBool( _
                     If sLine Is Nothing Then Exit Do
                     Do
                         i = InStr(sLine, szKey)
-                        If i = 1 Then
+                        If i = 1 AndAlso Trim(Split(sLine, "=")(0)) = szKey Then
                             i = InStr(sLine, "=")
                             If i > 0 Then
                                 szRet = Right(sLine, Len(sLine) - i)
@@ -70,7 +71,9 @@ NextLine:
             sLine = sr.ReadLine
         Loop
 
-        sr.Close()
+        Finally
+            sr.Close()
+        End Try
 
     End Sub
 
@@ -80,11 +83,30 @@ NextLine:
                                                       ByVal szIniFname As String)
 
 
-        Dim sw As New System.IO.StreamWriter(szIniFname)
+        Dim lines As New System.Collections.Generic.List(Of String)
+        If System.IO.File.Exists(szIniFname) Then lines.AddRange(System.IO.File.ReadAllLines(szIniFname, System.Text.Encoding.GetEncoding("Shift_JIS")))
+        Dim iLine As Integer = lines.IndexOf("[" + szSection + "]")
+        If iLine < 0 Then
+            lines.Add("[" + szSection + "]")
+            iLine = lines.Count - 1
+        End If
+        iLine += 1
+        Do While iLine < lines.Count AndAlso InStr(lines(iLine), "[") = 0
+            If InStr(lines(iLine), szKey) = 1 AndAlso Trim(Split(lines(iLine), "=")(0)) = szKey Then Exit Do
+            iLine += 1
+        Loop
+        If iLine < lines.Count AndAlso InStr(lines(iLine), "[") = 0 Then
+            lines(iLine) = szKey + "=" + szVal
+        Else
+            lines.Insert(iLine, szKey + "=" + szVal)
+        End If
+
+        Dim sw As New System.IO.StreamWriter(szIniFname, False, System.Text.Encoding.GetEncoding("Shift_JIS"))
         Try
 
-            sw.WriteLine("[" + szSection + "]")
-            sw.WriteLine(szKey + "=" + szVal)
+            For Each sOut As String In lines
+                sw.WriteLine(sOut)
+            Next
         Finally
 
             sw.Close()
