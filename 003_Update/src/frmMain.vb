@@ -54,6 +54,7 @@ Public Class frmMain
         szFolder = szFolder & "temp"
         ModFolder.AppendBackslash(szFolder)
 
+        igMode = MODE_DOWNLOAD
         lblStatus.Text = "ダウンロード中"
         Application.DoEvents()
         If DownloadFile(szUrl, szFolder, szFname) = True Then
@@ -64,6 +65,7 @@ Public Class frmMain
                 lblStatus.Text = "ダウンロード中：" + iper.ToString + "%　終了"
                 pb1.Value = iper
                 Application.DoEvents()
+                If bgCancel = True Then Exit Sub
                 szFname = szHeader & i.ToString & ".CAB"
                 If DownloadFile(szUrl, szFolder, szFname) = False Then Exit Sub
             Next i
@@ -72,6 +74,7 @@ Public Class frmMain
             lblStatus.Text = "ダウンロード終了"
             pb1.Value = 100
             Application.DoEvents()
+            If bgCancel = True Then Exit Sub
 
             Call ModFile.SaveUpdateFile(szProductType)
             Dim eventX As Diagnostics.Process
