@@ -17,6 +17,8 @@ Module ModDownloadFile
         Catch ex As Exception
             MsgBox(ex.Message)
             Return (False)
+        Finally
+            wc.Dispose()
         End Try
     End Function
 End Module
