@@ -109,6 +109,10 @@ Public Class frmMainZipDownload
                         ent.Extract(szDstPath)
                         Exit For
                     Else
+                        If Not Path.GetExtension(getFnameFromZipFile(ent.FileName)).ToLowerInvariant().StartsWith(".xls") Then
+                            Continue For
+                        End If
+
                         szFname = szDstPath
                         ModFolder.AppendBackslash(szFname)
                         szFname &= getFnameFromZipFile(ent.FileName)
