@@ -114,7 +114,7 @@ Module ModIniFile
                             ' gives i=9 and Len=14, so Right(...,5) returns "a.zip".
                             szRet = Right(line, Len(line) - i)
 
-                            Exit Sub
+                            Exit Do
                         End If
 
                         line = ioSr.ReadLine()
