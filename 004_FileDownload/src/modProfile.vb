@@ -75,6 +75,7 @@ Module ModProfile
                             ' first "=".
                             szRet = Right(line, Len(line) - i)
 
+                            ioSr.Close()
                             Exit Sub
                         End If
 
