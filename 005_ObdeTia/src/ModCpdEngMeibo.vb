@@ -20,7 +20,12 @@ Module ModCpdEngMeibo
 
             ' File.Copy does not overwrite here, so the old output must go first; Cancel leaves it
             ' untouched.
-            System.IO.File.Delete(szgDstFullPath)
+            Try
+                System.IO.File.Delete(szgDstFullPath)
+            Catch ex As Exception
+                MsgBox("ファイルを削除できませんでした（" & szgDstFullPath & "）", MsgBoxStyle.Information, "エクセル出力")
+                Exit Sub
+            End Try
         End If
 
         Call System.IO.File.Copy(szgSrcFullPath, szgDstFullPath)
@@ -45,6 +50,13 @@ Module ModCpdEngMeibo
             objWorkbooks.open(szgDstFullPath)
 
             FenvovexCpdEngMeiboExOut(objExcel, True)
+            If Not objExcel.visible Then
+                Try
+                    objExcel.DisplayAlerts = False
+                    objExcel.Quit()
+                Catch
+                End Try
+            End If
 
         Catch ex As Exception
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
@@ -196,7 +208,7 @@ Module ModCpdEngMeibo
         iRowData = 0
         Do
             szValue = "r" & iRowData & "c0"
-            ' Stops at the first missing r{n}c0 key; empty names are not counted.
+            ' Stops at the first missing r{n}c0 key; every row before it is counted, empty names included.
             If Not existItemData(szFnameSjis, szValue) Then
                 Exit Do
             End If
@@ -206,6 +218,7 @@ Module ModCpdEngMeibo
             End If
             iRowData += 1
         Loop
+        iRowCntOnSheet = iRowData
 
         ' Rounds up to whole sheets: 45 rows gives 2 from CInt, and 40 < 45, so 3.
         iNumCopy = CInt(iRowCntOnSheet / 20)
