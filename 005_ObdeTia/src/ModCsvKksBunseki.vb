@@ -18,7 +18,12 @@ Module ModCsvKksBunseki
         szFnameOut = szgXmlFname
 
         srRow = New IO.StreamReader(szFname, System.Text.Encoding.GetEncoding("shift_jis"))
-        swXml = New IO.StreamWriter(szFnameOut, False, System.Text.Encoding.GetEncoding("utf-8"))
+        Try
+            swXml = New IO.StreamWriter(szFnameOut, False, System.Text.Encoding.GetEncoding("utf-8"))
+        Catch
+            srRow.Close()
+            Throw
+        End Try
 
 
         szLine = ""
@@ -29,6 +34,7 @@ Module ModCsvKksBunseki
                 swXml.Write(szLine & vbLf)
             Loop
             swXml.Flush()
+            b = True
         Finally
             swXml.Close()
             srRow.Close()
