@@ -20,6 +20,7 @@ Module ModDateCommon
         Dim ci As System.Globalization.CultureInfo = New System.Globalization.CultureInfo("ja-JP", True)
         ci.DateTimeFormat.Calendar = New System.Globalization.JapaneseCalendar()
         If isDateEx(vDate) Then
+            vDate = getSeirekiEx(vDate)
             If CDate(vDate) < CDate(NENGOBEWDATE) Then
                 getNengo = CDate(vDate).ToString("ggg", ci)
             Else
@@ -36,6 +37,7 @@ Module ModDateCommon
         Dim ci As System.Globalization.CultureInfo = New System.Globalization.CultureInfo("ja-JP", True)
         ci.DateTimeFormat.Calendar = New System.Globalization.JapaneseCalendar()
         If isDateEx(szDate) Then
+            szDate = getSeirekiEx(szDate)
             If CDate(szDate) < CDate(NENGOBEWDATE) Then
                 getWarekiNen = extractNengoAndAfterNen(CDate(szDate).ToString("y", ci))
             Else
@@ -69,6 +71,7 @@ Module ModDateCommon
         ci.DateTimeFormat.Calendar = New System.Globalization.JapaneseCalendar()
         Dim dtDate As DateTime
         If isDateEx(szDate) Then
+            szDate = getSeirekiEx(szDate)
             If CDate(szDate) < CDate(NENGOBEWDATE) Then
                 dtDate = CDate(szDate)
                 If iketa = 1 Then
@@ -218,7 +221,7 @@ Module ModDateCommon
             szgengo = CLng(szgengo) + 2018
 
             szwk = DateSerial(CLng(szgengo), CLng(szyear), CLng(szmonth))
-            If IsDate(szwk) Then
+            If IsDate(szwk) AndAlso CDate(szwk).Month = CLng(szyear) AndAlso CDate(szwk).Day = CLng(szmonth) Then
                 getSeirekiEx = Format(szwk, "yyyy/MM/dd")
             Else
                 getSeirekiEx = ""
