@@ -12,15 +12,20 @@ Module ModEngMeiboChg
             ' File.Copy without overwrite throws if the destination exists, so the old file is
             ' deleted only after the user confirms.
             If MsgBox("すでにファイルがあります。上書きしていいですか？", MsgBoxStyle.OkCancel, "エクセル出力") = MsgBoxResult.Cancel Then Exit Sub
-            System.IO.File.Delete(szgDstFullPath)
+            Try
+                System.IO.File.Delete(szgDstFullPath)
+            Catch ex As Exception
+                MsgBox("ファイルを上書きできませんでした（" & szgDstFullPath & "）", MsgBoxStyle.Information, "エクセル出力")
+                Exit Sub
+            End Try
         End If
 
         'ファイルをコピーし
         System.IO.File.Copy(szgSrcFullPath, szgDstFullPath)
 
         'エクセル出力
+        Dim objExcel As Object = Nothing
         Try
-            Dim objExcel As Object
 
             ' The Try also catches a failed CreateObject, which is why the message mentions Excel
             ' not being installed.
@@ -30,6 +35,7 @@ Module ModEngMeiboChg
             FenvovexEngMeiboExOutChg(objExcel, True)
 
         Catch excpt As Exception
+            QuitExcel(objExcel)
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
         End Try
     End Sub
@@ -43,6 +49,7 @@ Module ModEngMeiboChg
 
         If Not (System.IO.File.Exists(szFnameSjis)) Then
             MsgBox("ファイルがありません（" & szFnameSjis & "）", MsgBoxStyle.Information, "エクセル出力")
+            If bVisible Then QuitExcel(objExcel)
             Exit Sub
         End If
 
@@ -201,6 +208,7 @@ EXIT_LOOP:
             End If
 
         Catch excpt As Exception
+            If bVisible Then QuitExcel(objExcel)
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
         End Try
     End Sub

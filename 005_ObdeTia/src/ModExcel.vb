@@ -205,4 +205,19 @@ Module ModExcel
             End If
         Next
     End Sub
+
+    ' Closes an Excel instance without the save prompt, for a fill that failed or left it hidden.
+    Public Sub QuitExcel(ByRef objExcel As Object)
+        If objExcel Is Nothing Then Exit Sub
+        Try
+            objExcel.DisplayAlerts = False
+            objExcel.Quit()
+        Catch
+        End Try
+        Try
+            System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcel)
+        Catch
+        End Try
+        objExcel = Nothing
+    End Sub
 End Module
