@@ -4,7 +4,7 @@ Option Explicit On
 Module ModEngMeiboFuhyo
     Const szgSheetNameOrg = "技術職員名簿付表（様式第２号）"
     Public Sub FenvovexEngMeiboFuhyoExOutMain()
-        Dim objExcel As Object
+        Dim objExcel As Object = Nothing
 
         If System.IO.File.Exists(szgSrcFullPath) = False Then
             MsgBox("元になるエクセルファイルがありませんでした", MsgBoxStyle.Information)
@@ -17,7 +17,12 @@ Module ModEngMeiboFuhyo
             Else
                 ' File.Copy below does not overwrite, so an existing output file must be removed
                 ' first.
-                System.IO.File.Delete(szgDstFullPath)
+                Try
+                    System.IO.File.Delete(szgDstFullPath)
+                Catch ex As Exception
+                    MsgBox("ファイルを上書きできませんでした（" & szgDstFullPath & "）", MsgBoxStyle.Information, "エクセル出力")
+                    Exit Sub
+                End Try
             End If
         End If
         'ひな型をコピー
@@ -30,6 +35,17 @@ Module ModEngMeiboFuhyo
             ExOut兵庫県技術職員名簿付表(objExcel, True)
         Catch ex As Exception
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+        Finally
+            ' Excel is only left running when the output was shown to the user.
+            If objExcel IsNot Nothing AndAlso CBool(objExcel.visible) = False Then
+                Try
+                    objExcel.DisplayAlerts = False
+                    objExcel.Quit()
+                    System.Runtime.InteropServices.Marshal.FinalReleaseComObject(objExcel)
+                Catch
+                End Try
+                objExcel = Nothing
+            End If
         End Try
     End Sub
     Private Sub ExOut兵庫県技術職員名簿付表(ByRef objExcel As Object, bVisible As Boolean)
