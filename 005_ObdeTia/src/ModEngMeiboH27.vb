@@ -3,8 +3,7 @@ Option Explicit On
 
 Module ModEngMeiboH27
     ''' <summary>
-    ''' Regions not listed in the Select Case below keep the current value. Being module-level, that
-    ''' is this default only until another region assigns a name.
+    ''' Regions not listed in the Select Case below are given this default name.
     ''' </summary>
     Private szgSheetNameOrg As String = "技術職員名簿"
 
@@ -23,19 +22,28 @@ Module ModEngMeiboH27
             Else
                 ' File.Copy below does not overwrite, so an existing destination must be deleted
                 ' first.
-                System.IO.File.Delete(szgDstFullPath)
+                Try
+                    System.IO.File.Delete(szgDstFullPath)
+                Catch ex As Exception
+                    MsgBox("ファイルを上書きできませんでした（" & szgDstFullPath & "）", MsgBoxStyle.Information, "エクセル出力")
+                    Exit Sub
+                End Try
             End If
         End If
         System.IO.File.Copy(szgSrcFullPath, szgDstFullPath)
 
+        Dim objExcel As Object = Nothing
         Try
-            Dim objExcel As Object
             objExcel = CreateObject("Excel.Application")
             ' Only the copy is opened, so the template file is never modified.
             Call objExcel.workbooks.open(szgDstFullPath)
             Keisin技術職員名簿ExOut(objExcel, True)
+            If objExcel.visible = False Then
+                QuitExcel(objExcel)
+            End If
         Catch ex As Exception
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+            QuitExcel(objExcel)
         End Try
 
     End Sub
@@ -77,6 +85,8 @@ Module ModEngMeiboH27
                 szgSheetNameOrg = "技術職員名簿（別紙２）"
             Case "佐賀県"
                 szgSheetNameOrg = "技術職員名簿（別紙二）"
+            Case Else
+                szgSheetNameOrg = "技術職員名簿"
         End Select
         szFname = GetTmpFolder()
         AppendBackslash(szFname)
