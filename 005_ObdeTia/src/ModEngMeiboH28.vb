@@ -19,16 +19,21 @@ Module ModEngMeiboH28
         End If
         ' File.Copy without overwrite fails when the target exists, so the old file is deleted
         ' first, once the user agrees.
-        If System.IO.File.Exists(szgDstFullPath) = True Then
-            If MsgBox("すでにファイルがあります。上書きしていいですか？", MsgBoxStyle.OkCancel, "エクセル出力") = MsgBoxResult.Cancel Then
-                Exit Sub
-            Else
-                System.IO.File.Delete(szgDstFullPath)
+        Try
+            If System.IO.File.Exists(szgDstFullPath) = True Then
+                If MsgBox("すでにファイルがあります。上書きしていいですか？", MsgBoxStyle.OkCancel, "エクセル出力") = MsgBoxResult.Cancel Then
+                    Exit Sub
+                Else
+                    System.IO.File.Delete(szgDstFullPath)
+                End If
             End If
-        End If
-        ' Only the copy is opened and filled, and the template at szgSrcFullPath is left
-        ' unchanged.
-        System.IO.File.Copy(szgSrcFullPath, szgDstFullPath)
+            ' Only the copy is opened and filled, and the template at szgSrcFullPath is left
+            ' unchanged.
+            System.IO.File.Copy(szgSrcFullPath, szgDstFullPath)
+        Catch ex As Exception
+            MsgBox("ファイルを書き込めませんでした。開いている場合は閉じてください。", MsgBoxStyle.Information, "エクセル出力")
+            Exit Sub
+        End Try
 
 
         Try
@@ -106,6 +111,9 @@ Module ModEngMeiboH28
         ' "r{row}c{column}". Without this file, nothing is written.
         If System.IO.File.Exists(szFnameSjis) = False Then
             MsgBox("ファイルがありません（" & szFnameSjis & "）", MsgBoxStyle.Information, "エクセル出力")
+            If bVisible = True Then
+                objExcel.visible = True
+            End If
             Exit Sub
         End If
 
@@ -591,6 +599,12 @@ Module ModEngMeiboH28
             End If
         Catch ex As Exception
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+            If bVisible = True Then
+                Try
+                    objExcel.visible = True
+                Catch
+                End Try
+            End If
         End Try
 
     End Sub
