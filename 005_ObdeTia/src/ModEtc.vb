@@ -13,7 +13,12 @@ Module ModEtc
                 Exit Sub
             End If
             ' The old output is deleted only after the user confirms. Cancel leaves it untouched.
-            System.IO.File.Delete(szgDstFullPath)
+            Try
+                System.IO.File.Delete(szgDstFullPath)
+            Catch ex As Exception
+                MsgBox("ファイルを上書きできませんでした（" & szgDstFullPath & "）", MsgBoxStyle.Information, "エクセル出力")
+                Exit Sub
+            End Try
 		End If
 		'元ファイルをコピーして出力するエクセルファイルを作る
 		System.IO.File.Copy(szgSrcFullPath, szgDstFullPath)
@@ -25,6 +30,19 @@ Module ModEtc
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
 			Exit Sub
         Finally
+			' The regional routines catch their own errors, so an unfilled workbook shows here as a
+			' hidden Excel.
+			If objExcel IsNot Nothing Then
+				Try
+					If CBool(objExcel.visible) = False Then
+						objExcel.DisplayAlerts = False
+						objExcel.Quit()
+						System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcel)
+					End If
+				Catch
+				End Try
+				objExcel = Nothing
+			End If
         End Try
     End Sub
 
