@@ -4,8 +4,8 @@ Imports System.Globalization
 '**********************************************************************************
 Module ModEtcH27
     ''' <summary>
-    ''' Module-level, and only some branches reassign it. A bureau or prefecture with no matching
-    ''' case uses the name left by the previous call, or this default on the first call.
+    ''' Module-level, and only some branches reassign it. Each call starts from this default, so a
+    ''' bureau or prefecture with no matching case uses it.
     ''' </summary>
     Dim szgSheetNameOrg As String = "様式第二十五号の十一・別紙三"   'シートの指定
 
@@ -19,6 +19,7 @@ Module ModEtcH27
 
         '改正対応-----------------------------------------------------------------------
 
+        szgSheetNameOrg = "様式第二十五号の十一・別紙三"   'シートの指定
         Select Case igSeibikyoku
             Case 1
                 '北海道地方
@@ -38,7 +39,7 @@ Module ModEtcH27
                 End Select
             ' Prefectures handed to their own routine return from there, and nothing below runs
             ' for them. Those that only set a sheet name fall through to the shared writing below.
-            ' An unlisted one keeps the current sheet name.
+            ' An unlisted one keeps the default sheet name set above.
             Case 3  '***関東地方 2021/04/06 -->
                 Select Case szgTodo
                     Case "北海道"
