@@ -204,8 +204,8 @@ Module ModEtcH27Hokkaido
             End With
 
             szData = getItemData(szDatFile, "minjiSaisei1")
-            szData = getWareki(szData, 1)
             If isYukoDate(szData) = True Then
+                szData = getWareki(szData, 1)
 
 
                 If szData.Length > 2 Then
@@ -244,7 +244,6 @@ Module ModEtcH27Hokkaido
             End If
 
             szData = getItemData(szDatFile, "minjiSaisei3")
-            szData = getWareki(szData, 1)
             If isYukoDate(szData) = True Then
 
 
