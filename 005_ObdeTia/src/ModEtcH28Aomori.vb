@@ -151,22 +151,22 @@ Module ModEtcH28Aomori
             szCellData = ModDateCommon.getWareki(szCellData, 1)
             If ModExcel.isYukoDate(szCellData) Then
                 If szCellData.Length > 2 Then
-                    ' The template lists the three eras stacked in CP:CT; the two eras that do not
+                    ' The template lists the three eras stacked in five columns from szCol; the two eras that do not
                     ' match get a double line (index 0 top, 1 middle, 2 bottom), and the era text
                     ' is removed from the value. Any other era text is left in the value.
                     Select Case szCellData.Substring(0, 2)
                         Case "昭和"
-                            ' The lines are always placed on CP:CT, even when szCol is CL.
-                            Add二重線(objSheet, "CP" & lngRow, "CT" & lngRow, 1, bAomori)
-                            Add二重線(objSheet, "CP" & lngRow, "CT" & lngRow, 2, bAomori)
+                            ' The lines are placed on szCol and the four columns after it.
+                            Add二重線(objSheet, szCol & lngRow, ModExcel.GetSzCol(szCol, 4) & lngRow, 1, bAomori)
+                            Add二重線(objSheet, szCol & lngRow, ModExcel.GetSzCol(szCol, 4) & lngRow, 2, bAomori)
                             szCellData = szCellData.Replace("昭和", "")
                         Case "平成"
-                            Add二重線(objSheet, "CP" & lngRow, "CT" & lngRow, 0, bAomori)
-                            Add二重線(objSheet, "CP" & lngRow, "CT" & lngRow, 2, bAomori)
+                            Add二重線(objSheet, szCol & lngRow, ModExcel.GetSzCol(szCol, 4) & lngRow, 0, bAomori)
+                            Add二重線(objSheet, szCol & lngRow, ModExcel.GetSzCol(szCol, 4) & lngRow, 2, bAomori)
                             szCellData = szCellData.Replace("平成", "")
                         Case "令和"
-                            Add二重線(objSheet, "CP" & lngRow, "CT" & lngRow, 0, bAomori)
-                            Add二重線(objSheet, "CP" & lngRow, "CT" & lngRow, 1, bAomori)
+                            Add二重線(objSheet, szCol & lngRow, ModExcel.GetSzCol(szCol, 4) & lngRow, 0, bAomori)
+                            Add二重線(objSheet, szCol & lngRow, ModExcel.GetSzCol(szCol, 4) & lngRow, 1, bAomori)
                             szCellData = szCellData.Replace("令和", "")
                     End Select
                     ' Removes the space left between the era and the date after the era name is
