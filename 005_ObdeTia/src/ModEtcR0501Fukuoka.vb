@@ -2,8 +2,8 @@ Imports System.IO
 
 Module ModEtcR0501Fukuoka
     ''' <summary>
-    ''' Module-level, so it keeps its value between calls: a region or prefecture not matched below
-    ''' reuses the name set by the previous call, and the first call starts from this name.
+    ''' Module-level; each call starts from this name, and a region or prefecture not matched below
+    ''' keeps it.
     ''' </summary>
     Private szgSheetNameOrg As String = "様式第二十五号の十一・別紙三"
     ''' <summary>
@@ -13,6 +13,7 @@ Module ModEtcR0501Fukuoka
         ' 1 uses one fixed sheet name, 2 picks by region, 3 picks by prefecture. Prefectures that
         ' call their own routine exit here, before the temp file is checked or any sheet is
         ' opened.
+        szgSheetNameOrg = "様式第二十五号の十一・別紙三"
         Select Case igSeibikyoku
             Case 1
                 szgSheetNameOrg = "別紙三"
