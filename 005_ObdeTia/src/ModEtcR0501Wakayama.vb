@@ -389,9 +389,9 @@ Module ModEtcR0501Wakayama
             '年月日
             Dim hidukeJikeiei As String
             sItem = ModExcel.getItemData(tmpFolder, "minjiSaisei1")
-            sItem = ModDateCommon.getWareki(sItem, 1)
             hidukeJikeiei = sItem
-            If (ModExcel.isYukoDate(sItem) AndAlso sItem.Length > 2) Then
+            sItem = ModDateCommon.getWareki(sItem, 1)
+            If (ModExcel.isYukoDate(hidukeJikeiei) AndAlso sItem.Length > 2) Then
                 If (sItem.Substring(0, 2) = "平成") Then
                     sItem = sItem.Replace("平成", "")
                 ElseIf (sItem.Substring(0, 2) = "令和") Then
@@ -404,10 +404,10 @@ Module ModEtcR0501Wakayama
                 objSheet.Cells(lRow, "DI") = wrkDate.ToString("dd", cultureTemp)
             End If
             sItem = ModExcel.getItemData(tmpFolder, "minjiSaisei2")
-            sItem = ModDateCommon.getWareki(sItem, 1)
             Dim hidukeSaimuChohyo As String
             hidukeSaimuChohyo = sItem
-            If (ModExcel.isYukoDate(sItem) AndAlso sItem.Length > 2) Then
+            sItem = ModDateCommon.getWareki(sItem, 1)
+            If (ModExcel.isYukoDate(hidukeSaimuChohyo) AndAlso sItem.Length > 2) Then
                 If (sItem.Substring(0, 2) = "平成") Then
                     sItem = sItem.Replace("平成", "")
                 ElseIf (sItem.Substring(0, 2) = "令和") Then
@@ -420,10 +420,10 @@ Module ModEtcR0501Wakayama
                 objSheet.Cells(lRow, "EP") = wrkDate.ToString("dd", cultureTemp)
             End If
             sItem = ModExcel.getItemData(tmpFolder, "minjiSaisei3")
-            sItem = ModDateCommon.getWareki(sItem, 1)
             Dim hidukeKeikakuTeishutu As String
             hidukeKeikakuTeishutu = sItem
-            If (ModExcel.isYukoDate(sItem) AndAlso sItem.Length > 2) Then
+            sItem = ModDateCommon.getWareki(sItem, 1)
+            If (ModExcel.isYukoDate(hidukeKeikakuTeishutu) AndAlso sItem.Length > 2) Then
                 If (sItem.Substring(0, 2) = "平成") Then
                     sItem = sItem.Replace("平成", "")
                 ElseIf (sItem.Substring(0, 2) = "令和") Then
@@ -592,6 +592,7 @@ Module ModEtcR0501Wakayama
             End If
 
         Catch ex As Exception
+            MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
         End Try
 
     End Sub
