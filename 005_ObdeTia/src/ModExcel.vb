@@ -47,7 +47,7 @@ Module ModExcel
         End If
 
         ' ファイルを開く
-        Dim objReader As New System.IO.StreamReader(szFname, System.Text.Encoding.GetEncoding("shift_jis"))
+        Using objReader As New System.IO.StreamReader(szFname, System.Text.Encoding.GetEncoding("shift_jis"))
         Dim szTmp As String = ""
 
         ' ファイルを最後まで読み込む
@@ -64,7 +64,7 @@ Module ModExcel
             szData = ""
             ' Lines must look like "item","value". Only the first comma splits the line, so values
             ' may contain commas but item names may not.
-            If ((iPos > 0) And (szLine.Length > 4)) Then
+            If ((iPos > 2) And (iPos <= szLine.Length - 2) And (szLine.Length > 4)) Then
                 ' カンマがある場合は、前と後ろに分ける
                 szItem = szLine.Substring(0, iPos - 1)
                 ' This starts two characters after the comma and drops the last character, which
@@ -85,6 +85,7 @@ Module ModExcel
         End While
 
         objReader.Close()
+        End Using
         existItemData = False
     End Function
 
@@ -104,7 +105,7 @@ Module ModExcel
         End If
 
         ' ファイルを開く
-        Dim objReader As New System.IO.StreamReader(szFname, System.Text.Encoding.GetEncoding("shift_jis"))
+        Using objReader As New System.IO.StreamReader(szFname, System.Text.Encoding.GetEncoding("shift_jis"))
         Dim szTmp As String = ""
         Dim szValue As String = ""
 
@@ -119,7 +120,7 @@ Module ModExcel
             iPos = InStr(szLine, ",")
             szItem = ""
             szValue = ""
-            If ((iPos > 0) And (szLine.Length > 4)) Then
+            If ((iPos > 2) And (iPos <= szLine.Length - 2) And (szLine.Length > 4)) Then
                 ' カンマがある場合は、前と後ろに分ける
                 szItem = szLine.Substring(0, iPos - 1)
                 szValue = szLine.Substring(iPos + 1, Len(szLine) - iPos - 2)
@@ -136,6 +137,7 @@ Module ModExcel
         End While
 
         objReader.Close()
+        End Using
         getItemData = ""
     End Function
 
