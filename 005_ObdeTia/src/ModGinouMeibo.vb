@@ -33,14 +33,19 @@ Module ModGinouMeibo
             If RetcodeYesNoCancel = MsgBoxResult.Cancel Then
                 Exit Sub
             End If
-            File.Delete(ModMain.szgDstFullPath)
+            Try
+                File.Delete(ModMain.szgDstFullPath)
+            Catch ex As Exception
+                MsgBox("ファイルを上書きできませんでした（" & ModMain.szgDstFullPath & "）", 64, "エクセル出力")
+                Exit Sub
+            End Try
         End If
 
         ' 元になるエクセルファイルを指定したファイルにコピーする
         System.IO.File.Copy(ModMain.szgSrcFullPath, ModMain.szgDstFullPath)
 
+        Dim objExcel As Object = Nothing
         Try
-            Dim objExcel As Object
             objExcel = CreateObject("Excel.Application")
             objExcel.workbooks.open(ModMain.szgDstFullPath)
 
@@ -51,6 +56,18 @@ Module ModGinouMeibo
             ' Every failure, including a missing Excel, gets this same message.
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
         End Try
+
+        ' 表示されなかったエクセルは終了させる
+        If objExcel IsNot Nothing Then
+            Try
+                If CBool(objExcel.Visible) = False Then
+                    objExcel.DisplayAlerts = False
+                    objExcel.Quit()
+                    ReleaseComObject(objExcel)
+                End If
+            Catch ex As Exception
+            End Try
+        End If
 
     End Sub
 
