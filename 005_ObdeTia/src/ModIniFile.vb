@@ -72,6 +72,7 @@ Module ModIniFile
         GetPrivateProfileString("Env", "szExcelSrcFname", szgSrcFullPath, szFnameSjis)
 
         '■開始年度
+        szWork = ""
         GetPrivateProfileString("Env", "KaiseiNendo", szWork, szFnameSjis)
         If IsNumeric(szWork) Then
             igKaiseiNendo = CInt(szWork)
@@ -147,7 +148,7 @@ Module ModIniFile
 
     ''' <summary>
     ''' Reads the file as Shift_JIS and looks for the first line that equals "[section]" exactly.
-    ''' The key lines after it are searched until a line containing "[" or the end of the file.
+    ''' The key lines after it are searched until a line starting with "[" or the end of the file.
     ''' szRet is assigned only on a match, so the caller's initial value acts as the default.
     ''' </summary>
     Public Sub GetPrivateProfileString(ByVal szSection As String,
@@ -197,7 +198,7 @@ Module ModIniFile
                             Exit Do
                         End If
 
-                        If InStr(strReadLine, "[") > 0 Then
+                        If strReadLine.StartsWith("[") Then
                             Exit Do
                         End If
                     Loop
@@ -223,7 +224,7 @@ Module ModIniFile
                                              ByVal szKey As String,
                                              ByVal szVal As String,
                                              ByVal szIniFname As String)
-        Dim sw As New System.IO.StreamWriter(szIniFname)
+        Dim sw As New System.IO.StreamWriter(szIniFname, False, System.Text.Encoding.GetEncoding("shift_jis"))
 
         Try
             sw.WriteLine("[" & szSection & "]")
@@ -242,7 +243,7 @@ Module ModIniFile
                                          ByVal szKey As String,
                                          ByVal szVal As String,
                                          ByVal szIniFname As String)
-        Dim sw As New System.IO.StreamWriter(szIniFname, True)
+        Dim sw As New System.IO.StreamWriter(szIniFname, True, System.Text.Encoding.GetEncoding("shift_jis"))
 
         Try
             sw.WriteLine(szKey & "=" & szVal)
