@@ -6,6 +6,7 @@ Module ModJyutaruEigyosho
         Dim szXmlFolderKobetu As String = ModMain.szgXmlFolder & "Kobetu\" & ModMain.szgDaijinTijiCodeKyokaNo & "_" & ModMain.szgSinseibi & "_"
         ' False overwrites any earlier file at this path instead of appending.
         Dim sw As New IO.StreamWriter(szXmlFname, False, System.Text.Encoding.GetEncoding("utf-8")) 'Shift JIS->"Shift_JIS", UTF-8->"utf-8"
+        Try
         ' Set before the first write so every sw.NewLine below gives LF endings.
         sw.NewLine = vbLf
         sw.Write("<申請書>" & sw.NewLine)
@@ -20,13 +21,17 @@ Module ModJyutaruEigyosho
         ModXmlSenninGijyutushaSinkiKosin.appendHenkotodoke2221menXmlFile(sw, szXmlFolderKobetu)
         ModXmlHaigyoAll.appendHenkotodoke2222menXmlFile(sw, szXmlFolderKobetu)
         sw.Write("</申請書>" & sw.NewLine)
+        Finally
         ' Close flushes the buffered sections to disk.
         sw.Close()
+        End Try
+        Return True
     End Function
     Public Function makeJyutaruEigyoshoHaisiXmlFile() As Boolean
         Dim szXmlFname As String = ModMain.szgXmlFname
         Dim szXmlFolderKobetu As String = ModMain.szgXmlFolder & "Kobetu\" & ModMain.szgDaijinTijiCodeKyokaNo & "_" & ModMain.szgSinseibi & "_"
         Dim sw As New IO.StreamWriter(szXmlFname, False, System.Text.Encoding.GetEncoding("utf-8")) 'Shift JIS->"Shift_JIS", UTF-8->"utf-8"
+        Try
         sw.NewLine = vbLf
         sw.Write("<申請書>" & sw.NewLine)
         ' Closing writes a subset of the opening sections plus the closure notice last.
@@ -36,6 +41,9 @@ Module ModJyutaruEigyosho
         ModXmlHaigyoAll.appendHenkotodoke2222menXmlFile(sw, szXmlFolderKobetu)
         ModXmlHaigyoAll.appendTodokedeshoXmlFile(sw, szXmlFolderKobetu)
         sw.Write("</申請書>" & sw.NewLine)
+        Finally
         sw.Close()
+        End Try
+        Return True
     End Function
 End Module
