@@ -21,7 +21,12 @@ Module ModKanko
 			End If
 			' The old file is deleted first because File.Copy without the overwrite flag throws
 			' when the target exists.
-			System.IO.File.Delete(ModMain.szgDstFullPath)
+			Try
+				System.IO.File.Delete(ModMain.szgDstFullPath)
+			Catch ex As Exception
+				MsgBox("ファイルを削除できませんでした（" & ModMain.szgDstFullPath & "）", MsgBoxStyle.Information, "エクセル出力")
+				Exit Sub
+			End Try
 		End If
 
 		'ファイルコピー 
@@ -103,6 +108,7 @@ Module ModKanko
 		If Not System.IO.File.Exists(szgFname) Then
 			'エラー
 			MsgBox("ファイルがありません（" & szgFname & "）", MsgBoxStyle.Information, "エクセル出力")
+			If bVisible Then Call QuitHiddenExcel(objExcel)
 			Exit Sub
 		End If
 		
@@ -433,7 +439,7 @@ Page_Top:
 			' VE = 1 circles 有 at DG. Any other value circles 無 at DU, at DQ for 愛知県, and at
 			' nothing for 関東地方.
 			Select Case szData
-				Case 1
+				Case "1"
 					Call drawVE(objWs, "DG" & (84 + iPActiveEoP))
 				Case Else
 					Select Case ModMain.szgTodo
@@ -650,8 +656,16 @@ Exit_Prog:
 			
 		Catch ex As Exception
 			MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+			If bVisible Then Call QuitHiddenExcel(objExcel)
 		End Try
 		
+	End Sub
+	Private Sub QuitHiddenExcel(ByRef objExcel As Object)
+		Try
+			objExcel.DisplayAlerts = False
+			objExcel.Quit()
+		Catch ex As Exception
+		End Try
 	End Sub
 	Private Sub DeleteDaen山形(ByRef sheet As Object)
 		
@@ -735,11 +749,11 @@ Exit_Prog:
 				szNo = "080"
 			Case "管"
 				szNo = "090"
-			Case "ﾀｲﾙ・れんが・ﾌﾞﾛｯｸ"
+			Case "ﾀｲﾙ・れんが・ﾌﾞﾛｯｸ", "ﾀｲﾙ・ﾚﾝｶﾞ・ﾌﾞﾛｯｸ"
 				szNo = "100"
 			Case "鋼構造物"
 				szNo = "110"
-			Case "鋼橋上物"
+			Case "鋼橋上物", "鋼橋上部"
 				szNo = "111"
 			Case "鉄筋"
 				szNo = "120"
@@ -887,7 +901,7 @@ Exit_Prog:
 			If szStr.Length >= 2 Then
 				szStr = Trim(szStr)
 				' Era names are removed so that only the number before 年 and the number before 月
-				' remain. For example, "令和5年4月" gives year "5" and month "4", each written one
+				' remain. For example, "令和5年4月" gives year "05" and month "04", each written one
 				' character per cell across 2 cells 4 columns apart.
 				szStr = szStr.Replace("平成", "")
 				szStr = szStr.Replace("令和", "")
@@ -896,13 +910,13 @@ Exit_Prog:
 				If jj > 0 Then
 					szYear = szStr.Substring(0, jj - 1)
 					szYear = Trim(szYear)
-					szYear.PadLeft(2, "0"c)
+					szYear = szYear.PadLeft(2, "0"c)
 					szStr = szStr.Substring(jj)
 				End If
 				jj = InStr(szStr, "月")
 				If jj > 0 Then
 					szMonth = szStr.Substring(0, jj - 1)
-					szMonth.PadLeft(2, "0"c)
+					szMonth = szMonth.PadLeft(2, "0"c)
 					szStr = szStr.Substring(jj)
 				End If
 				
