@@ -19,7 +19,8 @@ Module ModKcxExport
 
         For Each f As FileInfo In files
             Dim szSrcFname As String = f.FullName
-            szNewPath = szSrcFname.Replace("SJIS", "UTF")
+            Dim iMark As Integer = f.Name.LastIndexOf("SJIS", StringComparison.OrdinalIgnoreCase)
+            szNewPath = Path.Combine(f.DirectoryName, f.Name.Substring(0, iMark) & "UTF" & f.Name.Substring(iMark + 4))
             cnvFileSJIStoUtf8(szSrcFname, szNewPath)
         Next
 
@@ -110,13 +111,13 @@ Module ModKcxExport
             IO.File.Delete(szDstFname)
         End If
 
-        Dim sr As New StreamReader(szSrcFname, System.Text.Encoding.GetEncoding("utf-8"))
-        ' Characters with no Shift-JIS form are written as the encoder's replacement character.
-        Dim sw As New StreamWriter(szDstFname, False, Encoding.GetEncoding("shift-jis"))
+        Using sr As New StreamReader(szSrcFname, System.Text.Encoding.GetEncoding("utf-8"))
+            ' Characters with no Shift-JIS form are written as the encoder's replacement character.
+            Using sw As New StreamWriter(szDstFname, False, Encoding.GetEncoding("shift-jis"))
 
-        sw.Write(sr.ReadToEnd())
-        sw.Close()
-        sr.Close()
+                sw.Write(sr.ReadToEnd())
+            End Using
+        End Using
 
         Return True
     End Function
@@ -131,12 +132,12 @@ Module ModKcxExport
             IO.File.Delete(szDstFname)
         End If
 
-        Dim sr As New StreamReader(szSrcFname, System.Text.Encoding.GetEncoding("shift-jis"))
-        Dim sw As New StreamWriter(szDstFname, False, Encoding.GetEncoding("utf-8"))
+        Using sr As New StreamReader(szSrcFname, System.Text.Encoding.GetEncoding("shift-jis"))
+            Using sw As New StreamWriter(szDstFname, False, Encoding.GetEncoding("utf-8"))
 
-        sw.Write(sr.ReadToEnd())
-        sw.Close()
-        sr.Close()
+                sw.Write(sr.ReadToEnd())
+            End Using
+        End Using
 
         Return True
     End Function
