@@ -43,7 +43,7 @@ Module ModKcxImport
         For Each f As FileInfo In files
             szSrcFname = f.FullName
             ' This reverses the export naming, so dataUTF.txt is written back as dataSJIS.txt.
-            szNewPath = szSrcFname.Replace("UTF", "SJIS")
+            szNewPath = Path.Combine(f.DirectoryName, f.Name.Replace("UTF", "SJIS"))
             cnvFileUtf8toSJIS(szSrcFname, szNewPath)
         Next
 
@@ -72,6 +72,7 @@ Module ModKcxImport
         fInp.Close()
 
         ' These must match the bytes written by addHeaderKcxFile.
+        If bBuf.Length < 5 Then Return False
         If bBuf(0) <> &H4B Then Return False
         If bBuf(1) <> &H43 Then Return False
         If bBuf(2) <> &H58 Then Return False
