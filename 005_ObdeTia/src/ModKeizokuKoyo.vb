@@ -23,12 +23,17 @@ Module ModKeizokuKoyo
         ' itself is never written to.
         File.Copy(szgSrcFullPath, szgDstFullPath)
 
+        Dim objExcel As Object = Nothing
         Try
-            Dim objExcel As Object = CreateObject("Excel.Application")
+            objExcel = CreateObject("Excel.Application")
             objExcel.workbooks.open(szgDstFullPath)
             Call Keisin継続雇用ExOut(objExcel)
+            If Not objExcel.visible Then
+                Call QuitExcel(objExcel)
+            End If
         Catch ex As Exception
             'エラー時の処理
+            Call QuitExcel(objExcel)
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
 
             Exit Sub
@@ -46,6 +51,8 @@ Module ModKeizokuKoyo
             szgSheetNameOrg = "様式第3号（継続雇用）"
         ElseIf szgTodo = "徳島県" Then
             szgSheetNameOrg = "継続雇用制度"
+        Else
+            szgSheetNameOrg = "様式３（継続雇用）"
         End If
 
         szFname = GetTmpFolder()
