@@ -14,7 +14,12 @@ Module ModKiboChibaH28
             If MsgBox("すでにファイルがあります。上書きしていいですか？", MsgBoxStyle.OkCancel, "エクセル出力") = MsgBoxResult.Cancel Then
                 Exit Sub
             End If
-            System.IO.File.Delete(szgDstFullPath)
+            Try
+                System.IO.File.Delete(szgDstFullPath)
+            Catch ex As Exception
+                MsgBox("ファイルを削除できませんでした。", MsgBoxStyle.Information, "エクセル出力")
+                Exit Sub
+            End Try
         End If
         System.IO.File.Copy(szgSrcFullPath, szgDstFullPath)
 
@@ -226,7 +231,7 @@ Module ModKiboChibaH28
                 Call SetStrCol(sheet, szItemData, "BI", 32, 0, 2, 4)
                 szItemData = getItemData(szFnameSjis, "KNOkubun0")
                 Select Case getStrLeft(szItemData, 2)
-                    Case "国土交通大臣"
+                    Case "国土"
                         Add二重線(sheet, "BR33", "CG33")
                     Case "知事"
                         Add二重線(sheet, "BR32", "CG32")
@@ -274,7 +279,7 @@ Module ModKiboChibaH28
                     End If
                     szItemData = getItemData(szFnameSjis, "KNOkubun1")
                     Select Case getStrLeft(szItemData, 2)
-                        Case "国土交通大臣"
+                        Case "国土"
                             Add二重線(sheet, "BR37", "CG37")
                         Case "知事"
                             Add二重線(sheet, "BR36", "CG36")
@@ -312,9 +317,8 @@ Module ModKiboChibaH28
                 Call SetStrColDate審査基準日(sheet, szItemData, 39)
 
                 szItemData = getItemData(szFnameSjis, "sinseiKubun")
-                ' Only the first character goes into the cell. An empty value raises an error here
-                ' that ends the fill at the Catch below.
-                .Cells(42, "AU") = szItemData.Substring(0, 1)
+                ' Only the first character goes into the cell. An empty value leaves it blank.
+                .Cells(42, "AU") = Left(szItemData, 1)
                 szItemData = getItemData(szFnameSjis, "shoriKubun1")
                 Call SetStrCol(sheet, szItemData, "AU", 45, 0, 2, 4)
                 szItemData = getItemData(szFnameSjis, "shoriKubun2")
@@ -325,11 +329,11 @@ Module ModKiboChibaH28
                 ' Commas are removed before padding so each cell gets one digit, e.g. "1,234"
                 ' becomes six spaces followed by 1234.
                 szItemData = szItemData.Replace(",", "")
-                szItemData = szItemData.PadLeft(10, CChar(vbNullChar))
+                szItemData = szItemData.PadLeft(10, CChar(" "))
                 Call SetStrColKingaku(sheet, szItemData, "AU", 48)
 
                 szItemData = getItemData(szFnameSjis, "hojin")
-                .Cells(48, "EF") = szItemData.Substring(0, 1)
+                .Cells(48, "EF") = Left(szItemData, 1)
                 iRow = 51
                 ' The overflow row is passed in iColumn and is three rows below. 商号 text past 20
                 ' characters continues on row 54, and anything past 40 characters is dropped.
@@ -372,9 +376,9 @@ Module ModKiboChibaH28
                 szItemData = getItemData(szFnameSjis, "yubin")
                 SetStrCol(sheet, szItemData, "AU", iRow, iColumn, 3, 4)
                 ' The first three characters already went to AU. This skips the fourth character,
-                ' so a value in the form 123-4567 puts 4567 under BI. A value shorter than four
-                ' characters raises an error here.
-                szItemData = szItemData.Substring(4)
+                ' so a value in the form 123-4567 puts 4567 under BI. A value shorter than five
+                ' characters leaves BI blank.
+                szItemData = Mid(szItemData, 5)
                 Call SetStrCol(sheet, szItemData, "BI", iRow, iColumn, 4, 4)
 
                 iRow = 78
@@ -772,20 +776,20 @@ Module ModKiboChibaH28
             If iCol > 0 Then
                 szYR = szStr.Substring(0, iCol - 1)
                 szYR = Trim(szYR)
-                szYR.PadLeft(2, "0"c)
+                szYR = szYR.PadLeft(2, "0"c)
                 szStr = szStr.Substring(iCol)
             End If
 
             iCol = InStr(szStr, "月")
             If iCol > 0 Then
                 szMO = szStr.Substring(0, iCol - 1)
-                szMO.PadLeft(2, "0"c)
+                szMO = szMO.PadLeft(2, "0"c)
                 szStr = szStr.Substring(iCol)
             End If
             iCol = InStr(szStr, "日")
             If iCol > 0 Then
                 szDA = szStr.Substring(0, iCol - 1)
-                szDA.PadLeft(2, "0"c)
+                szDA = szDA.PadLeft(2, "0"c)
                 szStr = szStr.Substring(iCol)
             End If
 
@@ -823,20 +827,20 @@ Module ModKiboChibaH28
             If iCol > 0 Then
                 szYR = szStr.Substring(0, iCol - 1)
                 szYR = Trim(szYR)
-                szYR.PadLeft(2, "0"c)
+                szYR = szYR.PadLeft(2, "0"c)
                 szStr = szStr.Substring(iCol)
             End If
 
             iCol = InStr(szStr, "月")
             If iCol > 0 Then
                 szMO = szStr.Substring(0, iCol - 1)
-                szMO.PadLeft(2, "0"c)
+                szMO = szMO.PadLeft(2, "0"c)
                 szStr = szStr.Substring(iCol)
             End If
             iCol = InStr(szStr, "日")
             If iCol > 0 Then
                 szDA = szStr.Substring(0, iCol - 1)
-                szDA.PadLeft(2, "0"c)
+                szDA = szDA.PadLeft(2, "0"c)
                 szStr = szStr.Substring(iCol)
             End If
 
