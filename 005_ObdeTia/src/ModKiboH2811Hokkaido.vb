@@ -21,16 +21,26 @@ Module ModKiboH2811Hokkaido
             End If
             ' Deleted first because File.Copy without an overwrite flag fails when the destination
             ' exists.
-            File.Delete(szgDstFullPath)
+            Try
+                File.Delete(szgDstFullPath)
+            Catch ex As Exception
+                MsgBox("ファイルを削除できませんでした。", MsgBoxStyle.Information, "エクセル出力")
+                Exit Sub
+            End Try
         End If
         File.Copy(szgSrcFullPath, szgDstFullPath)
+        Dim objExcel As Object = Nothing
         Try
             ' Excel is late-bound through CreateObject, which Option Strict Off allows. A missing
             ' Excel and a failed open both end in the same message.
-            Dim objExcel = CreateObject("Excel.Application")
+            objExcel = CreateObject("Excel.Application")
             objExcel.workbooks.open(szgDstFullPath)
             FenvovexKeieiKiboH2811HokkaidoExOut(objExcel, True)
+            If Not objExcel.Visible Then
+                QuitExcel(objExcel)
+            End If
         Catch ex As Exception
+            QuitExcel(objExcel)
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
             Exit Sub
         End Try
@@ -160,7 +170,7 @@ Module ModKiboH2811Hokkaido
                 SetStrCol(sheet, szFvalue, "BH", 32, 0, 2, 4)
                 szFvalue = getItemData(szFsrc, "KNOkubun0")
                 Select Case getStrLeft(szFvalue, 2)
-                    Case "国土交通大臣"
+                    Case "国土"
                         Add二重線(sheet, "BR33", "CG33")
                     Case "知事"
                         Add二重線(sheet, "BR32", "CG32")
@@ -218,7 +228,7 @@ Module ModKiboH2811Hokkaido
                 End If
                 szFvalue = getItemData(szFsrc, "KNOkubun1")
                 Select Case getStrLeft(szFvalue, 2)
-                    Case "国土交通大臣"
+                    Case "国土"
                         Add二重線(sheet, "BR37", "CG37")
                     Case "知事"
                         Add二重線(sheet, "BR36", "CG36")
@@ -271,7 +281,9 @@ Label_KANI_SKIP:
                     End Select
                 End If
                 szFvalue = getItemData(szFsrc, "sinseiKubun")
-                .Cells(42, "AT") = szFvalue.Substring(0, 1)
+                If szFvalue.Length > 0 Then
+                    .Cells(42, "AT") = szFvalue.Substring(0, 1)
+                End If
 
                 szFvalue = getItemData(szFsrc, "shoriKubun1")
                 SetStrCol(sheet, szFvalue, "AT", 45, 0, 2, 4)
@@ -279,10 +291,12 @@ Label_KANI_SKIP:
                 SetStrCol(sheet, szFvalue, "BD", 45, 0, 2, 4)
 
                 szFvalue = getItemData(szFsrc, "hojin")
-                .Cells(48, "AT") = szFvalue.Substring(0, 1)
+                If szFvalue.Length > 0 Then
+                    .Cells(48, "AT") = szFvalue.Substring(0, 1)
+                End If
                 szFvalue = getItemData(szFsrc, "sihonkin")
                 szFvalue = szFvalue.Replace(",", "")
-                szFvalue = szFvalue.PadLeft(10, vbNullChar)
+                szFvalue = szFvalue.PadLeft(10, " ")
                 SetStrColKingaku(sheet, szFvalue, "BP", 48)
                 szFvalue = getItemData(szFsrc, "hojinNo")
                 SetStrCol(sheet, szFvalue, "DT", 48, 0, 13, 4)
@@ -330,7 +344,7 @@ Label_KANI_SKIP:
                 SetStrCol(sheet, szFvalue, "AT", iRow, exRow, 3, 4)
                 ' Expects three digits, one separator and four digits. For example, 060-0001
                 ' writes 060 and then 0001.
-                szFvalue = szFvalue.Substring(4)
+                szFvalue = Mid(szFvalue, 5)
                 SetStrCol(sheet, szFvalue, "BH", iRow, exRow, 4, 4)
                 iRow = 78
                 exRow = 0
