@@ -12,7 +12,12 @@ Module ModKiboH2811Nara
 
                 Exit Sub
             Else
-                System.IO.File.Delete(szgDstFullPath)
+                Try
+                    System.IO.File.Delete(szgDstFullPath)
+                Catch ex As Exception
+                    MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+                    Exit Sub
+                End Try
             End If
 
         End If
@@ -20,14 +25,16 @@ Module ModKiboH2811Nara
         ' Excel works on the copy, so the template file is never modified.
         System.IO.File.Copy(szgSrcFullPath, szgDstFullPath)
 
+        Dim objExcel As Object = Nothing  'Excel決め打ち回避
         Try
-            Dim objExcel As Object  'Excel決め打ち回避
             ' If Excel.Application is not registered, CreateObject throws and the catch below
             ' shows the message.
             objExcel = CreateObject("Excel.Application")
             objExcel.workbooks.open(szgDstFullPath)
             FenvovexKeieiKiboH2811NaraExOut(objExcel, True)
+            objExcel.visible = True
         Catch ex As Exception
+            If objExcel IsNot Nothing Then objExcel.Quit()
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
         End Try
 
@@ -170,7 +177,7 @@ Module ModKiboH2811Nara
             SetStrCol(sheet, str, "BI", 32, 0, 2, 4)
             str = getItemData(szFnameSjis, "KNOkubun0")
             Select Case getStrLeft(str, 2)
-                Case "国土交通大臣"
+                Case "国土"
                     Add二重線(sheet, "BR33", "CG33")
                 Case "知事"
                     Add二重線(sheet, "BR32", "CG32")
@@ -206,7 +213,7 @@ Module ModKiboH2811Nara
                 End If
                 str = getItemData(szFnameSjis, "KNOkubun1")
                 Select Case getStrLeft(str, 2)
-                    Case "国土交通大臣"
+                    Case "国土"
                         Add二重線(sheet, "BR37", "CG37")
                     Case "知事"
                         Add二重線(sheet, "BR36", "CG36")
@@ -242,13 +249,17 @@ Module ModKiboH2811Nara
             SetStrColDate審査基準日(sheet, str, 39)
 
             str = getItemData(szFnameSjis, "sinseiKubun")
-            xlsWksheet.Cells(42, "AU") = str.Substring(0, 1)
+            If str.Length > 0 Then
+                xlsWksheet.Cells(42, "AU") = str.Substring(0, 1)
+            End If
             str = getItemData(szFnameSjis, "shoriKubun1")
             SetStrCol(sheet, str, "AU", 45, 0, 2, 4)
             str = getItemData(szFnameSjis, "shoriKubun2")
             SetStrCol(sheet, str, "BE", 45, 0, 2, 4)
             str = getItemData(szFnameSjis, "hojin")
-            xlsWksheet.Cells(49, "AU") = str.Substring(0, 1)
+            If str.Length > 0 Then
+                xlsWksheet.Cells(49, "AU") = str.Substring(0, 1)
+            End If
 
 
 
@@ -308,7 +319,11 @@ Module ModKiboH2811Nara
             str = getItemData(szFnameSjis, "yubin")
             SetStrCol(sheet, str, "AU", iRow1, iRow2, 3, 4)
             ' Skips the character at index 3, so "123-4567" is split into "123" and "4567".
-            str = str.Substring(4)
+            If str.Length > 4 Then
+                str = str.Substring(4)
+            Else
+                str = ""
+            End If
             SetStrCol(sheet, str, "BI", iRow1, iRow2, 4, 4)
 
             iRow1 = 79
@@ -650,13 +665,13 @@ Module ModKiboH2811Nara
         If i > 0 Then
             str1 = szStr.Substring(0, i - 1)
             str1 = Trim(str1)
-            str1.PadLeft(2, "0")
+            str1 = str1.PadLeft(2, "0")
             szStr = szStr.Substring(i)
         End If
         i = InStr(szStr, "月")
         If i > 0 Then
             str2 = szStr.Substring(0, i - 1)
-            str2.PadLeft(2, "0")
+            str2 = str2.PadLeft(2, "0")
             szStr = szStr.Substring(i)
         End If
 
@@ -664,7 +679,7 @@ Module ModKiboH2811Nara
         If i > 0 Then
 
             str3 = szStr.Substring(0, i - 1)
-            str3.PadLeft(2, "0")
+            str3 = str3.PadLeft(2, "0")
             szStr = szStr.Substring(i)
         End If
 
@@ -700,13 +715,13 @@ Module ModKiboH2811Nara
         If i > 0 Then
             str1 = szStr.Substring(0, i - 1)
             str1 = Trim(str1)
-            str1.PadLeft(2, "0")
+            str1 = str1.PadLeft(2, "0")
             szStr = szStr.Substring(i)
         End If
         i = InStr(szStr, "月")
         If i > 0 Then
             str2 = szStr.Substring(0, i - 1)
-            str2.PadLeft(2, "0")
+            str2 = str2.PadLeft(2, "0")
             szStr = szStr.Substring(i)
         End If
 
@@ -714,7 +729,7 @@ Module ModKiboH2811Nara
         If i > 0 Then
 
             str3 = szStr.Substring(0, i - 1)
-            str3.PadLeft(2, "0")
+            str3 = str3.PadLeft(2, "0")
             szStr = szStr.Substring(i)
         End If
 
