@@ -14,20 +14,31 @@ Module ModKiboH2811Siga
             End If
             ' File.Copy below does not overwrite an existing file, so the old output is deleted
             ' first. Choosing Cancel leaves the old file untouched.
-            System.IO.File.Delete(szgDstFullPath)
+            Try
+                System.IO.File.Delete(szgDstFullPath)
+            Catch ex As Exception
+                MsgBox("ファイルを削除できませんでした。", vbInformation, "エクセル出力")
+                Exit Sub
+            End Try
         End If
 
         System.IO.File.Copy(szgSrcFullPath, szgDstFullPath)
 
+        Dim objExcel As Object = Nothing
         Try
-            Dim objExcel As Object
             objExcel = CreateObject("Excel.Application")
 
             ' The copy is opened, never the template, so the template is not changed.
             objExcel.workbooks.open(szgDstFullPath)
             Call FenvovexKeieiKiboH2811SigaExOut(objExcel, True)
+            If objExcel.visible = False Then
+                Call QuitExcel(objExcel)
+            End If
 
         Catch ex As Exception
+            If objExcel IsNot Nothing Then
+                Call QuitExcel(objExcel)
+            End If
             ' The same message covers both Excel failing to start and any error while opening the
             ' workbook.
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
@@ -181,7 +192,7 @@ Module ModKiboH2811Siga
                 szItemData = ModExcel.getItemData(szFnameSjisTmp, "KNOkubun0")
                 szStr = getStrLeft(szItemData, 2)
                 Select Case szStr
-                    Case "国土交通大臣"
+                    Case "国土"
                         Call Add二重線(objSheet, "BR33", "CG33")
                     Case "知事"
                         Call Add二重線(objSheet, "BR32", "CG32")
@@ -238,7 +249,7 @@ Module ModKiboH2811Siga
                     szItemData = ModExcel.getItemData(szFnameSjisTmp, "KNOkubun1")
                     szStr = getStrLeft(szItemData, 2)
                     Select Case szStr
-                        Case "国土交通大臣"
+                        Case "国土"
                             Call Add二重線(objSheet, "BR37", "CG37")
                         Case "知事"
                             Call Add二重線(objSheet, "BR36", "CG36")
@@ -283,7 +294,9 @@ Module ModKiboH2811Siga
                 '新規　or 継続　or 更新
                 'H23から更新無し
                 szItemData = ModExcel.getItemData(szFnameSjisTmp, "sinseiKubun")
-                .Cells(42, "AU") = szItemData.Substring(0, 1)
+                If szItemData.Length > 0 Then
+                    .Cells(42, "AU") = szItemData.Substring(0, 1)
+                End If
                 '処理区分１ 新規 or 継続
                 szItemData = ModExcel.getItemData(szFnameSjisTmp, "shoriKubun1")
                 Call SetStrCol(objSheet, szItemData, "AU", 45, 0, 2, 4)
@@ -293,11 +306,13 @@ Module ModKiboH2811Siga
 
                 '法人種別
                 szItemData = ModExcel.getItemData(szFnameSjisTmp, "hojin")
-                .Cells(49, "AU") = szItemData.Substring(0, 1)
+                If szItemData.Length > 0 Then
+                    .Cells(49, "AU") = szItemData.Substring(0, 1)
+                End If
                 '資本金
                 szItemData = ModExcel.getItemData(szFnameSjisTmp, "sihonkin")
                 szItemData = szItemData.Replace(",", "")
-                szItemData = szItemData.PadLeft(10, vbNullChar)
+                szItemData = szItemData.PadLeft(10, " ")
                 Call SetStrColKingaku(objSheet, szItemData, "BP", 49)
                 '法人番号
                 szItemData = ModExcel.getItemData(szFnameSjisTmp, "hojinNo")
@@ -349,9 +364,9 @@ Module ModKiboH2811Siga
                 Call SetStrCol(objSheet, szItemData, "AU", iRow1, iRow2, 3, 4)
                 ' The first three characters of the postcode go to AU. Everything after the fourth
                 ' character goes to BI, which drops the fourth character; a value laid out as
-                ' 123-4567 gives 123 and 4567. The value must hold at least four characters, or
-                ' Substring throws.
-                szItemData = szItemData.Substring(4)
+                ' 123-4567 gives 123 and 4567. A value of four characters or fewer leaves BI
+                ' blank.
+                szItemData = If(szItemData.Length > 4, szItemData.Substring(4), "")
                 Call SetStrCol(objSheet, szItemData, "BI", iRow1, iRow2, 4, 4)
                 '電話
                 iRow1 = 79
