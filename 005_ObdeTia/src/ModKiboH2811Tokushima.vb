@@ -15,7 +15,12 @@ Module ModKiboH2811Tokushima
             Else
                 ' File.Copy is called without the overwrite flag, so it throws if the destination
                 ' still exists. The old file has to be deleted first.
-                System.IO.File.Delete(szgDstFullPath)
+                Try
+                    System.IO.File.Delete(szgDstFullPath)
+                Catch ex As Exception
+                    MsgBox("ファイルを上書きできませんでした。ファイルを閉じてから再度実行してください。", vbInformation, "エクセル出力")
+                    Exit Sub
+                End Try
             End If
         End If
 
@@ -30,6 +35,11 @@ Module ModKiboH2811Tokushima
             ' Passing True leaves Excel visible once the sheet is filled. The worker also accepts
             ' False so it can run hidden.
             FenvovexKeieiKiboH2811TokushimaExOut(objExcel, True)
+            ' The worker makes Excel visible only when the sheet was filled.
+            If objExcel.visible = False Then
+                objExcel.DisplayAlerts = False
+                objExcel.Quit()
+            End If
 
         Catch ex As Exception
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
@@ -187,7 +197,7 @@ Module ModKiboH2811Tokushima
                 Call SetStrCol(sheet, szText, "BH", 32, 0, 2, 4)
                 szText = getItemData(szFnameSjis, "KNOkubun0")
                 Select Case getStrLeft(szText, 2)
-                    Case "国土交通大臣"
+                    Case "国土"
                         Add二重線(sheet, "BR33", "CG33")
                     Case "知事"
                         Add二重線(sheet, "BR32", "CG32")
@@ -229,7 +239,7 @@ Module ModKiboH2811Tokushima
                     End If
                     szText = getItemData(szFnameSjis, "KNOkubun1")
                     Select Case getStrLeft(szText, 2)
-                        Case "国土交通大臣"
+                        Case "国土"
                             Add二重線(sheet, "BR37", "CG37")
                         Case "知事"
                             Add二重線(sheet, "BR36", "CG36")
@@ -265,7 +275,9 @@ Module ModKiboH2811Tokushima
                 Call SetStrColDate審査基準日(sheet, szText, 39)
 
                 szText = getItemData(szFnameSjis, "sinseiKubun")
-                .Cells(42, "AT") = szText.Substring(0, 1)
+                If szText.Length > 0 Then
+                    .Cells(42, "AT") = szText.Substring(0, 1)
+                End If
 
 
                 szText = getItemData(szFnameSjis, "shoriKubun1")
@@ -274,12 +286,14 @@ Module ModKiboH2811Tokushima
                 Call SetStrCol(sheet, szText, "BE", 45, 0, 2, 4)
 
                 szText = getItemData(szFnameSjis, "hojin")
-                .Cells(49, "AT") = szText.Substring(0, 1)
+                If szText.Length > 0 Then
+                    .Cells(49, "AT") = szText.Substring(0, 1)
+                End If
                 szText = getItemData(szFnameSjis, "sihonkin")
                 szText = szText.Replace(",", "")
                 ' Padding to 10 lines the digits up with the ten-cell amount grid, where the last
                 ' character lands in the last cell.
-                szText = szText.PadLeft(10, vbNullChar)
+                szText = szText.PadLeft(10, " ")
                 Call SetStrColKingaku(sheet, szText, "BO", 49)
                 szText = getItemData(szFnameSjis, "hojinNo")
                 Call SetStrCol(sheet, szText, "DS", 49, 0, 13, 4)
@@ -339,7 +353,11 @@ Module ModKiboH2811Tokushima
                 Call SetStrCol(sheet, szText, "AT", iRow, iGyo, 3, 4)
                 ' Index 3 is skipped as the separator. For example "123-4567" gives "123" and then
                 ' "4567".
-                szText = szText.Substring(4)
+                If szText.Length >= 4 Then
+                    szText = szText.Substring(4)
+                Else
+                    szText = ""
+                End If
                 Call SetStrCol(sheet, szText, "BH", iRow, iGyo, 4, 4)
 
 
@@ -495,17 +513,17 @@ Module ModKiboH2811Tokushima
                     Case Else
 
                         szText = getItemData(szFnameSjis, "tantoBusho")
-                        .range("O166:BF166").Merge()
-                        .cells(166, "O").Value = szText
+                        .range("O" & 166 + k & ":BF" & 166 + k).Merge()
+                        .cells(166 + k, "O").Value = szText
                         szText = getItemData(szFnameSjis, "tantoName")
-                        .range("CC166:DQ166").Merge()
-                        .cells(166, "CC").Value = szText
+                        .range("CC" & 166 + k & ":DQ" & 166 + k).Merge()
+                        .cells(166 + k, "CC").Value = szText
                         szText = getItemData(szFnameSjis, "tantoTel")
-                        .range("EN166:GC166").Merge()
-                        .cells(166, "EN").Value = szText
+                        .range("EN" & 166 + k & ":GC" & 166 + k).Merge()
+                        .cells(166 + k, "EN").Value = szText
                         szText = getItemData(szFnameSjis, "tantoFax")
-                        .range("Y168:BF168").Merge()
-                        .cells(168, "Y").Value = szText
+                        .range("Y" & 168 + k & ":BF" & 168 + k).Merge()
+                        .cells(168 + k, "Y").Value = szText
                 End Select
 
             End With
