@@ -12,20 +12,25 @@ Module ModKiboH2811Tokyo
             Exit Sub
         End If
 
-        If System.IO.File.Exists(szgDstFullPath) Then
-            If (MsgBox("すでにファイルがあります。上書きしていいですか？", MsgBoxStyle.OkCancel, "エクセル出力") = MsgBoxResult.Cancel) Then
-                Exit Sub
-            Else
-                System.IO.File.Delete(szgDstFullPath)
+        Try
+            If System.IO.File.Exists(szgDstFullPath) Then
+                If (MsgBox("すでにファイルがあります。上書きしていいですか？", MsgBoxStyle.OkCancel, "エクセル出力") = MsgBoxResult.Cancel) Then
+                    Exit Sub
+                Else
+                    System.IO.File.Delete(szgDstFullPath)
+                End If
             End If
-        End If
-        System.IO.File.Copy(szgSrcFullPath, szgDstFullPath)
+            System.IO.File.Copy(szgSrcFullPath, szgDstFullPath)
+        Catch ex As Exception
+            MsgBox("ファイルを作成できませんでした。ファイルが開かれていないか確認してください。", MsgBoxStyle.Information, "エクセル出力")
+            Exit Sub
+        End Try
 
         Try
 
             ' Late-bound COM object: members are resolved at run time, so a misspelled member
-            ' fails only when that line runs. Excel is left open for the user and is not saved or
-            ' closed here.
+            ' fails only when that line runs. Excel is left open for the user and is not saved
+            ' here; when the transfer did not make it visible, it is quit without saving.
             Dim xlObj
             'Excelオブジェクト作成
             xlObj = CreateObject("Excel.Application")
@@ -35,6 +40,10 @@ Module ModKiboH2811Tokyo
 
             'データ転送
             Call FenvovexKeieiKiboH2811TokyoExOut(xlObj, True)
+            If Not xlObj.visible Then
+                xlObj.DisplayAlerts = False
+                xlObj.Quit()
+            End If
 
 
         Catch ex As Exception
@@ -196,7 +205,7 @@ Module ModKiboH2811Tokyo
             Call SetStrCol(xlSheet, szWk, "BI", 32, 0, 2, 4)
             szWk = ModExcel.getItemData(szFnameSjis, "KNOkubun0")
             Select Case ModString.getStrLeft(szWk, 2)
-                Case "国土交通大臣"
+                Case "国土"
                     Add二重線(xlSheet, "BR33", "CG33")
                 Case "知事"
                     Add二重線(xlSheet, "BR32", "CG32")
@@ -239,7 +248,7 @@ Module ModKiboH2811Tokyo
                 End If
                 szWk = ModExcel.getItemData(szFnameSjis, "KNOkubun1")
                 Select Case ModString.getStrLeft(szWk, 2)
-                    Case "国土交通大臣"
+                    Case "国土"
                         Add二重線(xlSheet, "BR37", "CG37")
                     Case "知事"
                         Add二重線(xlSheet, "BR36", "CG36")
@@ -274,16 +283,16 @@ Module ModKiboH2811Tokyo
             szWk = ModExcel.getItemData(szFnameSjis, "sinDate")
             SetStrColDate審査基準日(xlSheet, szWk, 39)
             szWk = ModExcel.getItemData(szFnameSjis, "sinseiKubun")
-            sheet.Cells(42, "AU") = szWk.Substring(0, 1)
+            sheet.Cells(42, "AU") = Left(szWk, 1)
             szWk = ModExcel.getItemData(szFnameSjis, "shoriKubun1")
             Call SetStrCol(xlSheet, szWk, "AU", 45, 0, 2, 4)
             szWk = ModExcel.getItemData(szFnameSjis, "shoriKubun2")
             Call SetStrCol(xlSheet, szWk, "BE", 45, 0, 2, 4)
             szWk = ModExcel.getItemData(szFnameSjis, "hojin")
-            sheet.Cells(49, "AU") = szWk.Substring(0, 1)
+            sheet.Cells(49, "AU") = Left(szWk, 1)
             szWk = ModExcel.getItemData(szFnameSjis, "sihonkin")
             szWk = szWk.Replace(",", "")
-            szWk = szWk.PadLeft(10, Chr(0))
+            szWk = szWk.PadLeft(10, " ")
             Call SetStrColKingaku(xlSheet, szWk, "BP", 49)
             szWk = ModExcel.getItemData(szFnameSjis, "hojinNo")
             ' Merge first so that writing to the top-left cell fills the whole merged area.
@@ -324,11 +333,11 @@ Module ModKiboH2811Tokyo
             iRow = 79 : jRow = 0
             '郵便番号
             szWk = ModExcel.getItemData(szFnameSjis, "yubin")
-            ' The first three characters go to AU. Substring(4) then skips the fourth character
-            ' and sends the rest to BI, so "123-4567" gives 123 and 4567. The value must be at
-            ' least four characters long.
+            ' The first three characters go to AU. Mid(szWk, 5) then skips the fourth character
+            ' and sends the rest to BI, so "123-4567" gives 123 and 4567. A shorter value leaves
+            ' the BI boxes blank.
             Call SetStrCol(xlSheet, szWk, "AU", iRow, jRow, 3, 4)
-            szWk = szWk.Substring(4)
+            szWk = Mid(szWk, 5)
             Call SetStrCol(xlSheet, szWk, "BI", iRow, jRow, 4, 4)
             iRow = 79 : jRow = 0
             '電話番号
@@ -642,9 +651,8 @@ Module ModKiboH2811Tokyo
     End Sub
     ''' <summary>
     ''' Accepts either a date Excel/VB can parse, converted to a 和暦 string, or a 和暦 string already.
-    ''' The era name is removed and the text is split at 年, 月 and 日, so "12年3月4日" gives 12, 3 and 4,
-    ''' written two boxes each at BB, BM and BX. A one-digit part fills the first box and clears the
-    ''' second.
+    ''' The era name is removed and the text is split at 年, 月 and 日, so "12年3月4日" gives 12, 03 and
+    ''' 04, written two boxes each at BB, BM and BX. A one-digit part is zero-filled to two boxes.
     ''' </summary>
     Private Sub SetStrColDate審査基準日(ByRef sheet As Object, szStr As String, iRow As Long)
         Dim iPos As Integer = 0
@@ -666,19 +674,19 @@ Module ModKiboH2811Tokyo
         If iPos > 0 Then
             szWareki = szStr.Substring(0, iPos - 1)
             szWareki = Trim(szWareki)
-            szWareki.PadLeft(2, "0")
+            szWareki = szWareki.PadLeft(2, "0")
             szStr = szStr.Substring(iPos)
         End If
         iPos = InStr(szStr, "月")
         If iPos > 0 Then
             szTuki = szStr.Substring(0, iPos - 1)
-            szTuki.PadLeft(2, "0")
+            szTuki = szTuki.PadLeft(2, "0")
             szStr = szStr.Substring(iPos)
         End If
         iPos = InStr(szStr, "日")
         If iPos > 0 Then
             szHi = szStr.Substring(0, iPos - 1)
-            szHi.PadLeft(2, "0")
+            szHi = szHi.PadLeft(2, "0")
             szStr = szStr.Substring(iPos)
         End If
         Call SetStrCol(sheet, szWareki, "BB", iRow, 0, 2, 4)
@@ -709,19 +717,19 @@ Module ModKiboH2811Tokyo
         If iPos > 0 Then
             szWareki = szStr.Substring(0, iPos - 1)
             szWareki = Trim(szWareki)
-            szWareki.PadLeft(2, "0")
+            szWareki = szWareki.PadLeft(2, "0")
             szStr = szStr.Substring(iPos)
         End If
         iPos = InStr(szStr, "月")
         If iPos > 0 Then
             szTuki = szStr.Substring(0, iPos - 1)
-            szTuki.PadLeft(2, "0")
+            szTuki = szTuki.PadLeft(2, "0")
             szStr = szStr.Substring(iPos)
         End If
         iPos = InStr(szStr, "日")
         If iPos > 0 Then
             szHi = szStr.Substring(0, iPos - 1)
-            szHi.PadLeft(2, "0")
+            szHi = szHi.PadLeft(2, "0")
             szStr = szStr.Substring(iPos)
         End If
         Call SetStrCol(sheet, szWareki, "ES", iRow, 0, 2, 4)
