@@ -12,16 +12,28 @@ Module ModKiboH2811Wakayama
         ' destination exists. Cancel leaves the existing file as it is.
         If System.IO.File.Exists(szgDstFullPath) = True Then
             If MsgBox("すでにファイルがあります。上書きしていいですか？", MsgBoxStyle.OkCancel, "エクセル出力") = MsgBoxResult.Cancel Then Exit Sub
-            System.IO.File.Delete(szgDstFullPath)
+            Try
+                System.IO.File.Delete(szgDstFullPath)
+            Catch ex As Exception
+                MsgBox("ファイルを削除できませんでした。", MsgBoxStyle.Information, "エクセル出力")
+                Exit Sub
+            End Try
         End If
         System.IO.File.Copy(szgSrcFullPath, szgDstFullPath)
+        Dim obj As Object = Nothing
         Try
-            Dim obj As Object
             obj = CreateObject("Excel.Application")
             obj.workbooks.open(szgDstFullPath)
             FenvovexKeieiKiboH2811WakayamaExOut(obj, True)
+            obj.visible = True
         Catch ex As Exception
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+            If obj IsNot Nothing Then
+                Try
+                    obj.quit()
+                Catch
+                End Try
+            End If
         End Try
     End Sub
 
@@ -150,7 +162,7 @@ Module ModKiboH2811Wakayama
                 ' A match strikes the opposite row: row 32 for 知事 and row 33 for the minister. No
                 ' match leaves both rows unstruck.
                 Select Case getStrLeft(szItemData, 2)
-                    Case "国土交通大臣"
+                    Case "国土"
                         Add二重線(sheet, "BR33", "CG33")
                     Case "知事"
                         Add二重線(sheet, "BR32", "CG32")
@@ -188,7 +200,7 @@ Module ModKiboH2811Wakayama
                     End If
                     szItemData = ModExcel.getItemData(szFnameSjis, "KNOkubun1")
                     Select Case getStrLeft(szItemData, 2)
-                        Case "国土交通大臣"
+                        Case "国土"
                             Add二重線(sheet, "BR37", "CG37")
                         Case "知事"
                             Add二重線(sheet, "BR36", "CG36")
@@ -221,23 +233,21 @@ Module ModKiboH2811Wakayama
                 End If
                 szItemData = ModExcel.getItemData(szFnameSjis, "sinDate")
                 SetStrColDate審査基準日(sheet, szItemData, 39)
-                ' Unlike the earlier read of this key, this assumes a non-empty value. An empty
-                ' value throws and the outer handler stops filling the remaining fields.
+                ' Only the first character is written; an empty value leaves the cell blank.
                 szItemData = ModExcel.getItemData(szFnameSjis, "sinseiKubun")
-                .Cells(42, "AU") = szItemData.Substring(0, 1)
+                .Cells(42, "AU") = Left(szItemData, 1)
                 szItemData = ModExcel.getItemData(szFnameSjis, "shoriKubun1")
                 SetStrCol(sheet, szItemData, "AU", 45, 0, 2, 4)
                 szItemData = ModExcel.getItemData(szFnameSjis, "shoriKubun2")
                 SetStrCol(sheet, szItemData, "BE", 45, 0, 2, 4)
 
                 szItemData = ModExcel.getItemData(szFnameSjis, "hojin")
-                ' Also assumes a non-empty value; an empty value throws.
-                .Cells(49, "AU") = szItemData.Substring(0, 1)
+                .Cells(49, "AU") = Left(szItemData, 1)
                 szItemData = ModExcel.getItemData(szFnameSjis, "sihonkin")
                 ' Commas are removed and the value is padded to ten characters so the last digit
                 ' falls in the last box.
                 szItemData = szItemData.Replace(",", "")
-                szItemData = szItemData.PadLeft(10, Microsoft.VisualBasic.ChrW(0))
+                szItemData = szItemData.PadLeft(10, " ")
                 SetStrColKingaku(sheet, szItemData, "BP", 49)
                 szItemData = ModExcel.getItemData(szFnameSjis, "hojinNo")
                 SetStrCol(sheet, szItemData, "DT", 49, 0, 13, 4)
@@ -272,8 +282,8 @@ Module ModKiboH2811Wakayama
                 szItemData = ModExcel.getItemData(szFnameSjis, "yubin")
                 SetStrCol(sheet, szItemData, "AU", iStart, istart2, 3, 4)
                 ' The first three characters go to AU, and the rest from index 4 go to BI, so
-                ' "123-4567" gives 123 and 4567. A value shorter than four characters throws here.
-                szItemData = szItemData.Substring(4)
+                ' "123-4567" gives 123 and 4567. A value with nothing after index 3 leaves the BI boxes blank.
+                If szItemData.Length >= 4 Then szItemData = szItemData.Substring(4) Else szItemData = ""
                 SetStrCol(sheet, szItemData, "BI", iStart, istart2, 4, 4)
                 iStart = 79 : istart2 = 0
                 szItemData = ModExcel.getItemData(szFnameSjis, "tel")
