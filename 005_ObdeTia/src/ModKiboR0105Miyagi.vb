@@ -199,7 +199,7 @@ Module ModKiboR0105Miyagi
 
                     Case Else
                         Select Case getStrLeft(szItemdata, 2)
-                            Case "国土交通大臣"
+                            Case "国土"
                                 Add二重線(shtFenvovex, "BQ33", "CF33")
                             Case "知事"
                                 Add二重線(shtFenvovex, "BQ32", "CF32")
@@ -263,7 +263,7 @@ Module ModKiboR0105Miyagi
                     End If
                     szItemdata = getItemData(szFnameSjis, "KNOkubun1")
                     Select Case getStrLeft(szItemdata, 2)
-                        Case "国土交通大臣"
+                        Case "国土"
                             Add二重線(shtFenvovex, "BQ37", "CF37")
                         Case "知事"
                             Add二重線(shtFenvovex, "BQ36", "CF36")
@@ -312,8 +312,8 @@ Module ModKiboR0105Miyagi
                 '審査基準
                 szItemdata = getItemData(szFnameSjis, "sinseiKubun")
                 ' Takes the first character of the same sinseiKubun key used for 申請区分. An empty
-                ' value raises an exception, which ends the fill through the Catch below.
-                .Cells(42, "AT") = szItemdata.Substring(0, 1)
+                ' value leaves the cell blank.
+                .Cells(42, "AT") = Left(szItemdata, 1)
 
                 '処理区分
                 szItemdata = getItemData(szFnameSjis, "shoriKubun1")
@@ -325,15 +325,12 @@ Module ModKiboR0105Miyagi
 
                 '4 - 5 建設業を営む法人
                 szItemdata = getItemData(szFnameSjis, "hojin")
-                ' As above, an empty hojin value raises an exception here.
-                .Cells(48, "AT") = szItemdata.Substring(0, 1)
+                .Cells(48, "AT") = Left(szItemdata, 1)
 
                 '①資本金額（法人のみ）
                 szItemdata = getItemData(szFnameSjis, "sihonkin")
                 szItemdata = szItemdata.Replace(",", "")
-                ' Pads with Chr(0) characters, not spaces, so the leading cells receive that
-                ' character.
-                szItemdata = szItemdata.PadLeft(10, Chr(0))
+                szItemdata = szItemdata.PadLeft(10, " ")
                 SetStrColKingaku(shtFenvovex, szItemdata, "BP", 48)
 
                 '②法人番号（法人のみ）
@@ -395,8 +392,12 @@ Module ModKiboR0105Miyagi
                 szItemdata = getItemData(szFnameSjis, "yubin")
                 SetStrCol(shtFenvovex, szItemdata, "AT", k, i, 3, 4)
                 ' Assumes a separator at index 3: "123-4567" puts "123" under AT and "4567" under
-                ' BH. A value shorter than 4 characters raises an exception here.
-                szItemdata = szItemdata.Substring(4)
+                ' BH. A value shorter than 4 characters leaves the BH cells blank.
+                If szItemdata.Length >= 4 Then
+                    szItemdata = szItemdata.Substring(4)
+                Else
+                    szItemdata = ""
+                End If
                 SetStrCol(shtFenvovex, szItemdata, "BH", k, i, 4, 4)
 
                 k = 78
