@@ -16,7 +16,12 @@ Module ModKiboR0501Kyoto
             If MsgBox("すでにファイルがあります。上書きしていいですか？", MsgBoxStyle.OkCancel, "エクセル出力") = MsgBoxResult.Cancel Then
                 Exit Sub
             Else
-                System.IO.File.Delete(szgDstFullPath)
+                Try
+                    System.IO.File.Delete(szgDstFullPath)
+                Catch ex As Exception
+                    MsgBox("ファイルを削除できませんでした。", MsgBoxStyle.Information, "エクセル出力")
+                    Exit Sub
+                End Try
             End If
         End If
         System.IO.File.Copy(szgSrcFullPath, szgDstFullPath)
@@ -221,7 +226,7 @@ Module ModKiboR0501Kyoto
                 Case "新潟県", "鹿児島県", "京都府"
                 Case Else
                     Select Case getStrLeft(vData, 2)
-                        Case "国土交通大臣"
+                        Case "国土"
                             Add二重線(ExSheet, "BR33", "CG33")
 
                         Case "知事"
@@ -314,9 +319,8 @@ Module ModKiboR0501Kyoto
 
             '（両）届出者（大臣・国交省・都道府県）
             vData = ModExcel.getItemData(szFnameSjis, "sinseiKubun")
-            ' Only the first character is written. An empty value makes Substring throw, which
-            ' ends the fill in the catch.
-            ExSheet.Cells(42, "AU") = vData.Substring(0, 1)
+            ' Only the first character is written. An empty value leaves the cell blank.
+            ExSheet.Cells(42, "AU") = Left(vData, 1)
 
             '（両）処理区分 変更:2、新規:1
             vData = ModExcel.getItemData(szFnameSjis, "shoriKubun1")
@@ -327,15 +331,14 @@ Module ModKiboR0501Kyoto
 
             '（前）株式会社:0, （中）:1, （後）:2, （合）:3
             vData = ModExcel.getItemData(szFnameSjis, "hojin")
-            ExSheet.Cells(49, "AU") = vData.Substring(0, 1)
+            ExSheet.Cells(49, "AU") = Left(vData, 1)
 
             '４）資本金額
             vData = ModExcel.getItemData(szFnameSjis, "sihonkin")
             'もしカンマがあったら、消す。
             vData = vData.Replace(",", "")
-            ' The value is padded to 10 characters with NUL characters, unlike the other amounts,
-            ' which are padded with spaces.
-            vData = vData.PadLeft(10, vbNullChar)
+            ' The value is padded to 10 characters with spaces, like the other amounts.
+            vData = vData.PadLeft(10, " ")
             '１行にひとつひとつ入れる。
             SetStrColKingaku(ExSheet, vData, "BP", 49)
 
@@ -392,9 +395,9 @@ Module ModKiboR0501Kyoto
             vData = ModExcel.getItemData(szFnameSjis, "yubin")
             SetStrCol(ExSheet, vData, "AU", CrntRow, iKRow, 3, 4)
             ' The first 3 characters go to AU, and the text after the fourth character goes to BI.
-            ' For example, "123-4567" gives "123" and "4567". A value shorter than 4 characters
-            ' makes Substring throw.
-            vData = vData.Substring(4)
+            ' For example, "123-4567" gives "123" and "4567". A value shorter than 5 characters
+            ' leaves BI blank.
+            vData = Mid(vData, 5)
             SetStrCol(ExSheet, vData, "BI", CrntRow, iKRow, 4, 4)
 
             CrntRow = 79
