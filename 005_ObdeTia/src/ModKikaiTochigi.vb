@@ -156,7 +156,7 @@ Module ModKikaiTochigi
 
         Catch ex As Exception
             ' Every failure lands here, including a missing template sheet.
-            MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+            MsgBox("エクセル出力中にエラーが発生しました。" & vbCrLf & ex.Message, MsgBoxStyle.Critical, "エクセル出力")
         End Try
 
     End Sub
