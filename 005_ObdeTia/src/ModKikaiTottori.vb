@@ -214,6 +214,7 @@ Module ModKikaiTottori
         ' For example, "平成 5年 3月" gives year "05" and month "03". When there is no 年, the year
         ' stays blank and 月 is searched in the whole string.
         szStr = szStr.Replace("平成", "")
+        szStr = szStr.Replace("令和", "")
         szStr = Trim(szStr)
 
         '年
@@ -229,6 +230,7 @@ Module ModKikaiTottori
         iIdx = InStr(szStr, "月")
         If iIdx > 0 Then
             szMonth = szStr.Substring(0, iIdx - 1)
+            szMonth = Trim(szMonth)
             szMonth = szMonth.PadLeft(2, "0"c)
             szStr = szStr.Substring(iIdx)
         End If
