@@ -33,8 +33,8 @@ Module ModKikaiYamagata
 
             sheet = objExcel.sheets(szSheetName)
 
-            'セルB10：AH38の範囲を設定する
-            sheet.Range("B10:AH38").ShrinkToFit = True
+            'セルB10：AH39の範囲を設定する
+            sheet.Range("B10:AH39").ShrinkToFit = True
 
             '事業所-----------------------------------------------------------------
             workStr = ModExcel.getItemData(szFnameSjis, "corp")
@@ -64,7 +64,7 @@ Module ModKikaiYamagata
 
             '車両No.---------------------------------------------------------------
             Dim row As Integer = 10
-            ' Fifteen vehicles, two sheet rows each: rows 10 to 38, the same block that is set to
+            ' Fifteen vehicles, two sheet rows each: rows 10 to 39, the same block that is set to
             ' shrink-to-fit.
             For iCount2 = 0 To 14
                 ' icount stays 0 here, so only keys k0 to k14 are read. For icount 1 and iCount2
