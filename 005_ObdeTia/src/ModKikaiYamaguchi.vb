@@ -273,13 +273,13 @@ Module ModKikaiYamaguchi
 		If i > 0 Then
 			szYear = szStr.Substring(0, i - 1)
 			szYear = Trim(szYear)
-			szYear.PadLeft(2, "0")
+			szYear = szYear.PadLeft(2, "0")
 			szStr = szStr.Substring(i)
 		End If
 		i = InStr(szStr, "月")
 		If i > 0 Then
 			szMonth = szStr.Substring(0, i - 1)
-			szMonth.PadLeft(2, "0")
+			szMonth = szMonth.PadLeft(2, "0")
 			szStr = szStr.Substring(i)
 		End If
 
@@ -312,19 +312,19 @@ Module ModKikaiYamaguchi
 		If i > 0 Then
 			szYear = szStr.Substring(0, i - 1)
 			szYear = Trim(szYear)
-			szYear.PadLeft(2, "0")
+			szYear = szYear.PadLeft(2, "0")
 			szStr = szStr.Substring(i)
 		End If
 		i = InStr(szStr, "月")
 		If i > 0 Then
 			szMonth = szStr.Substring(0, i - 1)
-			szMonth.PadLeft(2, "0")
+			szMonth = szMonth.PadLeft(2, "0")
 			szStr = szStr.Substring(i)
 		End If
 		i = InStr(szStr, "日")
 		If i > 0 Then
 			szDay = szStr.Substring(0, i - 1)
-			szDay.PadLeft(2, "0")
+			szDay = szDay.PadLeft(2, "0")
 			szStr = szStr.Substring(i)
 		End If
 
