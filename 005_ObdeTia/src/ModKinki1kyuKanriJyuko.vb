@@ -26,7 +26,12 @@ Module ModKinki1kyuKanriJyuko
                 Exit Sub
             Else
                 ' File.Copy below does not overwrite, so the old file must be gone first.
-                System.IO.File.Delete(szgDstFullPath)
+                Try
+                    System.IO.File.Delete(szgDstFullPath)
+                Catch ex As Exception
+                    MsgBox("ファイルを上書きできませんでした。ファイルを閉じてから再度実行してください。", MsgBoxStyle.Information, "エクセル出力")
+                    Exit Sub
+                End Try
             End If
         End If
 
@@ -65,6 +70,7 @@ Module ModKinki1kyuKanriJyuko
         ModFolder.AppendBackslash(szFname)
         szFname = szFname & "tempSjis.txt"
         If System.IO.File.Exists(szFname) = False Then
+            Call QuitExcel(objExcel)
             MsgBox("ファイルがありません（" & szFname & "）", MsgBoxStyle.Information, "エクセル出力")
             Exit Sub
         End If
@@ -221,6 +227,7 @@ Module ModKinki1kyuKanriJyuko
             End If
 
         Catch ex As Exception
+            Call QuitExcel(objExcel)
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
             Exit Sub
         End Try
