@@ -26,7 +26,12 @@ Module ModKinkiEngMeibo200ExOut
 	            Exit Sub
 	        End If
 	        ' File.Copy below does not overwrite, so the existing file must be removed first.
-	        System.IO.File.Delete(szgDstFullPath)
+	        Try
+	            System.IO.File.Delete(szgDstFullPath)
+	        Catch ex As Exception
+	            MsgBox("ファイルを上書きできませんでした（" & szgDstFullPath & "）", MsgBoxStyle.Information, "エクセル出力")
+	            Exit Sub
+	        End Try
 	    End If
 
 	    System.IO.File.Copy(szgSrcFullPath, szgDstFullPath)
@@ -50,6 +55,11 @@ Module ModKinkiEngMeibo200ExOut
         szFsjis = szFsjis & "tempSjis.txt"
         If System.IO.File.Exists(szFsjis) = False Then '2015/08/17
             MsgBox("ファイルがありません（" & szFsjis & "）", MsgBoxStyle.Information, "エクセル出力")
+            Try
+                objExcel.DisplayAlerts = False
+                objExcel.Quit()
+            Catch
+            End Try
             Exit Sub
         End If
 
@@ -200,6 +210,11 @@ Module ModKinkiEngMeibo200ExOut
 
 		Catch ex As Exception
 			MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+			Try
+				objExcel.DisplayAlerts = False
+				objExcel.Quit()
+			Catch
+			End Try
 		End Try
 	End Sub
 	
