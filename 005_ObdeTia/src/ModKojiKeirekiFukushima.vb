@@ -26,7 +26,12 @@ Module ModKojiKeirekiFukushima
             Else
                 ' File.Copy below is called without overwrite and throws if the destination
                 ' exists, so the old file is removed first.
-                System.IO.File.Delete(szgDstFullPath)
+                Try
+                    System.IO.File.Delete(szgDstFullPath)
+                Catch ex As Exception
+                    MsgBox("ファイルを上書きできませんでした。開いている場合は閉じてください。", MsgBoxStyle.Information, "エクセル出力")
+                    Exit Sub
+                End Try
             End If
         End If
         ' Only the copy is opened and filled, so the template file is left unchanged.
@@ -70,6 +75,8 @@ Module ModKojiKeirekiFukushima
         szSrcFullPathSjis &= "tempSjis.txt"
         If Not System.IO.File.Exists(szSrcFullPathSjis) Then
             MsgBox("ファイルがありません（" & szSrcFullPathSjis & "）", MsgBoxStyle.Information, "エクセル出力")
+            objExcel.DisplayAlerts = False
+            objExcel.Quit()
             Exit Sub
         End If
         Try
@@ -141,7 +148,7 @@ Module ModKojiKeirekiFukushima
                             '発注者
                             szData = "r" & iRowOffset & "c7"
                             szCompName = getItemData(szSrcFullPathSjis, szData)
-                            If szData.Length > 0 Then
+                            If szCompName.Length > 0 Then
                                 .Cells(iRowAct, "B") = szCompName
                                 .range("B" & iRowAct).HorizontalAlignment = xlCenter
                             End If
@@ -311,6 +318,7 @@ Module ModKojiKeirekiFukushima
                 objExcel.visible = True
             End If
         Catch ex As Exception
+            objExcel.visible = True
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
         End Try
     End Sub
