@@ -16,7 +16,12 @@ Module ModKojiKeirekiHokkaido
                       MsgBoxStyle.OkCancel, "エクセル出力") = MsgBoxResult.Cancel Then
                 Exit Sub
             Else
-                System.IO.File.Delete(szgDstFullPath)
+                Try
+                    System.IO.File.Delete(szgDstFullPath)
+                Catch ex As Exception
+                    MsgBox("ファイルを上書きできませんでした。開いている場合は閉じてください。", MsgBoxStyle.Information, "エクセル出力")
+                    Exit Sub
+                End Try
             End If
         End If
         '作成日：2017/02/13
@@ -64,6 +69,7 @@ Module ModKojiKeirekiHokkaido
         If System.IO.File.Exists(sztmpFilename) = False Then
             MsgBox("ファイルがありません（" & sztmpFilename & "）",
                    MsgBoxStyle.Information, "エクセル出力")
+            ExcelQuit(objExcel)
             Exit Sub
         End If
 
@@ -134,7 +140,7 @@ Module ModKojiKeirekiHokkaido
                             '職名　2017/02/13
                             szStr = "r" & iItem & "c7"
                             szKonKaisya = getItemData(sztmpFilename, szStr)
-                            If szStr.Length > 0 Then
+                            If szKonKaisya.Length > 0 Then
                                 obj.Cells(iRow, "H") = szKonKaisya
 
                                 .Range("H" & iRow).HorizontalAlignment = xlCenter
@@ -292,9 +298,17 @@ Module ModKojiKeirekiHokkaido
         Catch ex As Exception
 
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+            ExcelQuit(objExcel)
             Exit Sub
         End Try
 
+    End Sub
+    Private Sub ExcelQuit(ByRef objExcel As Object)
+        Try
+            objExcel.DisplayAlerts = False
+            objExcel.Quit()
+        Catch
+        End Try
     End Sub
     '経歴書のシェイプの描画　2017/02/13
     Private Sub AddCriclePC(ByRef sheet As Object)

@@ -42,6 +42,13 @@ Public Class Application
             End If
         End Set
     End Property
+
+    Public Property DisplayAlerts As Boolean = True
+
+    ''' <summary>Quitting closes the workbooks without saving them.</summary>
+    Public Sub Quit()
+        Workbooks.List.Clear()
+    End Sub
 End Class
 
 Public Class Workbooks
