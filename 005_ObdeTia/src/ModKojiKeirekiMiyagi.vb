@@ -23,7 +23,12 @@ Module ModKojiKeirekiMiyagi
             If MsgBox("すでにファイルがあります。上書きしていいですか？", MsgBoxStyle.OkCancel, "エクセル出力") = MsgBoxResult.Cancel Then
                 Exit Sub
             End If
-            IO.File.Delete(szgDstFullPath)
+            Try
+                IO.File.Delete(szgDstFullPath)
+            Catch ex As Exception
+                MsgBox("ファイルを上書きできませんでした。開いている場合は閉じてください。", MsgBoxStyle.Information, "エクセル出力")
+                Exit Sub
+            End Try
         End If
         IO.File.Copy(szgSrcFullPath, szgDstFullPath)
 
@@ -51,6 +56,8 @@ Module ModKojiKeirekiMiyagi
         If Not IO.File.Exists(szSjisTmp) Then
             'ファイルがなければ、エラー終了
             MsgBox("ファイルがありません（" & szSjisTmp & "）", MsgBoxStyle.Information, "エクセル出力")
+            objExcel.DisplayAlerts = False
+            objExcel.Quit()
             Exit Sub
         End If
         Dim szSheetName = szgSheetNameOrg
@@ -323,6 +330,8 @@ Module ModKojiKeirekiMiyagi
             End If
         Catch ex As Exception
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+            objExcel.DisplayAlerts = False
+            objExcel.Quit()
         End Try
     End Sub
 
