@@ -13,7 +13,12 @@ Module ModKojikeirekiEhime
         ' An existing output is deleted only after OK. Cancel leaves it as it is.
         If System.IO.File.Exists(szgDstFullPath) = True Then
             If MsgBox("すでにファイルがあります。上書きしていいですか？", MsgBoxStyle.OkCancel, "エクセル出力") = MsgBoxResult.Cancel Then Exit Sub
-            System.IO.File.Delete(szgDstFullPath)
+            Try
+                System.IO.File.Delete(szgDstFullPath)
+            Catch ex As Exception
+                MsgBox("ファイルを上書きできませんでした。開いている場合は閉じてください。", MsgBoxStyle.Information, "エクセル出力")
+                Exit Sub
+            End Try
         End If
 
         ' The template is copied, so the source file is never opened for writing.
@@ -41,6 +46,8 @@ Module ModKojikeirekiEhime
         ' written.
         If System.IO.File.Exists(szTmpFolder) = False Then
             MsgBox("ファイルがありません（" & szTmpFolder & "）", MsgBoxStyle.Information, "エクセル出力")
+            objExcel.DisplayAlerts = False
+            objExcel.Quit()
             Exit Sub
         End If
 
@@ -120,7 +127,7 @@ Module ModKojikeirekiEhime
                             szUchiwake = getItemData(szTmpFolder, szItemData)
                             ' szUchiwake is kept after this block because the subtotals below
                             ' compare against it.
-                            If szItemData.Length > 0 Then
+                            If szUchiwake.Length > 0 Then
                                 .Cells(iRowStart, "B") = szUchiwake
                                 .range("B" & iRowStart).HorizontalAlignment = xlCenter
                             End If
@@ -276,6 +283,8 @@ Module ModKojikeirekiEhime
             End If
         Catch ex As Exception
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+            objExcel.DisplayAlerts = False
+            objExcel.Quit()
         End Try
     End Sub
     Private Sub AddCriclePC(ByRef sheet)
