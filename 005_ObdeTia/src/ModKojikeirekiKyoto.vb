@@ -23,16 +23,21 @@ Module ModKojikeirekiKyoto
             Exit Sub
         End If
 
-        If System.IO.File.Exists(szgDstFullPath) Then
-            If MsgBox("すでにファイルがあります。上書きしていいですか？", MsgBoxStyle.OkCancel, "エクセル出力") = MsgBoxResult.Cancel Then
-                Exit Sub
-            Else
-                System.IO.File.Delete(szgDstFullPath)
+        Try
+            If System.IO.File.Exists(szgDstFullPath) Then
+                If MsgBox("すでにファイルがあります。上書きしていいですか？", MsgBoxStyle.OkCancel, "エクセル出力") = MsgBoxResult.Cancel Then
+                    Exit Sub
+                Else
+                    System.IO.File.Delete(szgDstFullPath)
+                End If
             End If
-        End If
-        ' The template is copied, and only the copy is opened and changed. An existing output file
-        ' is deleted only after the user confirms.
-        System.IO.File.Copy(szgSrcFullPath, szgDstFullPath)
+            ' The template is copied, and only the copy is opened and changed. An existing output file
+            ' is deleted only after the user confirms.
+            System.IO.File.Copy(szgSrcFullPath, szgDstFullPath)
+        Catch ex As Exception
+            MsgBox("ファイルを上書きできませんでした（" & szgDstFullPath & "）", MsgBoxStyle.Information, "エクセル出力")
+            Exit Sub
+        End Try
 
         ' Always True here, so Excel is shown with the filled sheet active.
         bVisible = True
@@ -42,6 +47,11 @@ Module ModKojikeirekiKyoto
             工事経歴書ExOut(objExcel, bVisible)
         Catch ex As Exception
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+        Finally
+            If objExcel IsNot Nothing AndAlso Not objExcel.visible Then
+                objExcel.DisplayAlerts = False
+                objExcel.Quit()
+            End If
         End Try
 
 
@@ -192,7 +202,7 @@ Module ModKojikeirekiKyoto
                             '請け負った立場
                             szBuf = "r" & CStr(iCol) & "c7"
                             szTachiba = getItemData(szFNameSjis, szBuf)
-                            If szBuf.Length > 0 Then
+                            If szTachiba.Length > 0 Then
                                 .Cells(r_occ, "B") = szTachiba
                                 .range("B" & CStr(r_occ)).HorizontalAlignment = xlCenter
                             End If
