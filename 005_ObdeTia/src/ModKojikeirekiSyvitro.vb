@@ -41,24 +41,37 @@ Module ModKojikeirekiSyvitro
             If MsgBox("すでにファイルがあります。上書きしていいですか？", MsgBoxStyle.OkCancel, "エクセル出力") = MsgBoxResult.Cancel Then Exit Sub
             ' File.Copy below throws if the target exists, so the old file is removed first.
             ' Cancel leaves it untouched.
-            Call System.IO.File.Delete(szgDstFullPath)
+            Try
+                Call System.IO.File.Delete(szgDstFullPath)
+            Catch ex As Exception
+                MsgBox("ファイルを上書きできませんでした。開いている場合は閉じてください。", MsgBoxStyle.Information, "エクセル出力")
+                Exit Sub
+            End Try
         End If
 
         ' Output is always a fresh copy of the template, so nothing from an earlier run carries
         ' over.
         Call System.IO.File.Copy(szgSrcFullPath, szgDstFullPath)
 
+        Dim objExcel As Object = Nothing
         Try
             ' Excel is late-bound through COM and stays hidden unless the writer makes it visible.
-            Dim objExcel As Object = CreateObject("Excel.Application")
+            objExcel = CreateObject("Excel.Application")
             'ブックを開く
             objExcel.workbooks.open(szgDstFullPath)
 
             '工事経歴書　出力
             Call 工事経歴書ExOut(objExcel, True)
 
+            If objExcel.visible = False Then
+                Call QuitExcel(objExcel)
+            End If
+
         Catch ex As Exception
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+            If objExcel IsNot Nothing Then
+                Call QuitExcel(objExcel)
+            End If
 
         End Try
 
@@ -217,7 +230,7 @@ Module ModKojikeirekiSyvitro
                             '発注者名　記入
                             szData = "r" & iItemCount & "c7"
                             szTehai = getItemData(szFnameSjis, szData)
-                            If (szData.Length > 0) Then
+                            If (szTehai.Length > 0) Then
                                 .Cells(iRow, "B") = szTehai
                                 .range("B" & iRow).HorizontalAlignment = xlCenter
                             End If
