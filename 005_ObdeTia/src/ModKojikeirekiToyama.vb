@@ -39,7 +39,12 @@ Module ModKojikeirekiToyama
             If result = vbCancel Then
                 Return
             End If
-            System.IO.File.Delete(szgDstFullPath)
+            Try
+                System.IO.File.Delete(szgDstFullPath)
+            Catch ex As Exception
+                MsgBox("ファイルを上書きできませんでした。開いている場合は閉じてください。", MsgBoxStyle.Information, "エクセル出力")
+                Return
+            End Try
         End If
 
         'テンプレートファイルをコピー
@@ -95,6 +100,7 @@ Module ModKojikeirekiToyama
         szfname = szfname & szTmpFname
         If Not System.IO.File.Exists(szfname) Then
             MsgBox("ファイルがありません（" + szfname + "）", MsgBoxStyle.Information, "エクセル出力")
+            QuitExcel(objExcel)
             Return
         End If
 
@@ -354,6 +360,7 @@ Module ModKojikeirekiToyama
             End If
         Catch ex As Exception
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+            QuitExcel(objExcel)
         End Try
     End Sub
 
