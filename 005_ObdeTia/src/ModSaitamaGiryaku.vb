@@ -62,6 +62,7 @@ Module ModSaitamaGiryaku
 
         If System.IO.File.Exists(szFnameSjis) = False Then
             MsgBox("ファイルがありません（" + szFnameSjis + "）", MsgBoxStyle.Information, "エクセル出力")
+            objExcel.visible = True
             Exit Sub
         End If
 
@@ -192,6 +193,7 @@ Module ModSaitamaGiryaku
 
         Catch ex As Exception
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+            If objExcel IsNot Nothing Then objExcel.visible = True
             Exit Sub
         End Try
 
