@@ -20,14 +20,19 @@ Module ModTokyoBetutoji
         End If
         System.IO.File.Copy(szgSrcFullPath, szgDstFullPath)
 
+        Dim objExcel As Object = Nothing
         Try
-            Dim objExcel As Object = CreateObject("Excel.Application")
+            objExcel = CreateObject("Excel.Application")
 
             objExcel.workbooks.open(szgDstFullPath)
             TokyoBetutojiExOut(objExcel, True)
+            If Not CBool(objExcel.visible) Then
+                QuitExcel(objExcel)
+            End If
 
         Catch ex As Exception
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+            QuitExcel(objExcel)
         End Try
     End Sub
 
