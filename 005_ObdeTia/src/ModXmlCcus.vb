@@ -11,8 +11,8 @@ Module ModXmlCcus
         Dim fn As String = szgXmlFname
 
         ' The input text files are read as Shift_JIS, while the XML is written as UTF-8.
-        Dim srPage As New System.IO.StreamReader(fnPage, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRow As New System.IO.StreamReader(fnRow, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srPage As System.IO.StreamReader = Nothing
+        Dim srRow As System.IO.StreamReader = Nothing
 
         Dim xwset As New System.Xml.XmlWriterSettings With {
         .Encoding = System.Text.Encoding.UTF8,
@@ -21,8 +21,11 @@ Module ModXmlCcus
         .NewLineOnAttributes = True,
         .NewLineChars = vbLf
     }
-        Dim xw As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(fn, xwset)
+        Dim xw As System.Xml.XmlWriter = Nothing
         Try
+            srPage = New System.IO.StreamReader(fnPage, System.Text.Encoding.GetEncoding("shift_jis"))
+            srRow = New System.IO.StreamReader(fnRow, System.Text.Encoding.GetEncoding("shift_jis"))
+            xw = System.Xml.XmlWriter.Create(fn, xwset)
             xw.WriteStartElement("申請書")
             xw.WriteStartElement("建設工事に従事する者の就業履歴を蓄積するために必要な措置を実施した旨の誓約書及び情報共有に関する同意書")
 
@@ -32,10 +35,11 @@ Module ModXmlCcus
             xw.WriteEndElement()
 
             xw.Flush()
+            Return True
         Finally
-            xw.Close()
-            srRow.Close()
-            srPage.Close()
+            If xw IsNot Nothing Then xw.Close()
+            If srRow IsNot Nothing Then srRow.Close()
+            If srPage IsNot Nothing Then srPage.Close()
         End Try
     End Function
 
