@@ -14,17 +14,20 @@ Module ModXmlFenvovexKanko
         Dim szSinPage As String = szTmpFolder & "SinPage.txt"
         Dim szSinRow As String = szTmpFolder & "SinRow.txt"
         Dim szXmlFile As String = szgXmlFname
-        Dim srSinPage As New System.IO.StreamReader(szSinPage, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srSinRow As New System.IO.StreamReader(szSinRow, System.Text.Encoding.GetEncoding("shift_jis"))
-
-        Dim xwXmlSet As New System.Xml.XmlWriterSettings()
-        xwXmlSet.Encoding = System.Text.Encoding.UTF8
-        xwXmlSet.Indent = True
-        xwXmlSet.IndentChars = ControlChars.Tab
-        xwXmlSet.NewLineOnAttributes = True
-        xwXmlSet.NewLineChars = Chr(10)
-        Dim xwXmlFile As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(szXmlFile, xwXmlSet)
+        Dim srSinPage As System.IO.StreamReader = Nothing
+        Dim srSinRow As System.IO.StreamReader = Nothing
+        Dim xwXmlFile As System.Xml.XmlWriter = Nothing
         Try
+            srSinPage = New System.IO.StreamReader(szSinPage, System.Text.Encoding.GetEncoding("shift_jis"))
+            srSinRow = New System.IO.StreamReader(szSinRow, System.Text.Encoding.GetEncoding("shift_jis"))
+
+            Dim xwXmlSet As New System.Xml.XmlWriterSettings()
+            xwXmlSet.Encoding = System.Text.Encoding.UTF8
+            xwXmlSet.Indent = True
+            xwXmlSet.IndentChars = ControlChars.Tab
+            xwXmlSet.NewLineOnAttributes = True
+            xwXmlSet.NewLineChars = Chr(10)
+            xwXmlFile = System.Xml.XmlWriter.Create(szXmlFile, xwXmlSet)
             xwXmlFile.WriteStartElement("申請書")
 
             xwXmlFile.WriteStartElement("工事種類別完成工事高工事種類別元請完成工事高")
@@ -42,10 +45,11 @@ Module ModXmlFenvovexKanko
             xwXmlFile.WriteEndElement() '申請書 End
 
             xwXmlFile.Flush()
+            Return True
         Finally
-            xwXmlFile.Close()
-            srSinRow.Close()
-            srSinPage.Close()
+            If xwXmlFile IsNot Nothing Then xwXmlFile.Close()
+            If srSinRow IsNot Nothing Then srSinRow.Close()
+            If srSinPage IsNot Nothing Then srSinPage.Close()
         End Try
     End Function
 
