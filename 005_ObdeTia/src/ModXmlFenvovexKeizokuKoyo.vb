@@ -15,8 +15,12 @@ Module ModXmlFenvovexKeizokuKoyo
         Dim szSinPage As String = szTmpFolder & "SinPage.txt"
         Dim szSinRow As String = szTmpFolder & "SinRow.txt"
         Dim szXmlFile As String = szgXmlFname
-        Dim srSinPage As New System.IO.StreamReader(szSinPage, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srSinRow As New System.IO.StreamReader(szSinRow, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srSinPage As System.IO.StreamReader = Nothing
+        Dim srSinRow As System.IO.StreamReader = Nothing
+        Dim xwXmlFile As System.Xml.XmlWriter = Nothing
+        Try
+            srSinPage = New System.IO.StreamReader(szSinPage, System.Text.Encoding.GetEncoding("shift_jis"))
+            srSinRow = New System.IO.StreamReader(szSinRow, System.Text.Encoding.GetEncoding("shift_jis"))
 
         Dim xwXmlSet As New System.Xml.XmlWriterSettings()
         xwXmlSet.Encoding = System.Text.Encoding.UTF8
@@ -24,8 +28,7 @@ Module ModXmlFenvovexKeizokuKoyo
         xwXmlSet.IndentChars = ControlChars.Tab
         xwXmlSet.NewLineOnAttributes = True
         xwXmlSet.NewLineChars = Chr(10)
-        Dim xwXmlFile As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(szXmlFile, xwXmlSet)
-        Try
+            xwXmlFile = System.Xml.XmlWriter.Create(szXmlFile, xwXmlSet)
             xwXmlFile.WriteStartElement("申請書")
 
             xwXmlFile.WriteStartElement("継続雇用制度の適用を受けている技術職員名簿")
@@ -37,10 +40,11 @@ Module ModXmlFenvovexKeizokuKoyo
             xwXmlFile.WriteEndElement() '申請書 End
 
             xwXmlFile.Flush()
+            Return True
         Finally
-            xwXmlFile.Close()
-            srSinRow.Close()
-            srSinPage.Close()
+            If xwXmlFile IsNot Nothing Then xwXmlFile.Close()
+            If srSinRow IsNot Nothing Then srSinRow.Close()
+            If srSinPage IsNot Nothing Then srSinPage.Close()
         End Try
     End Function
 
