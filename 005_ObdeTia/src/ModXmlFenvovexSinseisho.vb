@@ -28,8 +28,13 @@ Module ModXmlFenvovexSinseisho
         settings.NewLineChars = vbLf
 
         'XmlWriterを作成する
-        Dim xw As System.Xml.XmlWriter
-        xw = System.Xml.XmlWriter.Create(szOutputFname, settings)
+        Dim xw As System.Xml.XmlWriter = Nothing
+        Try
+            xw = System.Xml.XmlWriter.Create(szOutputFname, settings)
+        Catch
+            srPage.Close()
+            Throw
+        End Try
         Try
             'ルート要素を書き込む
             xw.WriteStartElement("申請書")
@@ -43,6 +48,7 @@ Module ModXmlFenvovexSinseisho
             xw.WriteEndElement()
             '閉じる
             xw.Flush()
+            Return True
         Finally
             ' Closing in Finally releases both files even when a short or malformed line throws
             ' partway through. In that case the output is left incomplete.
