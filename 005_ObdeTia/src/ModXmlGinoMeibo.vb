@@ -9,8 +9,8 @@ Module ModXmlGinoMeibo
         Dim fnRow As String = fFolder & "SinRow.txt"
         Dim fn As String = szgXmlFname
 
-        Dim srPage As New System.IO.StreamReader(fnPage, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRow As New System.IO.StreamReader(fnRow, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srPage As System.IO.StreamReader = Nothing
+        Dim srRow As System.IO.StreamReader = Nothing
 
         Dim xwset As New System.Xml.XmlWriterSettings With {
         .Encoding = System.Text.Encoding.UTF8,
@@ -19,8 +19,11 @@ Module ModXmlGinoMeibo
         .NewLineOnAttributes = True,
         .NewLineChars = vbLf
     }
-        Dim xw As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(fn, xwset)
+        Dim xw As System.Xml.XmlWriter = Nothing
         Try
+            srPage = New System.IO.StreamReader(fnPage, System.Text.Encoding.GetEncoding("shift_jis"))
+            srRow = New System.IO.StreamReader(fnRow, System.Text.Encoding.GetEncoding("shift_jis"))
+            xw = System.Xml.XmlWriter.Create(fn, xwset)
             xw.WriteStartElement("申請書")
             xw.WriteStartElement("技能者名簿")
 
@@ -30,10 +33,11 @@ Module ModXmlGinoMeibo
             xw.WriteEndElement()
 
             xw.Flush()
+            Return True
         Finally
-            xw.Close()
-            srRow.Close()
-            srPage.Close()
+            If xw IsNot Nothing Then xw.Close()
+            If srRow IsNot Nothing Then srRow.Close()
+            If srPage IsNot Nothing Then srPage.Close()
         End Try
     End Function
 
