@@ -77,6 +77,7 @@ Module ModXmlKeieishaTuikaHenko
 
         sw.Close()
 
+        res = True
         Return res
     End Function
 
@@ -141,6 +142,7 @@ Module ModXmlKeieishaTuikaHenko
 
         sw.Close()
 
+        res = True
         Return res
     End Function
 
