@@ -21,6 +21,7 @@ Module ModXmlKenkoHokenHenko
         swOutputFile.Write("</申請書>" & swOutputFile.NewLine)  'ルートタグ書き込み
         swOutputFile.Close()
 
+        Return True
     End Function
 
 
