@@ -35,6 +35,8 @@ Module ModXmlKessanHenko
         swOutputFile.Write("</申請書>" & swOutputFile.NewLine)  'ルートタグ書き込み
         swOutputFile.Close()
 
+        Return True
+
     End Function
 
     ''' <summary>
