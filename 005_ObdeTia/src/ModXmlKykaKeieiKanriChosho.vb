@@ -18,9 +18,10 @@ Module ModXmlKykaKeieiKanriChosho
         xws.IndentChars = vbTab
         xws.NewLineOnAttributes = True
         xws.NewLineChars = vbLf
-        Dim xw As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(szOutFname, xws)
+        Dim xw As System.Xml.XmlWriter = Nothing
 
         Try
+            xw = System.Xml.XmlWriter.Create(szOutFname, xws)
 
             xw.WriteStartElement("申請書")
 
@@ -126,11 +127,12 @@ Module ModXmlKykaKeieiKanriChosho
 
             xw.WriteEndElement()
             xw.Flush()
+            makeKyokaKeieiKanriHosaNinteiChoshoXmlFile = True
 
         Finally
             ' The writer and the reader are closed even when a short line throws midway. In that
             ' case the XML file is left incomplete.
-            xw.Close()
+            If xw IsNot Nothing Then xw.Close()
             srPage.Close()
         End Try
 
