@@ -9,13 +9,16 @@ Module ModXmlKyokaChoku3
         Dim szSinRowFname As String = szTmpFolder & "SinRow.txt"
 
         Dim szOutFname As String = ModMain.szgXmlFname
-        Dim srPage As New System.IO.StreamReader(szSinPageFname, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRow As New System.IO.StreamReader(szSinRowFname, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srPage As System.IO.StreamReader = Nothing
+        Dim srRow As System.IO.StreamReader = Nothing
 
         Dim xws As System.Xml.XmlWriterSettings = ModXmlWriter.getXwSetting()
-        Dim xw As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(szOutFname, xws)
+        Dim xw As System.Xml.XmlWriter = Nothing
 
         Try
+            srPage = New System.IO.StreamReader(szSinPageFname, System.Text.Encoding.GetEncoding("shift_jis"))
+            srRow = New System.IO.StreamReader(szSinRowFname, System.Text.Encoding.GetEncoding("shift_jis"))
+            xw = System.Xml.XmlWriter.Create(szOutFname, xws)
 
             xw.WriteStartElement("申請書")
 
@@ -28,11 +31,12 @@ Module ModXmlKyokaChoku3
 
             xw.WriteEndElement()
             xw.Flush()
+            makeKyokaChoku3XmlFile = True
 
         Finally
-            xw.Close()
-            srRow.Close()
-            srPage.Close()
+            If xw IsNot Nothing Then xw.Close()
+            If srRow IsNot Nothing Then srRow.Close()
+            If srPage IsNot Nothing Then srPage.Close()
         End Try
 
     End Function
