@@ -12,15 +12,21 @@ Module ModXmlKyokaEigyoEnkaku
         Dim szSinRow3Fname As String = szTmpFolder & "SinRow3.txt"
 
         Dim szOutFname As String = ModMain.szgXmlFname
-        Dim srPage As New System.IO.StreamReader(szSinPageFname, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRow1 As New System.IO.StreamReader(szSinRow1Fname, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRow2 As New System.IO.StreamReader(szSinRow2Fname, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRow3 As New System.IO.StreamReader(szSinRow3Fname, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srPage As System.IO.StreamReader = Nothing
+        Dim srRow1 As System.IO.StreamReader = Nothing
+        Dim srRow2 As System.IO.StreamReader = Nothing
+        Dim srRow3 As System.IO.StreamReader = Nothing
 
         Dim xws As System.Xml.XmlWriterSettings = ModXmlWriter.getXwSetting()
-        Dim xw As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(szOutFname, xws)
+        Dim xw As System.Xml.XmlWriter = Nothing
 
         Try
+            srPage = New System.IO.StreamReader(szSinPageFname, System.Text.Encoding.GetEncoding("shift_jis"))
+            srRow1 = New System.IO.StreamReader(szSinRow1Fname, System.Text.Encoding.GetEncoding("shift_jis"))
+            srRow2 = New System.IO.StreamReader(szSinRow2Fname, System.Text.Encoding.GetEncoding("shift_jis"))
+            srRow3 = New System.IO.StreamReader(szSinRow3Fname, System.Text.Encoding.GetEncoding("shift_jis"))
+            xw = System.Xml.XmlWriter.Create(szOutFname, xws)
+
             xw.WriteStartElement("申請書")
 
             xw.WriteStartElement("営業の沿革")
@@ -47,13 +53,14 @@ Module ModXmlKyokaEigyoEnkaku
 
             xw.WriteEndElement()
             xw.Flush()
+            makeKyokaEigyoEnkakuXmlFile = True
 
         Finally
-            xw.Close()
-            srRow3.Close()
-            srRow2.Close()
-            srRow1.Close()
-            srPage.Close()
+            If xw IsNot Nothing Then xw.Close()
+            If srRow3 IsNot Nothing Then srRow3.Close()
+            If srRow2 IsNot Nothing Then srRow2.Close()
+            If srRow1 IsNot Nothing Then srRow1.Close()
+            If srPage IsNot Nothing Then srPage.Close()
         End Try
 
     End Function
