@@ -8,7 +8,10 @@ Module ModXmlKyokaHenkotodoke1
 
         ' The input files are read as Shift_JIS, while the XML is written as UTF-8.
         Dim srPage As New System.IO.StreamReader(szPageTxiFnam, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRow As New System.IO.StreamReader(szRowTxiFnam, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srRow As System.IO.StreamReader = Nothing
+        Dim xw As System.Xml.XmlWriter = Nothing
+        Try
+        srRow = New System.IO.StreamReader(szRowTxiFnam, System.Text.Encoding.GetEncoding("shift_jis"))
 
         '出力するXMLファイル
         'XmlWriterSettingsインスタンスの生成
@@ -23,9 +26,8 @@ Module ModXmlKyokaHenkotodoke1
         xs.NewLineOnAttributes = True
         xs.NewLineChars = vbLf
         'XmlWriterインスタンスの作成
-        Dim xw As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(szSeikyushoXmlFname, xs)
+        xw = System.Xml.XmlWriter.Create(szSeikyushoXmlFname, xs)
 
-        Try
             xw.WriteStartElement("申請書")
 
             xw.WriteStartElement("変更届出書第一面")
@@ -41,9 +43,10 @@ Module ModXmlKyokaHenkotodoke1
 
             '確定する
             xw.Flush()
+            Return True
         Finally
-            xw.Close()
-            srRow.Close()
+            If xw IsNot Nothing Then xw.Close()
+            If srRow IsNot Nothing Then srRow.Close()
             srPage.Close()
         End Try
     End Function
