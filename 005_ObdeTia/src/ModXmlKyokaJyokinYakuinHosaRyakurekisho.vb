@@ -20,13 +20,14 @@ Module ModXmlKyokaJyokinYakuinHosaRyakurekisho
         szTmpRow2 = szTmpFolder + "SinRow2.txt"
 
         Dim szXmlFname As String
-        Dim srPage As System.IO.StreamReader
-        Dim srRow As System.IO.StreamReader
-        Dim srRow2 As System.IO.StreamReader
+        Dim srPage As System.IO.StreamReader = Nothing
+        Dim srRow As System.IO.StreamReader = Nothing
+        Dim srRow2 As System.IO.StreamReader = Nothing
         Dim xmlSetting As XmlWriterSettings
-        Dim xmlOut As XmlWriter
+        Dim xmlOut As XmlWriter = Nothing
 
         szXmlFname = szgXmlFname
+        Try
         srPage = New System.IO.StreamReader(szTmpPage, System.Text.Encoding.GetEncoding("shift_jis"))
         srRow = New System.IO.StreamReader(szTmpRow, System.Text.Encoding.GetEncoding("shift_jis"))
         srRow2 = New System.IO.StreamReader(szTmpRow2, System.Text.Encoding.GetEncoding("shift_jis"))
@@ -41,7 +42,6 @@ Module ModXmlKyokaJyokinYakuinHosaRyakurekisho
 
         xmlOut = XmlWriter.Create(szXmlFname, xmlSetting)
 
-        Try
             ' root
             xmlOut.WriteStartElement("申請書")
             xmlOut.WriteStartElement("常勤役員等を直接に補佐する者の略歴書")
@@ -58,7 +58,7 @@ Module ModXmlKyokaJyokinYakuinHosaRyakurekisho
             ' 職歴
             xmlOut.WriteStartElement("職歴")
 
-            ' The inner loop reads SinRow.txt to its end, so this body runs at most once. An empty
+            ' Each pass writes one repeat element for one row of three lines. An empty
             ' file leaves 職歴 empty.
             While srRow.Peek() > -1
                 sinRowExportShokureki(xmlOut, srRow)
@@ -87,12 +87,13 @@ Module ModXmlKyokaJyokinYakuinHosaRyakurekisho
             xmlOut.WriteEndElement()
 
             xmlOut.Flush()
+            Return True
         Finally
             ' 後処理（実行されます）
-            xmlOut.Close()
-            srRow2.Close()
-            srRow.Close()
-            srPage.Close()
+            If xmlOut IsNot Nothing Then xmlOut.Close()
+            If srRow2 IsNot Nothing Then srRow2.Close()
+            If srRow IsNot Nothing Then srRow.Close()
+            If srPage IsNot Nothing Then srPage.Close()
         End Try
 
     End Function
@@ -125,11 +126,11 @@ Module ModXmlKyokaJyokinYakuinHosaRyakurekisho
 
         ' Three lines per row. A line count that is not a multiple of three makes itemExp read
         ' past the end and throw.
-        While srRow.Peek() > -1
+        If srRow.Peek() > -1 Then
             itemExp(xw, srRow, "期間_自")
             itemExp(xw, srRow, "期間_至")
             itemExp(xw, srRow, "従事した職務内容")
-        End While
+        End If
 
         xw.WriteEndElement()      ' end of 職歴 loop 1
 
@@ -143,10 +144,10 @@ Module ModXmlKyokaJyokinYakuinHosaRyakurekisho
         xw.WriteStartElement("常勤役員等を直接に補佐する者の略歴書_賞罰繰り返し")
 
         ' Two lines per entry, with the same end-of-file rule.
-        While srRow.Peek() > -1
+        If srRow.Peek() > -1 Then
             itemExp(xw, srRow, "年月日")
             itemExp(xw, srRow, "賞罰の内容")
-        End While
+        End If
         xw.WriteEndElement()      ' end of 賞罰 loop 2
 
         Return True
