@@ -51,6 +51,7 @@ Module ModXmlKyokaJyokinYakuinHosaninTuikaHenko
 
         xmlOut.Close()
 
+        Return True
     End Function
 
     ''' <summary>
@@ -90,6 +91,7 @@ Module ModXmlKyokaJyokinYakuinHosaninTuikaHenko
 
         xmlOut.Close()
 
+        Return True
     End Function
 
     Sub appendJyokinYakuinHosaNinteiChoshoXmlFile(ByVal sw As System.IO.StreamWriter, ByVal szFnameHeader As String)
@@ -157,8 +159,8 @@ Module ModXmlKyokaJyokinYakuinHosaninTuikaHenko
                     If appendJyokinYakuinRyakurekisho(sw, szTarget) = False Then
                         MsgBox("「常勤役員等の略歴書」XML追加に失敗しました", MsgBoxStyle.Information)
                     End If
+                    lCount = lCount + 1
                 End If
-                lCount = lCount + 1
             End If
             lp = lp + 1
         End While
@@ -228,8 +230,8 @@ Module ModXmlKyokaJyokinYakuinHosaninTuikaHenko
                     If appendJyokinYakuinHosaRyakurekisho(sw, szTarget) = False Then
                         MsgBox("「常勤役員等を直接に補佐する者の略歴書」XML追加に失敗しました", MsgBoxStyle.Information)
                     End If
+                    lCount = lCount + 1
                 End If
-                lCount = lCount + 1
             End If
             lp = lp + 1
         End While
@@ -295,8 +297,8 @@ Module ModXmlKyokaJyokinYakuinHosaninTuikaHenko
                     If appendJyokinYakuinShomeisho(sw, szTarget) = False Then
                         MsgBox("「常勤役員等及び当該常勤役員等を直接に補佐する者の証明書」XML追加に失敗しました", MsgBoxStyle.Information)
                     End If
+                    lCount = lCount + 1
                 End If
-                lCount = lCount + 1
             End If
             lp = lp + 1
         End While
