@@ -20,13 +20,14 @@ Module ModXmlKyokaJyokinYakuinRyakurekisho
         szTmpRow2 = szTmpFolder + "SinRow2.txt"
 
         Dim szXmlFname As String
-        Dim srPage As System.IO.StreamReader
-        Dim srRow As System.IO.StreamReader
-        Dim srRow2 As System.IO.StreamReader
+        Dim srPage As System.IO.StreamReader = Nothing
+        Dim srRow As System.IO.StreamReader = Nothing
+        Dim srRow2 As System.IO.StreamReader = Nothing
         Dim xmlSetting As XmlWriterSettings
-        Dim xmlOut As XmlWriter
+        Dim xmlOut As XmlWriter = Nothing
 
         szXmlFname = szgXmlFname
+        Try
         srPage = New System.IO.StreamReader(szTmpPage, System.Text.Encoding.GetEncoding("shift_jis"))
         srRow = New System.IO.StreamReader(szTmpRow, System.Text.Encoding.GetEncoding("shift_jis"))
         srRow2 = New System.IO.StreamReader(szTmpRow2, System.Text.Encoding.GetEncoding("shift_jis"))
@@ -42,7 +43,6 @@ Module ModXmlKyokaJyokinYakuinRyakurekisho
 
         xmlOut = XmlWriter.Create(szXmlFname, xmlSetting)
 
-        Try
             ' root
             xmlOut.WriteStartElement("申請書")
             xmlOut.WriteStartElement("常勤役員等の略歴書")
@@ -57,8 +57,7 @@ Module ModXmlKyokaJyokinYakuinRyakurekisho
             ' 職歴
             xmlOut.WriteStartElement("職歴")
 
-            ' The inner loop consumes SinRow.txt entirely, so at most one 職歴繰り返し element is
-            ' written.
+            ' Each pass writes one 職歴繰り返し element for one row of three lines.
             While srRow.Peek() > -1
                 sinRowExportShokureki(xmlOut, srRow)
             End While
@@ -85,12 +84,13 @@ Module ModXmlKyokaJyokinYakuinRyakurekisho
             xmlOut.WriteEndElement()
 
             xmlOut.Flush()
+            Return True
         Finally
             ' 後処理（実行されます）
-            xmlOut.Close()
-            srRow2.Close()
-            srRow.Close()
-            srPage.Close()
+            If xmlOut IsNot Nothing Then xmlOut.Close()
+            If srRow2 IsNot Nothing Then srRow2.Close()
+            If srRow IsNot Nothing Then srRow.Close()
+            If srPage IsNot Nothing Then srPage.Close()
         End Try
 
     End Function
@@ -122,11 +122,11 @@ Module ModXmlKyokaJyokinYakuinRyakurekisho
         xw.WriteStartElement("常勤役員等の略歴書_職歴繰り返し")
 
         ' Three lines per row; a count that is not a multiple of three throws.
-        While srRow.Peek() > -1
+        If srRow.Peek() > -1 Then
             itemExp(xw, srRow, "期間_自")
             itemExp(xw, srRow, "期間_至")
             itemExp(xw, srRow, "従事した職務内容")
-        End While
+        End If
 
         xw.WriteEndElement()      ' end of 職歴 loop 1
 
@@ -141,10 +141,10 @@ Module ModXmlKyokaJyokinYakuinRyakurekisho
 
         xw.WriteStartElement("常勤役員等の略歴書_賞罰繰り返し")
         ' Two lines per entry.
-        While srRow.Peek() > -1
+        If srRow.Peek() > -1 Then
             itemExp(xw, srRow, "年月日")
             itemExp(xw, srRow, "賞罰の内容")
-        End While
+        End If
 
         xw.WriteEndElement()      ' end of 賞罰 loop 2
 
