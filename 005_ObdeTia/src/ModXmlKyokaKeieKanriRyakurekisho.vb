@@ -18,10 +18,9 @@ Module ModXmlKyokaKeieKanriRyakurekisho
         wStrPreFnameSinRow2 = wFolder & "SinRow2.txt"
         Dim wFnameXml As String = ModMain.szgXmlFname
 
-        'テキストファイルを開く（１面部分、申請内容に応じて増える行）
-        Dim srPage1 As New System.IO.StreamReader(wStrPreFnameSinPage1, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRow1 As New System.IO.StreamReader(wStrPreFnameSinRow1, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRow2 As New System.IO.StreamReader(wStrPreFnameSinRow2, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srPage1 As System.IO.StreamReader = Nothing
+        Dim srRow1 As System.IO.StreamReader = Nothing
+        Dim srRow2 As System.IO.StreamReader = Nothing
 
 
         'XMLライターオブジェクトの生成
@@ -31,9 +30,15 @@ Module ModXmlKyokaKeieKanriRyakurekisho
         settings.IndentChars = ("" & vbTab)
         settings.NewLineOnAttributes = True
         settings.NewLineChars = vbLf
-        Dim xw As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(wFnameXml, settings)
+        Dim xw As System.Xml.XmlWriter = Nothing
 
         Try
+            'テキストファイルを開く（１面部分、申請内容に応じて増える行）
+            srPage1 = New System.IO.StreamReader(wStrPreFnameSinPage1, System.Text.Encoding.GetEncoding("shift_jis"))
+            srRow1 = New System.IO.StreamReader(wStrPreFnameSinRow1, System.Text.Encoding.GetEncoding("shift_jis"))
+            srRow2 = New System.IO.StreamReader(wStrPreFnameSinRow2, System.Text.Encoding.GetEncoding("shift_jis"))
+            xw = System.Xml.XmlWriter.Create(wFnameXml, settings)
+
             'ヘッダ情報
             xw.WriteStartElement("申請書")
             xw.WriteStartElement("常勤役員等経営業務の管理責任者等の略歴書")
@@ -75,13 +80,14 @@ Module ModXmlKyokaKeieKanriRyakurekisho
             xw.WriteEndElement()
 
             xw.Flush()
+            Return True
         Finally
             'ファイルライタを閉じる
-            xw.Close()
-            srRow2.Close()
-            srRow1.Close()
+            If xw IsNot Nothing Then xw.Close()
+            If srRow2 IsNot Nothing Then srRow2.Close()
+            If srRow1 IsNot Nothing Then srRow1.Close()
             'テキストファイルを閉じる
-            srPage1.Close()
+            If srPage1 IsNot Nothing Then srPage1.Close()
         End Try
 
     End Function
