@@ -29,7 +29,14 @@ Module ModXmlKyokaKeieiKanriShomeisho
         settings.IndentChars = ("" & vbTab)
         settings.NewLineOnAttributes = True
         settings.NewLineChars = vbLf
-        Dim xw As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(wFnameXml, settings)
+        Dim xw As System.Xml.XmlWriter = Nothing
+        Try
+            xw = System.Xml.XmlWriter.Create(wFnameXml, settings)
+        Catch
+            'テキストファイルを閉じる
+            srPage1.Close()
+            Throw
+        End Try
 
         Try
             'ヘッダ情報
@@ -88,6 +95,7 @@ Module ModXmlKyokaKeieiKanriShomeisho
             xw.WriteEndElement()
 
             xw.Flush()
+            Return True
         Finally
             'ファイルライタを閉じる
             xw.Close()
