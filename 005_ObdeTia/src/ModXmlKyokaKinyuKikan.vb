@@ -15,14 +15,18 @@ Module ModXmlKyokaKinyuKikan
         Dim wFnameXml As String = ModMain.szgXmlFname
 
         'テキストファイルを開く（１面部分、申請内容に応じて増える行）
-        Dim srPage1 As New System.IO.StreamReader(wStrPreFnameSinPage1, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRow1 As New System.IO.StreamReader(wStrPreFnameSinRow1, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srPage1 As System.IO.StreamReader = Nothing
+        Dim srRow1 As System.IO.StreamReader = Nothing
 
         'XMLライターオブジェクトの生成
         Dim settings As System.Xml.XmlWriterSettings = ModXmlWriter.getXwSetting()
-        Dim xw As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(wFnameXml, settings)
+        Dim xw As System.Xml.XmlWriter = Nothing
 
         Try
+            srPage1 = New System.IO.StreamReader(wStrPreFnameSinPage1, System.Text.Encoding.GetEncoding("shift_jis"))
+            srRow1 = New System.IO.StreamReader(wStrPreFnameSinRow1, System.Text.Encoding.GetEncoding("shift_jis"))
+            xw = System.Xml.XmlWriter.Create(wFnameXml, settings)
+
             'ヘッダ情報
             xw.WriteStartElement("申請書")
 
@@ -37,12 +41,13 @@ Module ModXmlKyokaKinyuKikan
             xw.Flush()
         Finally
             'ファイルライタを閉じる
-            xw.Close()
-            srRow1.Close()
+            If xw IsNot Nothing Then xw.Close()
+            If srRow1 IsNot Nothing Then srRow1.Close()
             'テキストファイルを閉じる
-            srPage1.Close()
+            If srPage1 IsNot Nothing Then srPage1.Close()
         End Try
 
+        Return True
     End Function
 
     Private Sub kinyukikan(ByRef xw As System.Xml.XmlWriter _
