@@ -20,7 +20,12 @@ Module ModXmlKyokaKojiKeireki
 
         ' Both files must exist; a missing one throws here before the XML file is created.
         sr_Page = New System.IO.StreamReader(szfile, System.Text.Encoding.GetEncoding("shift_jis"))
-        sr_Row = New System.IO.StreamReader(szRowFile, System.Text.Encoding.GetEncoding("shift_jis"))
+        Try
+            sr_Row = New System.IO.StreamReader(szRowFile, System.Text.Encoding.GetEncoding("shift_jis"))
+        Catch
+            sr_Page.Close()
+            Throw
+        End Try
 
         Dim xmlWS As System.Xml.XmlWriterSettings
         xmlWS = New System.Xml.XmlWriterSettings()
@@ -30,7 +35,13 @@ Module ModXmlKyokaKojiKeireki
         xmlWS.NewLineOnAttributes = True
         xmlWS.NewLineChars = vbLf
         Dim xw As System.Xml.XmlWriter
-        xw = System.Xml.XmlWriter.Create(fXml, xmlWS)
+        Try
+            xw = System.Xml.XmlWriter.Create(fXml, xmlWS)
+        Catch
+            sr_Row.Close()
+            sr_Page.Close()
+            Throw
+        End Try
 
         Try
             xw.WriteStartElement("申請書")
@@ -55,6 +66,8 @@ Module ModXmlKyokaKojiKeireki
             sr_Row.Close()
             sr_Page.Close()
         End Try
+
+        Return True
     End Function
 
     ''' <summary>
