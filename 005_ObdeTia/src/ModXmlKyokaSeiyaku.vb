@@ -23,7 +23,12 @@ Module ModXmlKyokaSeiyaku
         xmlWS.NewLineOnAttributes = True
         xmlWS.NewLineChars = vbLf
         Dim xw As System.Xml.XmlWriter
-        xw = System.Xml.XmlWriter.Create(fXml, xmlWS)
+        Try
+            xw = System.Xml.XmlWriter.Create(fXml, xmlWS)
+        Catch
+            sr_Page.Close()
+            Throw
+        End Try
 
         Try
             xw.WriteStartElement("申請書")
@@ -48,6 +53,7 @@ Module ModXmlKyokaSeiyaku
             sr_Page.Close()
         End Try
 
+        Return True
     End Function
 
     ''' <summary>
