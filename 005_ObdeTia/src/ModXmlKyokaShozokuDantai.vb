@@ -13,19 +13,19 @@ Module ModXmlKyokaShozokuDantai
 
         Dim fXml As String
         fXml = szgXmlFname
-        Dim sr_Page As System.IO.StreamReader
-        Dim sr_Row As System.IO.StreamReader
-
-        sr_Page = New System.IO.StreamReader(szPage, System.Text.Encoding.GetEncoding("shift_jis"))
-        sr_Row = New System.IO.StreamReader(szRow, System.Text.Encoding.GetEncoding("shift_jis"))
-
-        Dim xmlWS As System.Xml.XmlWriterSettings
-        xmlWS = ModXmlWriter.getXwSetting
-
-        Dim xw As System.Xml.XmlWriter
-        xw = System.Xml.XmlWriter.Create(fXml, xmlWS)
+        Dim sr_Page As System.IO.StreamReader = Nothing
+        Dim sr_Row As System.IO.StreamReader = Nothing
+        Dim xw As System.Xml.XmlWriter = Nothing
 
         Try
+            sr_Page = New System.IO.StreamReader(szPage, System.Text.Encoding.GetEncoding("shift_jis"))
+            sr_Row = New System.IO.StreamReader(szRow, System.Text.Encoding.GetEncoding("shift_jis"))
+
+            Dim xmlWS As System.Xml.XmlWriterSettings
+            xmlWS = ModXmlWriter.getXwSetting
+
+            xw = System.Xml.XmlWriter.Create(fXml, xmlWS)
+
             xw.WriteStartElement("申請書")
 
             xw.WriteStartElement("所属建設業者団体")
@@ -45,11 +45,12 @@ Module ModXmlKyokaShozokuDantai
             xw.Flush()
 
         Finally
-            xw.Close()
-            sr_Row.Close()
-            sr_Page.Close()
+            If xw IsNot Nothing Then xw.Close()
+            If sr_Row IsNot Nothing Then sr_Row.Close()
+            If sr_Page IsNot Nothing Then sr_Page.Close()
         End Try
 
+        Return True
     End Function
 
     ''' <summary>
