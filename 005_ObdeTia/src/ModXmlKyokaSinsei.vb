@@ -123,6 +123,7 @@ Module ModXmlKyokaSinsei
         ' Must come after every append call so that all fragments end up inside the root element.
         sw.Write("</申請書>" & sw.NewLine)
         sw.Close()
+        Return True
     End Function
 
 
