@@ -19,13 +19,16 @@ Module ModXmlKyokaSiyoNinzu
 
         Dim fname As String = szgXmlFname
 
-        Dim srcPage As New StreamReader(sinPageFpath, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srcRow As New StreamReader(sinRowFpath, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srcPage As StreamReader = Nothing
+        Dim srcRow As StreamReader = Nothing
 
         Dim settings As System.Xml.XmlWriterSettings = ModXmlWriter.getXwSetting()
-        Dim xw As XmlWriter = XmlWriter.Create(fname, settings)
+        Dim xw As XmlWriter = Nothing
 
         Try
+            srcPage = New StreamReader(sinPageFpath, System.Text.Encoding.GetEncoding("shift_jis"))
+            srcRow = New StreamReader(sinRowFpath, System.Text.Encoding.GetEncoding("shift_jis"))
+            xw = XmlWriter.Create(fname, settings)
             xw.WriteStartElement("申請書")
             xw.WriteStartElement("使用人数")
             ' pageExport reads SinRow.txt to its end on the first page, so any further page gets
@@ -37,11 +40,12 @@ Module ModXmlKyokaSiyoNinzu
             xw.WriteEndElement()
             xw.Flush()
         Finally
-            xw.Close()
-            srcRow.Close()
-            srcPage.Close()
+            If xw IsNot Nothing Then xw.Close()
+            If srcRow IsNot Nothing Then srcRow.Close()
+            If srcPage IsNot Nothing Then srcPage.Close()
         End Try
 
+        Return True
     End Function
 
     ''' <summary>
