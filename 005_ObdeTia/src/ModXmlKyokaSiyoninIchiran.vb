@@ -9,13 +9,16 @@ Module ModXmlKyokaSiyoninIchiran
 
         Dim szOutFpath = szgXmlFname
 
-        Dim srPage As System.IO.StreamReader = New System.IO.StreamReader(szPageFpath, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRow As System.IO.StreamReader = New System.IO.StreamReader(szRowFpath, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srPage As System.IO.StreamReader = Nothing
+        Dim srRow As System.IO.StreamReader = Nothing
 
         Dim xwSetting As System.Xml.XmlWriterSettings = ModXmlWriter.getXwSetting()
-        Dim xw As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(szOutFpath, xwSetting)
+        Dim xw As System.Xml.XmlWriter = Nothing
 
         Try
+            srPage = New System.IO.StreamReader(szPageFpath, System.Text.Encoding.GetEncoding("shift_jis"))
+            srRow = New System.IO.StreamReader(szRowFpath, System.Text.Encoding.GetEncoding("shift_jis"))
+            xw = System.Xml.XmlWriter.Create(szOutFpath, xwSetting)
 
             xw.WriteStartElement("申請書")
             xw.WriteStartElement("建設業施行令第3条に規定する使用人の一覧表")
@@ -33,11 +36,12 @@ Module ModXmlKyokaSiyoninIchiran
             xw.Flush()
 
         Finally
-            xw.Close()
-            srRow.Close()
-            srPage.Close()
+            If xw IsNot Nothing Then xw.Close()
+            If srRow IsNot Nothing Then srRow.Close()
+            If srPage IsNot Nothing Then srPage.Close()
         End Try
 
+        Return True
     End Function
 
     Private Function pageExport(ByRef xw As System.Xml.XmlWriter, _
