@@ -19,17 +19,20 @@ Module ModXmlKyokaYakuiniChiran
         Dim fname As String = szgXmlFname
 
         Dim srcPage As New StreamReader(sinPageFpath, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srcRow As New StreamReader(sinRowFpath, System.Text.Encoding.GetEncoding("shift_jis"))
-
-        Dim settings As New XmlWriterSettings()
-        settings.Encoding = Encoding.UTF8
-        settings.Indent = True
-        settings.IndentChars = vbTab
-        settings.NewLineOnAttributes = True
-        settings.NewLineChars = vbLf
-        Dim xw As XmlWriter = XmlWriter.Create(fname, settings)
+        Dim srcRow As StreamReader = Nothing
+        Dim xw As XmlWriter = Nothing
 
         Try
+            srcRow = New StreamReader(sinRowFpath, System.Text.Encoding.GetEncoding("shift_jis"))
+
+            Dim settings As New XmlWriterSettings()
+            settings.Encoding = Encoding.UTF8
+            settings.Indent = True
+            settings.IndentChars = vbTab
+            settings.NewLineOnAttributes = True
+            settings.NewLineChars = vbLf
+            xw = XmlWriter.Create(fname, settings)
+
             xw.WriteStartElement("申請書")
             xw.WriteStartElement("役員等の一覧表")
             ' An empty SinPage.txt leaves SinRow.txt unread and 役員等の一覧表 empty.
@@ -40,11 +43,12 @@ Module ModXmlKyokaYakuiniChiran
             xw.WriteEndElement()
             xw.Flush()
         Finally
-            xw.Close()
-            srcRow.Close()
+            If xw IsNot Nothing Then xw.Close()
+            If srcRow IsNot Nothing Then srcRow.Close()
             srcPage.Close()
         End Try
 
+        Return True
     End Function
 
     Private Function sinPageExport(ByRef xw As XmlWriter, ByRef srPage As StreamReader, ByRef srRow As StreamReader) As Boolean
