@@ -13,13 +13,15 @@ Module ModXmlReader
     Public Function checkXmlContent(ByVal szFname As String, ByVal szEl1 As String, ByVal szEl2 As String) As Boolean
         'XMLファイルの内容をチェックする
         Dim reader As New StreamReader(szFname, System.Text.Encoding.GetEncoding("utf-8"))
+        ' The first line is the XML declaration; the opening tags are on the next two lines.
+        reader.ReadLine()
 
-        If InStr(reader.ReadLine, "<" & szEl1 & ">", CompareMethod.Binary) < 0 Then
+        If InStr(reader.ReadLine, "<" & szEl1 & ">", CompareMethod.Binary) = 0 Then
             reader.Close()
             Return False
         End If
 
-        If InStr(reader.ReadLine, "<" & szEl2 & ">", CompareMethod.Binary) < 0 Then
+        If InStr(reader.ReadLine, "<" & szEl2 & ">", CompareMethod.Binary) = 0 Then
             reader.Close()
             Return False
         End If
