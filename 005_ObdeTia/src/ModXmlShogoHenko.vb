@@ -7,12 +7,13 @@ Imports System.Text
 Module ModXmlShogoHenko
     ''' <summary>
     ''' Merges the per-form files under Kobetu in the call order below, and the result has no XML
-    ''' declaration. Returns False in every case.
+    ''' declaration. Returns True once the file is written.
     ''' </summary>
     Public Function makeShogoHenkoXmlFile() As Boolean
         Dim fnameXml As String = szgXmlFname
         Dim fnameHeader As String = szgXmlFolder & "Kobetu\" & szgDaijinTijiCodeKyokaNo & "_" & szgSinseibi & "_"
         Dim sw As New StreamWriter(fnameXml, False, System.Text.Encoding.GetEncoding("utf-8"))
+        Try
         sw.NewLine = vbLf
 
         sw.Write("<申請書>" & sw.NewLine)
@@ -31,9 +32,11 @@ Module ModXmlShogoHenko
 
 
         sw.Write("</申請書>" & sw.NewLine)
-        sw.Close()
+        Finally
+            sw.Close()
+        End Try
 
-        Return False
+        Return True
     End Function
 
 End Module
