@@ -6,13 +6,14 @@ Imports System.Text
 
 Module ModXmlSiyoninHenko
     ''' <summary>
-    ''' Same merge pattern: 誓約書, 営業所一覧表, 使用人調書 and 変更届出書第一面, in this order. Returns False in every
-    ''' case.
+    ''' Same merge pattern: 誓約書, 営業所一覧表, 使用人調書 and 変更届出書第一面, in this order. Returns True once
+    ''' the file is written.
     ''' </summary>
     Public Function makeSiyoninHenkoXmlFile() As Boolean
         Dim fnameXml As String = szgXmlFname
         Dim fnameHeader As String = szgXmlFolder & "Kobetu\" & szgDaijinTijiCodeKyokaNo & "_" & szgSinseibi & "_"
         Dim sw As New StreamWriter(fnameXml, False, System.Text.Encoding.GetEncoding("utf-8"))
+        Try
         sw.NewLine = vbLf
 
         sw.Write("<申請書>" & sw.NewLine)
@@ -30,9 +31,11 @@ Module ModXmlSiyoninHenko
         ModXmlSenninGijyutushaSinkiKosin.appendHenkotodoke2221menXmlFile(sw, fnameHeader)
 
         sw.Write("</申請書>" & sw.NewLine)
+        Finally
         sw.Close()
+        End Try
 
-        Return False
+        Return True
     End Function
 
 End Module
