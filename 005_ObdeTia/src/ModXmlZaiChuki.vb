@@ -12,15 +12,19 @@ Module ModXmlZaiChuki
 
         Dim tergetFile As String = ModMain.szgXmlFname
 
-        ' All three files are decoded as Shift-JIS.
-        Dim srRow1 As New IO.StreamReader(srcChuki1, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRow2 As New IO.StreamReader(srcChuki2, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRow3 As New IO.StreamReader(srcChuki3, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srRow1 As IO.StreamReader = Nothing
+        Dim srRow2 As IO.StreamReader = Nothing
+        Dim srRow3 As IO.StreamReader = Nothing
 
         Dim xwSetting As Xml.XmlWriterSettings = ModXmlWriter.getXwSetting()
-        Dim xw As Xml.XmlWriter = Xml.XmlWriter.Create(tergetFile, xwSetting)
+        Dim xw As Xml.XmlWriter = Nothing
 
         Try
+            ' All three files are decoded as Shift-JIS.
+            srRow1 = New IO.StreamReader(srcChuki1, System.Text.Encoding.GetEncoding("shift_jis"))
+            srRow2 = New IO.StreamReader(srcChuki2, System.Text.Encoding.GetEncoding("shift_jis"))
+            srRow3 = New IO.StreamReader(srcChuki3, System.Text.Encoding.GetEncoding("shift_jis"))
+            xw = Xml.XmlWriter.Create(tergetFile, xwSetting)
             ' The three routines all append inside the same open 注記表 element, so their call order
             ' fixes the element order in the output.
             xw.WriteStartElement("申請書")
@@ -31,11 +35,12 @@ Module ModXmlZaiChuki
             xw.WriteEndElement()
             xw.WriteEndElement()
             xw.Flush()
+            Return True
         Finally
-            xw.Close()
-            srRow3.Close()
-            srRow2.Close()
-            srRow1.Close()
+            If xw IsNot Nothing Then xw.Close()
+            If srRow3 IsNot Nothing Then srRow3.Close()
+            If srRow2 IsNot Nothing Then srRow2.Close()
+            If srRow1 IsNot Nothing Then srRow1.Close()
         End Try
     End Function
 
