@@ -13,13 +13,16 @@ Module ModXmlZaiHendo
         Dim tergetFile As String = ModMain.szgXmlFname
 
         ' Both files are decoded as Shift-JIS.
-        Dim srPage As New IO.StreamReader(srcHeader, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRow As New IO.StreamReader(srcBody, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srPage As IO.StreamReader = Nothing
+        Dim srRow As IO.StreamReader = Nothing
 
         Dim xwSetting As Xml.XmlWriterSettings = ModXmlWriter.getXwSetting()
-        Dim xw As Xml.XmlWriter = Xml.XmlWriter.Create(tergetFile, xwSetting)
+        Dim xw As Xml.XmlWriter = Nothing
 
         Try
+            srPage = New IO.StreamReader(srcHeader, System.Text.Encoding.GetEncoding("shift_jis"))
+            srRow = New IO.StreamReader(srcBody, System.Text.Encoding.GetEncoding("shift_jis"))
+            xw = Xml.XmlWriter.Create(tergetFile, xwSetting)
             ' All sections append inside the one open 株主資本等変動計算書 element, so the call order in
             ' hendoExport fixes the output order.
             xw.WriteStartElement("申請書")
@@ -28,10 +31,11 @@ Module ModXmlZaiHendo
             xw.WriteEndElement()
             xw.WriteEndElement()
             xw.Flush()
+            Return True
         Finally
-            xw.Close()
-            srRow.Close()
-            srPage.Close()
+            If xw IsNot Nothing Then xw.Close()
+            If srRow IsNot Nothing Then srRow.Close()
+            If srPage IsNot Nothing Then srPage.Close()
         End Try
     End Function
 
