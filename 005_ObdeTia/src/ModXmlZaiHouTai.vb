@@ -35,8 +35,9 @@ Module ModXmlZaiHouTai
         Dim sr2 As New System.IO.StreamReader(szRowFullPath, System.Text.Encoding.GetEncoding("shift_jis"))
 
         Dim myXws As System.Xml.XmlWriterSettings = ObdeTia.ModXmlWriter.getXwSetting()
-        Dim xw As Xml.XmlWriter = Xml.XmlWriter.Create(szContentsPath, myXws)
+        Dim xw As Xml.XmlWriter = Nothing
         Try
+            xw = Xml.XmlWriter.Create(szContentsPath, myXws)
 
             ' ヘッダ部を書き込み
             xw.WriteStartElement("申請書")
@@ -127,10 +128,11 @@ Module ModXmlZaiHouTai
             xw.WriteEndElement() ' </申請書>
 
             xw.Flush() 'バッファリングされているコンテンツを書き込む
+            Return True
 
         Finally
             ' Runs on failure too, so the output file is released; the exception still propagates.
-            xw.Close()
+            If xw IsNot Nothing Then xw.Close()
             sr2.Close()
         End Try
 
@@ -170,6 +172,7 @@ Module ModXmlZaiHouTai
         ObdeTia.ModFolder.AppendBackslash(szTmpPath)
         Dim szHyokaKanzanPath As String = szTmpPath & "SinRowJHK.txt" ' 入力元ファイルパス
         Dim sr As New System.IO.StreamReader(szHyokaKanzanPath, System.Text.Encoding.GetEncoding("shift_jis"))
+        Try
 
         Do While sr.Peek() > -1
 
@@ -183,7 +186,9 @@ Module ModXmlZaiHouTai
 
         Loop
 
-        sr.Close()
+        Finally
+            sr.Close()
+        End Try
 
 
         Return True
@@ -209,6 +214,7 @@ Module ModXmlZaiHouTai
         ObdeTia.ModFolder.AppendBackslash(szTmpPath)
         Dim szHyokaKanzanPath As String = szTmpPath & "SinRowJKS.txt" ' 入力元ファイルパス
         Dim sr As New System.IO.StreamReader(szHyokaKanzanPath, System.Text.Encoding.GetEncoding("shift_jis"))
+        Try
         ' Used only as once-flags: the first 準備金 row and the first 積立金 row are written, and later
         ' rows with the same key are dropped entirely.
         Dim iH As Long = 0  '準備金
@@ -272,7 +278,9 @@ Module ModXmlZaiHouTai
 
         Loop
 
-        sr.Close()
+        Finally
+            sr.Close()
+        End Try
 
 
         Return True
@@ -292,7 +300,9 @@ Module ModXmlZaiHouTai
         Const szRFadd As String = "SinRowKFadd.txt"
         Dim szRFaddFullPath As String = szTmpPath & szRFadd ' 入力元ファイルパス
         Dim sr As New System.IO.StreamReader(szRowPath, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim sradd As New System.IO.StreamReader(szRFaddFullPath, System.Text.Encoding.GetEncoding("shift_jis"))
+        Try
+            Dim sradd As New System.IO.StreamReader(szRFaddFullPath, System.Text.Encoding.GetEncoding("shift_jis"))
+            Try
 
 
         ' Passed by reference to every row call, so only the first 負債固定負債引当金 row writes the fixed
@@ -307,8 +317,12 @@ Module ModXmlZaiHouTai
 
         Loop
 
-        sradd.Close()
-        sr.Close()
+            Finally
+                sradd.Close()
+            End Try
+        Finally
+            sr.Close()
+        End Try
 
         Return True
 
@@ -373,6 +387,7 @@ Module ModXmlZaiHouTai
         Dim szHENMOKURPath As String = szTmpPath & szFnameRow ' 入力元ファイルパス
 
         Dim sr As New System.IO.StreamReader(szHENMOKURPath, System.Text.Encoding.GetEncoding("shift_jis"))
+        Try
 
         Do While sr.Peek() > -1
 
@@ -387,7 +402,9 @@ Module ModXmlZaiHouTai
         Loop
 
 
-        sr.Close()
+        Finally
+            sr.Close()
+        End Try
 
 
         Return True
@@ -408,7 +425,9 @@ Module ModXmlZaiHouTai
         Const szRFadd As String = "SinRowRFadd.txt"
         Dim szRFaddFullPath As String = szTmpPath & szRFadd ' 入力元ファイルパス
         Dim sr As New System.IO.StreamReader(szRowPath, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim sradd As New System.IO.StreamReader(szRFaddFullPath, System.Text.Encoding.GetEncoding("shift_jis"))
+        Try
+            Dim sradd As New System.IO.StreamReader(szRFaddFullPath, System.Text.Encoding.GetEncoding("shift_jis"))
+            Try
 
 
         Dim iKC As Long = 0
@@ -421,9 +440,12 @@ Module ModXmlZaiHouTai
 
         Loop
 
-        sradd.Close()
-
-        sr.Close()
+            Finally
+                sradd.Close()
+            End Try
+        Finally
+            sr.Close()
+        End Try
 
 
         Return True
@@ -487,6 +509,7 @@ Module ModXmlZaiHouTai
         Dim szKURINOBERowPath As String = szTmpPath & "SinRowKS.txt" ' 入力元ファイルパス
 
         Dim sr As New System.IO.StreamReader(szKURINOBERowPath, System.Text.Encoding.GetEncoding("shift_jis"))
+        Try
 
         Do While sr.Peek() > -1
 
@@ -500,7 +523,9 @@ Module ModXmlZaiHouTai
 
         Loop
 
-        sr.Close()
+        Finally
+            sr.Close()
+        End Try
 
         Return True
 
@@ -517,7 +542,9 @@ Module ModXmlZaiHouTai
         Dim szTSSaddFullPath As String = szTmpPath & szTSSadd ' 入力元ファイルパス
 
         Dim sr As New System.IO.StreamReader(szTSSpath, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim sradd As New System.IO.StreamReader(szTSSaddFullPath, System.Text.Encoding.GetEncoding("shift_jis"))
+        Try
+            Dim sradd As New System.IO.StreamReader(szTSSaddFullPath, System.Text.Encoding.GetEncoding("shift_jis"))
+            Try
 
 
         Do While sr.Peek() > -1
@@ -528,8 +555,12 @@ Module ModXmlZaiHouTai
         Loop
 
 
-        sradd.Close()
-        sr.Close()
+            Finally
+                sradd.Close()
+            End Try
+        Finally
+            sr.Close()
+        End Try
 
         Return True
 
@@ -583,7 +614,9 @@ Module ModXmlZaiHouTai
         Dim szMKSaddFullPath As String = szTmpPath & szMKSadd ' 入力元ファイルパス
 
         Dim sr As New System.IO.StreamReader(szMKSpath, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim sradd As New System.IO.StreamReader(szMKSaddFullPath, System.Text.Encoding.GetEncoding("shift_jis"))
+        Try
+            Dim sradd As New System.IO.StreamReader(szMKSaddFullPath, System.Text.Encoding.GetEncoding("shift_jis"))
+            Try
 
 
         Do While sr.Peek() > -1
@@ -594,8 +627,12 @@ Module ModXmlZaiHouTai
         Loop
 
 
-        sradd.Close()
-        sr.Close()
+            Finally
+                sradd.Close()
+            End Try
+        Finally
+            sr.Close()
+        End Try
 
         Return True
 
@@ -647,6 +684,7 @@ Module ModXmlZaiHouTai
 
         Dim szYKSpath As String = szTmpPath & "SinRowYKS.txt" ' 入力元ファイルパス
         Dim sr As New System.IO.StreamReader(szYKSpath, System.Text.Encoding.GetEncoding("shift_jis"))
+        Try
 
         Do While sr.Peek() > -1
 
@@ -663,7 +701,9 @@ Module ModXmlZaiHouTai
 
         Loop
 
-        sr.Close()
+        Finally
+            sr.Close()
+        End Try
 
         Return True
 
@@ -679,7 +719,9 @@ Module ModXmlZaiHouTai
         Dim szRSaddFullPath As String = szTmpPath & szRSadd ' 入力元ファイルパス
 
         Dim sr As New System.IO.StreamReader(szRSSpath, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim sradd As New System.IO.StreamReader(szRSaddFullPath, System.Text.Encoding.GetEncoding("shift_jis"))
+        Try
+            Dim sradd As New System.IO.StreamReader(szRSaddFullPath, System.Text.Encoding.GetEncoding("shift_jis"))
+            Try
 
         Do While sr.Peek() > -1
 
@@ -688,8 +730,12 @@ Module ModXmlZaiHouTai
 
         Loop
 
-        sradd.Close()
-        sr.Close()
+            Finally
+                sradd.Close()
+            End Try
+        Finally
+            sr.Close()
+        End Try
 
         Return True
 
