@@ -20,8 +20,9 @@ Module ModXmlZaiKengyo
         Dim sr2 As New System.IO.StreamReader(szRowFullPath, System.Text.Encoding.GetEncoding("shift_jis"))
 
         Dim myXws As System.Xml.XmlWriterSettings = ObdeTia.ModXmlWriter.getXwSetting()
-        Dim xw As Xml.XmlWriter = Xml.XmlWriter.Create(szContentsPath, myXws)
+        Dim xw As Xml.XmlWriter = Nothing
         Try
+            xw = Xml.XmlWriter.Create(szContentsPath, myXws)
 
             ' ヘッダ部を書き込み
             xw.WriteStartElement("申請書")
@@ -40,9 +41,11 @@ Module ModXmlZaiKengyo
             xw.Flush() 'バッファリングされているコンテンツを書き込む
 
         Finally
-            xw.Close()
+            If xw IsNot Nothing Then xw.Close()
             sr2.Close()
         End Try
+
+        Return True
 
     End Function
 
