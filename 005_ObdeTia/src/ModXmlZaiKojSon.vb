@@ -16,7 +16,13 @@ Module ModXmlZaiKojSon
         Dim srRow As New System.IO.StreamReader(szFnameRow, System.Text.Encoding.GetEncoding("shift_jis"))
 
         Dim xws As Xml.XmlWriterSettings = getXwSetting()
-        Dim xw As Xml.XmlWriter = Xml.XmlWriter.Create(xmlFname, xws)
+        Dim xw As Xml.XmlWriter
+        Try
+            xw = Xml.XmlWriter.Create(xmlFname, xws)
+        Catch
+            srRow.Close()
+            Throw
+        End Try
 
         Try
             xw.WriteStartElement("申請書")
@@ -68,7 +74,7 @@ Module ModXmlZaiKojSon
             xw.Close()
             srRow.Close()
         End Try
-        Return False
+        Return True
     End Function
     Private Function chukiExport(ByRef xw As Xml.XmlWriter) As Boolean
         Dim szCol1 As String = ""
@@ -80,18 +86,20 @@ Module ModXmlZaiKojSon
         Dim szFnameRow As String = szTmpFolder + "SinRowCHUKI.txt"
 
         Dim srRow As New System.IO.StreamReader(szFnameRow, System.Text.Encoding.GetEncoding("shift_jis"))
+        Try
 
-        ' Each line is split on commas. Column 2 becomes the element name and column 3 its text. A
-        ' line with fewer than four fields throws, and a comma inside a value shifts the columns.
-        Do While srRow.Peek() > -1
-            Dim vals() As String = srRow.ReadLine().Split(","c)
-            Dim szCol0 As String = vals(0)
-            szCol1 = vals(2)
-            szCol4 = vals(3)
-            itemExpVal(xw, szCol1, szCol4)
-        Loop
-
-        srRow.Close()
+            ' Each line is split on commas. Column 2 becomes the element name and column 3 its text. A
+            ' line with fewer than four fields throws, and a comma inside a value shifts the columns.
+            Do While srRow.Peek() > -1
+                Dim vals() As String = srRow.ReadLine().Split(","c)
+                Dim szCol0 As String = vals(0)
+                szCol1 = vals(2)
+                szCol4 = vals(3)
+                itemExpVal(xw, szCol1, szCol4)
+            Loop
+        Finally
+            srRow.Close()
+        End Try
 
         Return True
     End Function
@@ -106,24 +114,26 @@ Module ModXmlZaiKojSon
         Dim szFnameRow As String = szTmpFolder + "SinRowURI.txt"
 
         Dim srRow As New System.IO.StreamReader(szFnameRow, System.Text.Encoding.GetEncoding("shift_jis"))
+        Try
 
-        ' An empty file leaves 売上高 with no children.
-        Do While srRow.Peek() > -1
-            Dim vals() As String = srRow.ReadLine().Split(","c)
-            szCol0 = vals(0)
-            szCol1 = vals(2)
-            szCol4 = vals(3)
-            ' The subtotal row keeps its amount but is renamed, since its column 2 would not give
-            ' the total's element name.
-            If szCol0 = "営業損益売上高売上高　小計" Then
-                szCol1 = "売上高合計"
-                itemExpVal(xw, szCol1, szCol4)
-            Else
-                itemExpVal(xw, szCol1, szCol4)
-            End If
-        Loop
-
-        srRow.Close()
+            ' An empty file leaves 売上高 with no children.
+            Do While srRow.Peek() > -1
+                Dim vals() As String = srRow.ReadLine().Split(","c)
+                szCol0 = vals(0)
+                szCol1 = vals(2)
+                szCol4 = vals(3)
+                ' The subtotal row keeps its amount but is renamed, since its column 2 would not give
+                ' the total's element name.
+                If szCol0 = "営業損益売上高売上高　小計" Then
+                    szCol1 = "売上高合計"
+                    itemExpVal(xw, szCol1, szCol4)
+                Else
+                    itemExpVal(xw, szCol1, szCol4)
+                End If
+            Loop
+        Finally
+            srRow.Close()
+        End Try
 
         Return True
     End Function
@@ -138,22 +148,24 @@ Module ModXmlZaiKojSon
         Dim szFnameRow As String = szTmpFolder + "SinRowKANGEN.txt"
 
         Dim srRow As New System.IO.StreamReader(szFnameRow, System.Text.Encoding.GetEncoding("shift_jis"))
+        Try
 
-        Do While srRow.Peek() > -1
-            Dim vals() As String = srRow.ReadLine().Split(","c)
-            szCol0 = vals(0)
-            szCol1 = vals(2)
-            szCol4 = vals(3)
-            ' Same subtotal renaming as for sales, here for completed construction cost.
-            If szCol0 = "営業損益完成工事原価完成工事原価　小計" Then
-                szCol1 = "完成工事原価合計"
-                itemExpVal(xw, szCol1, szCol4)
-            Else
-                itemExpVal(xw, szCol1, szCol4)
-            End If
-        Loop
-
-        srRow.Close()
+            Do While srRow.Peek() > -1
+                Dim vals() As String = srRow.ReadLine().Split(","c)
+                szCol0 = vals(0)
+                szCol1 = vals(2)
+                szCol4 = vals(3)
+                ' Same subtotal renaming as for sales, here for completed construction cost.
+                If szCol0 = "営業損益完成工事原価完成工事原価　小計" Then
+                    szCol1 = "完成工事原価合計"
+                    itemExpVal(xw, szCol1, szCol4)
+                Else
+                    itemExpVal(xw, szCol1, szCol4)
+                End If
+            Loop
+        Finally
+            srRow.Close()
+        End Try
 
         Return True
     End Function
@@ -167,16 +179,18 @@ Module ModXmlZaiKojSon
         Dim szFnameRow As String = szTmpFolder + "SinRowUSR.txt"
 
         Dim srRow As New System.IO.StreamReader(szFnameRow, System.Text.Encoding.GetEncoding("shift_jis"))
+        Try
 
-        Do While srRow.Peek() > -1
-            Dim vals() As String = srRow.ReadLine().Split(","c)
-            Dim szCol0 As String = vals(0)
-            szCol1 = vals(2)
-            szCol4 = vals(3)
-            itemExpVal(xw, szCol1, szCol4)
-        Loop
-
-        srRow.Close()
+            Do While srRow.Peek() > -1
+                Dim vals() As String = srRow.ReadLine().Split(","c)
+                Dim szCol0 As String = vals(0)
+                szCol1 = vals(2)
+                szCol4 = vals(3)
+                itemExpVal(xw, szCol1, szCol4)
+            Loop
+        Finally
+            srRow.Close()
+        End Try
 
         Return True
     End Function
@@ -188,16 +202,19 @@ Module ModXmlZaiKojSon
         Dim szFnameRowAdd As String = szTmpFolder + "SinRowHANadd.txt"
 
         Dim srRow As New System.IO.StreamReader(szFnameRow, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRowAdd As New System.IO.StreamReader(szFnameRowAdd, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srRowAdd As System.IO.StreamReader = Nothing
+        Try
+            srRowAdd = New System.IO.StreamReader(szFnameRowAdd, System.Text.Encoding.GetEncoding("shift_jis"))
 
-        ' Each call consumes exactly one line; the Peek check guarantees ReadLine does not return
-        ' Nothing.
-        Do While srRow.Peek() > -1
-            hankbaikanriRowExport(xw, srRow, srRowAdd)
-        Loop
-
-        srRowAdd.Close()
-        srRow.Close()
+            ' Each call consumes exactly one line; the Peek check guarantees ReadLine does not return
+            ' Nothing.
+            Do While srRow.Peek() > -1
+                hankbaikanriRowExport(xw, srRow, srRowAdd)
+            Loop
+        Finally
+            If srRowAdd IsNot Nothing Then srRowAdd.Close()
+            srRow.Close()
+        End Try
 
         Return True
     End Function
@@ -243,14 +260,17 @@ Module ModXmlZaiKojSon
         Dim szFnameRowAdd As String = szTmpFolder + "SinRowEISadd.txt"
 
         Dim srRow As New System.IO.StreamReader(szFnameRow, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRowAdd As New System.IO.StreamReader(szFnameRowAdd, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srRowAdd As System.IO.StreamReader = Nothing
+        Try
+            srRowAdd = New System.IO.StreamReader(szFnameRowAdd, System.Text.Encoding.GetEncoding("shift_jis"))
 
-        Do While srRow.Peek() > -1
-            eigyougaiShuekiRowExport(xw, srRow, srRowAdd)
-        Loop
-
-        srRowAdd.Close()
-        srRow.Close()
+            Do While srRow.Peek() > -1
+                eigyougaiShuekiRowExport(xw, srRow, srRowAdd)
+            Loop
+        Finally
+            If srRowAdd IsNot Nothing Then srRowAdd.Close()
+            srRow.Close()
+        End Try
 
         Return True
     End Function
@@ -292,14 +312,17 @@ Module ModXmlZaiKojSon
         Dim szFnameRowAdd As String = szTmpFolder + "SinRowEIHadd.txt"
 
         Dim srRow As New System.IO.StreamReader(szFnameRow, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRowAdd As New System.IO.StreamReader(szFnameRowAdd, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srRowAdd As System.IO.StreamReader = Nothing
+        Try
+            srRowAdd = New System.IO.StreamReader(szFnameRowAdd, System.Text.Encoding.GetEncoding("shift_jis"))
 
-        Do While srRow.Peek() > -1
-            eigyougaiHiyoRowExport(xw, srRow, srRowAdd)
-        Loop
-
-        srRowAdd.Close()
-        srRow.Close()
+            Do While srRow.Peek() > -1
+                eigyougaiHiyoRowExport(xw, srRow, srRowAdd)
+            Loop
+        Finally
+            If srRowAdd IsNot Nothing Then srRowAdd.Close()
+            srRow.Close()
+        End Try
 
         Return True
     End Function
@@ -375,16 +398,18 @@ Module ModXmlZaiKojSon
 
         Dim szFnameRowLoc As String = szTmpFolder + szFnameRow
         Dim srRow As New System.IO.StreamReader(szFnameRowLoc, System.Text.Encoding.GetEncoding("shift_jis"))
+        Try
 
-        Do While srRow.Peek() > -1
-            Dim vals() As String = srRow.ReadLine().Split(","c)
-            szCol1 = szTitle
-            szCol4 = vals(3)
+            Do While srRow.Peek() > -1
+                Dim vals() As String = srRow.ReadLine().Split(","c)
+                szCol1 = szTitle
+                szCol4 = vals(3)
 
-            itemExpVal(xw, szCol1, szCol4)
-        Loop
-
-        srRow.Close()
+                itemExpVal(xw, szCol1, szCol4)
+            Loop
+        Finally
+            srRow.Close()
+        End Try
 
         Return True
     End Function
