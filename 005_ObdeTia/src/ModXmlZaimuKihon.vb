@@ -13,9 +13,10 @@ Module ModXmlZaimuKihon
         Dim srRow As New System.IO.StreamReader(szFnameRow, System.Text.Encoding.GetEncoding("shift_jis"))
 
         Dim xws As Xml.XmlWriterSettings = getXwSetting()
-        Dim xw As Xml.XmlWriter = Xml.XmlWriter.Create(xmlFname, xws)
+        Dim xw As Xml.XmlWriter = Nothing
 
         Try
+            xw = Xml.XmlWriter.Create(xmlFname, xws)
             xw.WriteStartElement("申請書")
             xw.WriteStartElement("財務諸表基本設定")
 
@@ -26,10 +27,10 @@ Module ModXmlZaimuKihon
             xw.WriteEndElement()
             xw.Flush()
         Finally
-            xw.Close()
+            If xw IsNot Nothing Then xw.Close()
             srRow.Close()
         End Try
-        Return False
+        Return True
     End Function
     ''' <summary>
     ''' Each call consumes one line, so the nine calls map the first nine lines to these elements in
