@@ -65,6 +65,13 @@ Module ModYamanashiHokenKakunin
             End If
         Catch ex As Exception
 
+            Try
+                objExcel.DisplayAlerts = False
+                objExcel.Workbooks.Close()
+                objExcel.Quit()
+                System.Runtime.InteropServices.Marshal.ReleaseComObject(objExcel)
+            Catch
+            End Try
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
 
         End Try
