@@ -26,9 +26,10 @@ Module ModZaiHouSon
         Dim xwSetting As Xml.XmlWriterSettings = ModXmlWriter.getXwSetting()
 
         'XMLファイル書き込み
-        Dim xw As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(szFnameExp, xwSetting)
+        Dim xw As System.Xml.XmlWriter = Nothing
 
         Try
+            xw = System.Xml.XmlWriter.Create(szFnameExp, xwSetting)
             xw.WriteStartElement("申請書")
             xw.WriteStartElement("損益計算書_法人")
 
@@ -80,10 +81,12 @@ Module ModZaiHouSon
             xw.WriteEndElement()
             xw.Flush()
         Finally
-            xw.Close()
+            If xw IsNot Nothing Then xw.Close()
             sr.Close()
 
         End Try
+
+        Return True
 
     End Function
 
@@ -108,26 +111,28 @@ Module ModZaiHouSon
         szFname = String.Concat(szPathTarget, "SinRowURI.txt")
 
         Dim sr As New System.IO.StreamReader(szFname, System.Text.Encoding.GetEncoding("shift_jis"))
+        Try
 
-        While sr.Peek() > -1
-            buff = sr.ReadLine
-            arry = buff.Split(","c)
+            While sr.Peek() > -1
+                buff = sr.ReadLine
+                arry = buff.Split(","c)
 
-            tariKariCode = arry(0)
-            szTitle = arry(2)
-            szVal = arry(3)
+                tariKariCode = arry(0)
+                szTitle = arry(2)
+                szVal = arry(3)
 
-            ' The key must match field 0 exactly, including the full-width space before 小計. A near
-            ' miss would be written under its field-2 title.
-            If tariKariCode = "経常損益営業損益売上高売上高　小計" Then
-                szTitle = "売上高合計"
-                itemExpVal(xw, szTitle, szVal)
-            Else
-                itemExpVal(xw, szTitle, szVal)
-            End If
-        End While
-
-        sr.Close()
+                ' The key must match field 0 exactly, including the full-width space before 小計. A near
+                ' miss would be written under its field-2 title.
+                If tariKariCode = "経常損益営業損益売上高売上高　小計" Then
+                    szTitle = "売上高合計"
+                    itemExpVal(xw, szTitle, szVal)
+                Else
+                    itemExpVal(xw, szTitle, szVal)
+                End If
+            End While
+        Finally
+            sr.Close()
+        End Try
         Return True
 
     End Function
@@ -150,26 +155,28 @@ Module ModZaiHouSon
         szFname = String.Concat(szPathTarget, "SinRowGEN.txt")
 
         Dim sr As New System.IO.StreamReader(szFname, System.Text.Encoding.GetEncoding("shift_jis"))
+        Try
 
-        While sr.Peek() > -1
-            buff = sr.ReadLine
-            arry = buff.Split(","c)
+            While sr.Peek() > -1
+                buff = sr.ReadLine
+                arry = buff.Split(","c)
 
-            tariKariCode = arry(0)
-            szTitle = arry(2)
-            szVal = arry(3)
+                tariKariCode = arry(0)
+                szTitle = arry(2)
+                szVal = arry(3)
 
-            ' Same rule as the sales subtotal, renamed 売上原価合計.
-            If tariKariCode = "経常損益営業損益売上原価売上原価　小計" Then
-                szTitle = "売上原価合計"
-                itemExpVal(xw, szTitle, szVal)
-            Else
-                itemExpVal(xw, szTitle, szVal)
-            End If
+                ' Same rule as the sales subtotal, renamed 売上原価合計.
+                If tariKariCode = "経常損益営業損益売上原価売上原価　小計" Then
+                    szTitle = "売上原価合計"
+                    itemExpVal(xw, szTitle, szVal)
+                Else
+                    itemExpVal(xw, szTitle, szVal)
+                End If
 
-        End While
-
-        sr.Close()
+            End While
+        Finally
+            sr.Close()
+        End Try
 
         Return True
 
@@ -193,26 +200,28 @@ Module ModZaiHouSon
         szFname = String.Concat(szPathTarget, "SinRowUSR.txt")
 
         Dim sr As New System.IO.StreamReader(szFname, System.Text.Encoding.GetEncoding("shift_jis"))
+        Try
 
-        While sr.Peek() > -1
-            buff = sr.ReadLine
-            arry = buff.Split(","c)
+            While sr.Peek() > -1
+                buff = sr.ReadLine
+                arry = buff.Split(","c)
 
-            tariKariCode = arry(0)
-            szTitle = arry(2)
-            szVal = arry(3)
+                tariKariCode = arry(0)
+                szTitle = arry(2)
+                szVal = arry(3)
 
-            ' Same rule, renamed 売上総利益合計.
-            If tariKariCode = "経常損益営業損益売上総利益売上総利益　小計" Then
-                szTitle = "売上総利益合計"
-                itemExpVal(xw, szTitle, szVal)
-            Else
-                itemExpVal(xw, szTitle, szVal)
-            End If
+                ' Same rule, renamed 売上総利益合計.
+                If tariKariCode = "経常損益営業損益売上総利益売上総利益　小計" Then
+                    szTitle = "売上総利益合計"
+                    itemExpVal(xw, szTitle, szVal)
+                Else
+                    itemExpVal(xw, szTitle, szVal)
+                End If
 
-        End While
-
-        sr.Close()
+            End While
+        Finally
+            sr.Close()
+        End Try
 
         Return True
 
@@ -227,14 +236,17 @@ Module ModZaiHouSon
 
         'sr（検索元）作成
         Dim srRow As New System.IO.StreamReader(szFnameRow, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRowAdd As New System.IO.StreamReader(szFnameRowAdd, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srRowAdd As System.IO.StreamReader = Nothing
+        Try
+            srRowAdd = New System.IO.StreamReader(szFnameRowAdd, System.Text.Encoding.GetEncoding("shift_jis"))
 
-        While srRow.Peek() > -1
-            Call hankbaikanriRowExport(xw, srRow, srRowAdd)
-        End While
-
-        srRowAdd.Close()
-        srRow.Close()
+            While srRow.Peek() > -1
+                Call hankbaikanriRowExport(xw, srRow, srRowAdd)
+            End While
+        Finally
+            If srRowAdd IsNot Nothing Then srRowAdd.Close()
+            srRow.Close()
+        End Try
 
         Return True
 
@@ -295,14 +307,17 @@ Module ModZaiHouSon
         Dim szFnameRowAdd As String = String.Concat(szPathTarget, "SinRowEISadd.txt")
 
         Dim srRow As New System.IO.StreamReader(szFnameRow, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRowAdd As New System.IO.StreamReader(szFnameRowAdd, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srRowAdd As System.IO.StreamReader = Nothing
+        Try
+            srRowAdd = New System.IO.StreamReader(szFnameRowAdd, System.Text.Encoding.GetEncoding("shift_jis"))
 
-        While srRow.Peek() > -1
-            Call eigyougaiShuekiRowExport(xw, srRow, srRowAdd)
-        End While
-
-        srRowAdd.Close()
-        srRow.Close()
+            While srRow.Peek() > -1
+                Call eigyougaiShuekiRowExport(xw, srRow, srRowAdd)
+            End While
+        Finally
+            If srRowAdd IsNot Nothing Then srRowAdd.Close()
+            srRow.Close()
+        End Try
 
         Return True
 
@@ -358,14 +373,17 @@ Module ModZaiHouSon
 
         'sr（検索元）作成
         Dim srRow As New System.IO.StreamReader(szFnameRow, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRowAdd As New System.IO.StreamReader(szFnameRowAdd, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srRowAdd As System.IO.StreamReader = Nothing
+        Try
+            srRowAdd = New System.IO.StreamReader(szFnameRowAdd, System.Text.Encoding.GetEncoding("shift_jis"))
 
-        While srRow.Peek() > -1
-            Call eigyougaiHiyoRowExport(xw, srRow, srRowAdd)
-        End While
-
-        srRowAdd.Close()
-        srRow.Close()
+            While srRow.Peek() > -1
+                Call eigyougaiHiyoRowExport(xw, srRow, srRowAdd)
+            End While
+        Finally
+            If srRowAdd IsNot Nothing Then srRowAdd.Close()
+            srRow.Close()
+        End Try
 
         Return True
 
@@ -421,14 +439,17 @@ Module ModZaiHouSon
 
         'sr（検索元）作成
         Dim srRow As New System.IO.StreamReader(szFnameRow, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRowAdd As New System.IO.StreamReader(szFnameRowAdd, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srRowAdd As System.IO.StreamReader = Nothing
+        Try
+            srRowAdd = New System.IO.StreamReader(szFnameRowAdd, System.Text.Encoding.GetEncoding("shift_jis"))
 
-        While srRow.Peek() > -1
-            Call tokubetuRiekiRowExport(xw, srRow, srRowAdd)
-        End While
-
-        srRowAdd.Close()
-        srRow.Close()
+            While srRow.Peek() > -1
+                Call tokubetuRiekiRowExport(xw, srRow, srRowAdd)
+            End While
+        Finally
+            If srRowAdd IsNot Nothing Then srRowAdd.Close()
+            srRow.Close()
+        End Try
 
         Return True
 
@@ -484,14 +505,17 @@ Module ModZaiHouSon
 
         'sr（検索元）作成
         Dim srRow As New System.IO.StreamReader(szFnameRow, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRowAdd As New System.IO.StreamReader(szFnameRowAdd, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srRowAdd As System.IO.StreamReader = Nothing
+        Try
+            srRowAdd = New System.IO.StreamReader(szFnameRowAdd, System.Text.Encoding.GetEncoding("shift_jis"))
 
-        While srRow.Peek() > -1
-            Call tokubetuSonsituRowExport(xw, srRow, srRowAdd)
-        End While
-
-        srRowAdd.Close()
-        srRow.Close()
+            While srRow.Peek() > -1
+                Call tokubetuSonsituRowExport(xw, srRow, srRowAdd)
+            End While
+        Finally
+            If srRowAdd IsNot Nothing Then srRowAdd.Close()
+            srRow.Close()
+        End Try
 
         Return True
 
@@ -558,24 +582,26 @@ Module ModZaiHouSon
         szFname = String.Concat(szPathTarget, "SinRowHOJ.txt")
 
         Dim sr As New System.IO.StreamReader(szFname, System.Text.Encoding.GetEncoding("shift_jis"))
+        Try
 
-        While sr.Peek() > -1
-            buff = sr.ReadLine
-            arry = buff.Split(","c)
+            While sr.Peek() > -1
+                buff = sr.ReadLine
+                arry = buff.Split(","c)
 
-            tariKariCode = arry(0)
-            szTitle = arry(2)
-            szVal = arry(3)
+                tariKariCode = arry(0)
+                szTitle = arry(2)
+                szVal = arry(3)
 
-            If tariKariCode = "法人税等法人税等　小計" Then
-                szTitle = "法人税等合計"
-                itemExpVal(xw, szTitle, szVal)
-            Else
-                itemExpVal(xw, szTitle, szVal)
-            End If
-        End While
-
-        sr.Close()
+                If tariKariCode = "法人税等法人税等　小計" Then
+                    szTitle = "法人税等合計"
+                    itemExpVal(xw, szTitle, szVal)
+                Else
+                    itemExpVal(xw, szTitle, szVal)
+                End If
+            End While
+        Finally
+            sr.Close()
+        End Try
         Return True
 
     End Function
@@ -635,17 +661,19 @@ Module ModZaiHouSon
         szFname = String.Concat(szPathTarget, szFnameRow)
 
         Dim sr As New System.IO.StreamReader(szFname, System.Text.Encoding.GetEncoding("shift_jis"))
+        Try
 
-        While sr.Peek() > -1
-            buff = sr.ReadLine
-            arry = buff.Split(","c)
+            While sr.Peek() > -1
+                buff = sr.ReadLine
+                arry = buff.Split(","c)
 
-            wstr = szTitle
-            wstrVAL = arry(3)
-            itemExpVal(xw, wstr, wstrVAL)
-        End While
-
-        sr.Close()
+                wstr = szTitle
+                wstrVAL = arry(3)
+                itemExpVal(xw, wstr, wstrVAL)
+            End While
+        Finally
+            sr.Close()
+        End Try
 
         Return True
 
