@@ -24,13 +24,15 @@ Module ModZaiKojTai
 
         Dim sr As New System.IO.StreamReader(szFnameRow, System.Text.Encoding.GetEncoding("shift_jis"))
 
-        'XMLWrite初期化
-        Dim xwSetting As Xml.XmlWriterSettings = ModXmlWriter.getXwSetting()
-
-        'XMLファイル書き込み
-        Dim xw As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(szFnameExp, xwSetting)
+        Dim xw As System.Xml.XmlWriter = Nothing
 
         Try
+            'XMLWrite初期化
+            Dim xwSetting As Xml.XmlWriterSettings = ModXmlWriter.getXwSetting()
+
+            'XMLファイル書き込み
+            xw = System.Xml.XmlWriter.Create(szFnameExp, xwSetting)
+
             xw.WriteStartElement("申請書")
             xw.WriteStartElement("貸借対照表_個人")
             xw.WriteStartElement("資産の部")
@@ -63,10 +65,12 @@ Module ModZaiKojTai
             xw.WriteEndElement() '申請書 end
             xw.Flush()
         Finally
-            xw.Close()
+            If xw IsNot Nothing Then xw.Close()
             sr.Close()
 
         End Try
+
+        Return True
 
     End Function
 
@@ -86,20 +90,22 @@ Module ModZaiKojTai
         szFname = String.Concat(szPathTarget, szFnameRow)
 
         Dim sr As New System.IO.StreamReader(szFname, System.Text.Encoding.GetEncoding("shift_jis"))
+        Try
 
-        Dim tariKariCode As String = ""
+            Dim tariKariCode As String = ""
 
-        While sr.Peek() > -1
-            Dim buff As String = sr.ReadLine
-            Dim arry As String() = buff.Split(","c)
+            While sr.Peek() > -1
+                Dim buff As String = sr.ReadLine
+                Dim arry As String() = buff.Split(","c)
 
-            tariKariCode = arry(2)
-            szTitle = arry(3)
+                tariKariCode = arry(2)
+                szTitle = arry(3)
 
-            itemExpVal(xw, "消費税の会計処理の方法", szTitle)
-        End While
-
-        sr.Close()
+                itemExpVal(xw, "消費税の会計処理の方法", szTitle)
+            End While
+        Finally
+            sr.Close()
+        End Try
 
         Return True
 
@@ -135,21 +141,23 @@ Module ModZaiKojTai
         szFname = String.Concat(szPathTarget, "SinRowJS.txt")
 
         Dim sr As New System.IO.StreamReader(szFname, System.Text.Encoding.GetEncoding("shift_jis"))
+        Try
 
-        Dim tariKariCode As String = ""
+            Dim tariKariCode As String = ""
 
-        While sr.Peek() > -1
-            Dim buff As String = sr.ReadLine
-            Dim arry As String() = buff.Split(","c)
+            While sr.Peek() > -1
+                Dim buff As String = sr.ReadLine
+                Dim arry As String() = buff.Split(","c)
 
-            tariKariCode = arry(0)
-            szTitle = arry(2)
-            szVal = arry(3)
+                tariKariCode = arry(0)
+                szTitle = arry(2)
+                szVal = arry(3)
 
-            Call itemExpVal(xw, szTitle, szVal)
-        End While
-
-        sr.Close()
+                Call itemExpVal(xw, szTitle, szVal)
+            End While
+        Finally
+            sr.Close()
+        End Try
 
         Return True
 
@@ -166,17 +174,21 @@ Module ModZaiKojTai
         szFnameRowAdd = String.Concat(szPathTarget, "SinRowKFadd.txt")
 
         Dim srRow As New System.IO.StreamReader(szFnameRow, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRowAdd As New System.IO.StreamReader(szFnameRowAdd, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srRowAdd As System.IO.StreamReader = Nothing
 
-        ' iCount is passed ByRef across all rows. Only the first 負債固定負債引当金 line writes the 引当金
-        ' pair.
-        Dim iCount As Long = 0
-        While srRow.Peek() > -1
-            Call koteiFusaiRowExport(xw, srRow, srRowAdd, iCount)
-        End While
+        Try
+            srRowAdd = New System.IO.StreamReader(szFnameRowAdd, System.Text.Encoding.GetEncoding("shift_jis"))
 
-        srRowAdd.Close()
-        srRow.Close()
+            ' iCount is passed ByRef across all rows. Only the first 負債固定負債引当金 line writes the 引当金
+            ' pair.
+            Dim iCount As Long = 0
+            While srRow.Peek() > -1
+                Call koteiFusaiRowExport(xw, srRow, srRowAdd, iCount)
+            End While
+        Finally
+            If srRowAdd IsNot Nothing Then srRowAdd.Close()
+            srRow.Close()
+        End Try
 
         Return True
 
@@ -244,17 +256,19 @@ Module ModZaiKojTai
 
         Dim sr As New System.IO.StreamReader(szFname, System.Text.Encoding.GetEncoding("shift_jis"))
 
-        While sr.Peek() > -1
-            Dim buff As String = sr.ReadLine
-            Dim arry As String() = buff.Split(","c)
+        Try
+            While sr.Peek() > -1
+                Dim buff As String = sr.ReadLine
+                Dim arry As String() = buff.Split(","c)
 
-            szTitle = arry(2)
-            wstrVAL = arry(3)
+                szTitle = arry(2)
+                wstrVAL = arry(3)
 
-            itemExpVal(xw, szTitle, wstrVAL)
-        End While
-
-        sr.Close()
+                itemExpVal(xw, szTitle, wstrVAL)
+            End While
+        Finally
+            sr.Close()
+        End Try
 
         Return True
 
@@ -273,17 +287,21 @@ Module ModZaiKojTai
         szFnameRowAdd = String.Concat(szPathTarget, "SinRowRFadd.txt")
 
         Dim srRow As New System.IO.StreamReader(szFnameRow, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRowAdd As New System.IO.StreamReader(szFnameRowAdd, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srRowAdd As System.IO.StreamReader = Nothing
 
-        ' This is the same shared counter as for fixed liabilities. It stops a repeated 負債流動負債引当金
-        ' line from writing a second 引当金 pair.
-        Dim iCount As Long = 0
-        While srRow.Peek() > -1
-            Call ryudoFusaiRowExport(xw, srRow, srRowAdd, iCount)
-        End While
+        Try
+            srRowAdd = New System.IO.StreamReader(szFnameRowAdd, System.Text.Encoding.GetEncoding("shift_jis"))
 
-        srRowAdd.Close()
-        srRow.Close()
+            ' This is the same shared counter as for fixed liabilities. It stops a repeated 負債流動負債引当金
+            ' line from writing a second 引当金 pair.
+            Dim iCount As Long = 0
+            While srRow.Peek() > -1
+                Call ryudoFusaiRowExport(xw, srRow, srRowAdd, iCount)
+            End While
+        Finally
+            If srRowAdd IsNot Nothing Then srRowAdd.Close()
+            srRow.Close()
+        End Try
 
         Return True
 
@@ -337,14 +355,18 @@ Module ModZaiKojTai
         szFnameRowAdd = String.Concat(szPathTarget, "SinRowKSadd.txt")
 
         Dim srRow As New System.IO.StreamReader(szFnameRow, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRowAdd As New System.IO.StreamReader(szFnameRowAdd, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srRowAdd As System.IO.StreamReader = Nothing
 
-        While srRow.Peek() > -1
-            Call koteiSisanRowExport(xw, srRow, srRowAdd)
-        End While
+        Try
+            srRowAdd = New System.IO.StreamReader(szFnameRowAdd, System.Text.Encoding.GetEncoding("shift_jis"))
 
-        srRowAdd.Close()
-        srRow.Close()
+            While srRow.Peek() > -1
+                Call koteiSisanRowExport(xw, srRow, srRowAdd)
+            End While
+        Finally
+            If srRowAdd IsNot Nothing Then srRowAdd.Close()
+            srRow.Close()
+        End Try
 
         Return True
 
@@ -395,14 +417,18 @@ Module ModZaiKojTai
         szFnameRowAdd = String.Concat(szPathTarget, "SinRowRSadd.txt")
 
         Dim srRow As New System.IO.StreamReader(szFnameRow, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRowAdd As New System.IO.StreamReader(szFnameRowAdd, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srRowAdd As System.IO.StreamReader = Nothing
 
-        While srRow.Peek() > -1
-            Call ryudoSisanRowExport(xw, srRow, srRowAdd)
-        End While
+        Try
+            srRowAdd = New System.IO.StreamReader(szFnameRowAdd, System.Text.Encoding.GetEncoding("shift_jis"))
 
-        srRowAdd.Close()
-        srRow.Close()
+            While srRow.Peek() > -1
+                Call ryudoSisanRowExport(xw, srRow, srRowAdd)
+            End While
+        Finally
+            If srRowAdd IsNot Nothing Then srRowAdd.Close()
+            srRow.Close()
+        End Try
 
         Return True
 
