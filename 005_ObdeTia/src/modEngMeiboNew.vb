@@ -7,19 +7,24 @@ Module ModEngMeiboNew
     Dim szgSheetNameOrg As String = "sheet1"
 
     Public Sub FenvovexEngMeiboExOutMainNew()
-        Dim objResultExcel As Object
+        Dim objResultExcel As Object = Nothing
 
         If File.Exists(szgSrcFullPath) = False Then
             MsgBox("元になるエクセルファイルがありませんでした", MsgBoxStyle.Information)
             Exit Sub
         End If
-        If File.Exists(szgDstFullPath) = True Then
-            If MsgBox("すでにファイルがあります。上書きしていいですか？", MsgBoxStyle.OkCancel, "エクセル出力") = MsgBoxResult.Cancel Then Exit Sub
+        Try
+            If File.Exists(szgDstFullPath) = True Then
+                If MsgBox("すでにファイルがあります。上書きしていいですか？", MsgBoxStyle.OkCancel, "エクセル出力") = MsgBoxResult.Cancel Then Exit Sub
 
-            ' File.Copy below does not overwrite, so the old file must be removed first.
-            File.Delete(szgDstFullPath)
-        End If
-        File.Copy(szgSrcFullPath, szgDstFullPath)
+                ' File.Copy below does not overwrite, so the old file must be removed first.
+                File.Delete(szgDstFullPath)
+            End If
+            File.Copy(szgSrcFullPath, szgDstFullPath)
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Information, "エクセル出力")
+            Exit Sub
+        End Try
 
         Try
             ' Fails when Excel is not installed; the Catch reports it.
@@ -29,8 +34,12 @@ Module ModEngMeiboNew
 
             FenvovexEngMeiboExOutNew(objResultExcel, True)
 
+            ' Excel is made visible only when the sheets were filled; otherwise close it.
+            If Not objResultExcel.visible Then QuitExcel(objResultExcel)
+
         Catch ex As Exception
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+            QuitExcel(objResultExcel)
         End Try
     End Sub
 
