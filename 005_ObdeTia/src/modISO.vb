@@ -13,7 +13,7 @@ Module ModISO
     ''' regional writer, and any other value leaves the copy unfilled.
     ''' </summary>
     Public Sub FenvovexISOExOutMain()
-        Dim objExcel As Object
+        Dim objExcel As Object = Nothing
         If System.IO.File.Exists(ModMain.szgSrcFullPath) = False Then
             MsgBox("元になるエクセルファイルがありませんでした", MsgBoxStyle.Information)
             Exit Sub
@@ -23,7 +23,12 @@ Module ModISO
             If MsgBox("すでにファイルがあります。上書きしていいですか？", MsgBoxStyle.OkCancel, "エクセル出力") = MsgBoxResult.Cancel Then
                 Exit Sub
             End If
-            System.IO.File.Delete(ModMain.szgDstFullPath)
+            Try
+                System.IO.File.Delete(ModMain.szgDstFullPath)
+            Catch ex As Exception
+                MsgBox("ファイルを上書きできませんでした。開いている場合は閉じてください。", MsgBoxStyle.Information, "エクセル出力")
+                Exit Sub
+            End Try
         End If
 
         ' The copy is made before Excel starts, so it remains on disk even if Excel fails to start
@@ -42,8 +47,21 @@ Module ModISO
                     ModIsoFukuoka.FenvovexIsoExOut福岡(objExcel, True)
             End Select
 
+            ' Each writer shows Excel when it has finished. One that stopped on an error or a
+            ' missing data file, and a region with no writer, leave it hidden; it is quit here.
+            If Not objExcel.visible Then
+                objExcel.DisplayAlerts = False
+                objExcel.Quit()
+                objExcel = Nothing
+            End If
+
         Catch ex As System.Exception
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+            If objExcel IsNot Nothing Then
+                objExcel.DisplayAlerts = False
+                objExcel.Quit()
+                objExcel = Nothing
+            End If
         End Try
 
     End Sub
