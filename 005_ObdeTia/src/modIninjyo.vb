@@ -67,6 +67,9 @@ Module ModIninjyo
         szIniFnameSjis = szIniFnameSjis & "FenvovexExOut2007.ini"
         ' Without the ini file nothing is written and no message is shown.
         If System.IO.File.Exists(szIniFnameSjis) = False Then
+            If bVisible = True Then
+                objExcel.visible = True
+            End If
             Exit Sub
         End If
 
@@ -118,6 +121,9 @@ Module ModIninjyo
 
         Catch ex As System.Exception
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+            If bVisible = True Then
+                objExcel.visible = True
+            End If
         End Try
 
     End Sub
