@@ -7,7 +7,12 @@ Module ModKibo
         Else
             If System.IO.File.Exists(szgDstFullPath) = True Then
                 If MsgBox("すでにファイルがあります。上書きしていいですか？", vbOKCancel, "エクセル出力") = vbCancel Then Exit Sub
-                System.IO.File.Delete(szgDstFullPath)
+                Try
+                    System.IO.File.Delete(szgDstFullPath)
+                Catch ex As Exception
+                    MsgBox("ファイルを削除できませんでした。", vbInformation, "エクセル出力")
+                    Exit Sub
+                End Try
             End If
 
             ' File.Copy without an overwrite flag throws when the target exists, which is why the
@@ -158,7 +163,7 @@ Module ModKibo
                 Call SetStrCol(objSheet, szData, "BH", 32, 0, 2, 4)
                 szData = getItemData(szFnameSjis, "KNOkubun0")
                 Select Case getStrLeft(szData, 2)
-                    Case "国土交通大臣"
+                    Case "国土"
                         Call Add二重線(objSheet, "BQ33", "CF33")
                     Case "知事"
                         Call Add二重線(objSheet, "BQ32", "CF32")
@@ -204,7 +209,7 @@ Module ModKibo
                     Call SetStrCol(objSheet, szData, "BH", 36, 0, 2, 4)
                     szData = getItemData(szFnameSjis, "KNOkubun1")
                     Select Case getStrLeft(szData, 2)
-                        Case "国土交通大臣"
+                        Case "国土"
                             Call Add二重線(objSheet, "BQ37", "CF37")
                         Case "知事"
                             Call Add二重線(objSheet, "BQ36", "CF36")
@@ -240,7 +245,7 @@ Module ModKibo
 
                 '申請区分　1-1
                 szData = getItemData(szFnameSjis, "sinseiKubun")
-                .Cells(42, "AT") = szData.Substring(0, 1)
+                .Cells(42, "AT") = Left(szData, 1)
 
                 '処理区分1
                 szData = getItemData(szFnameSjis, "shoriKubun1")
@@ -255,12 +260,12 @@ Module ModKibo
                 szData = szData.Replace(",", "")
                 ' Commas are removed before padding so each of the ten cells gets one digit.
                 ' "12,345" becomes 12345 with five leading fill characters.
-                szData = szData.PadLeft(10, vbNullChar)
+                szData = szData.PadLeft(10, " ")
                 Call SetStrColKingaku(objSheet, szData, "AT", 48)
 
                 '③法人の区分
                 szData = getItemData(szFnameSjis, "hojin")
-                .Cells(48, "EE") = szData.Substring(0, 1)
+                .Cells(48, "EE") = Left(szData, 1)
                 ' nCol01 and nRow01 hold row numbers here. Text up to 20 characters goes on row 51
                 ' and characters 21 to 40 go on row 54, seven columns apart; anything past 40 is
                 ' not written.
@@ -312,12 +317,12 @@ Module ModKibo
                 '郵便番号上３桁
                 szData = getItemData(szFnameSjis, "yubin")
                 ' yubin is expected as three digits, a separator and four digits, so the later
-                ' Substring(4) gives the last four, as in 123-4567 giving 4567. A value shorter
-                ' than four characters throws and ends the sheet through the Catch.
+                ' Mid(szData, 5) gives the last four, as in 123-4567 giving 4567. A value shorter
+                ' than five characters leaves them blank.
                 Call SetStrCol(objSheet, szData, "AT", nCol01, nRow01, 3, 4)
 
                 '郵便番号下４桁
-                szData = szData.Substring(4)
+                szData = Mid(szData, 5)
                 Call SetStrCol(objSheet, szData, "BH", nCol01, nRow01, 4, 4)
 
                 nCol01 = 78   '電話番号
@@ -573,6 +578,14 @@ Module ModKibo
 
         Catch ex As Exception
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+            Try
+                If objExcel IsNot Nothing AndAlso CBool(objExcel.Visible) = False Then
+                    objExcel.DisplayAlerts = False
+                    objExcel.Quit()
+                    objExcel = Nothing
+                End If
+            Catch
+            End Try
 
         End Try
 
