@@ -26,7 +26,12 @@ Module ModKiboH2806
             End If
             ' File.Copy without the overwrite flag throws if the destination exists, so the old
             ' file is deleted first.
-            File.Delete(szgDstFullPath)
+            Try
+                File.Delete(szgDstFullPath)
+            Catch ex As Exception
+                MsgBox("ファイルを削除できませんでした。", MsgBoxStyle.Information, "エクセル出力")
+                Exit Sub
+            End Try
         End If
 
         System.IO.File.Copy(szgSrcFullPath, szgDstFullPath)
@@ -266,7 +271,7 @@ Module ModKiboH2806
 
             szStr = ModExcel.getItemData(szFnameSjis, "KNOkubun0")
             Select Case ModString.getStrLeft(szStr, 2)
-                Case "国土交通大臣" 'ColとRow逆なので注意
+                Case "国土" 'ColとRow逆なので注意
                     Add二重線(sheet, "BQ33", "CF33")
                 Case "知事"
                     Add二重線(sheet, "BQ32", "CF32")
@@ -319,7 +324,7 @@ Module ModKiboH2806
 
                 szStr = ModExcel.getItemData(szFnameSjis, "KNOkubun1")
                 Select Case ModString.getStrLeft(szStr, 2)
-                    Case "国土交通大臣" 'ColとRow逆なので注意
+                    Case "国土" 'ColとRow逆なので注意
                         Add二重線(sheet, "BQ37", "CF37")
                     Case "知事"
                         Add二重線(sheet, "BQ36", "CF36")
@@ -363,9 +368,10 @@ Module ModKiboH2806
             SetStrColDate審査基準日(sheet, szStr, 39)
 
             szStr = ModExcel.getItemData(szFnameSjis, "sinseiKubun")
-            ' sinseiKubun must not be empty here: Substring(0, 1) on "" throws and the Catch ends
-            ' the fill. The same applies to hojin below.
-            sheet.Cells(42, "AT") = szStr.Substring(0, 1)
+            ' An empty sinseiKubun leaves the cell as in the template, and so does hojin below.
+            If szStr.Length > 0 Then
+                sheet.Cells(42, "AT") = szStr.Substring(0, 1)
+            End If
 
             'NOTE : 名称のため
             szStr = ModExcel.getItemData(szFnameSjis, "shoriKubun1")
@@ -379,12 +385,14 @@ Module ModKiboH2806
             ' Commas are removed so that one digit lands per cell. For example, "12,345" becomes
             ' "12345" before padding to 10 characters.
             szStr = szStr.Replace(",", "")
-            szStr = szStr.PadLeft(10, Chr(0))
+            szStr = szStr.PadLeft(10, " "c)
             SetStrColKingaku(sheet, szStr, "AT", 48)
 
             '(48)法人格の有無
             szStr = ModExcel.getItemData(szFnameSjis, "hojin")
-            sheet.Cells(48, "EE") = szStr.Substring(0, 1)
+            If szStr.Length > 0 Then
+                sheet.Cells(48, "EE") = szStr.Substring(0, 1)
+            End If
 
             iRow1 = 51
             iRow2 = 54
@@ -447,9 +455,8 @@ Module ModKiboH2806
             szStr = ModExcel.getItemData(szFnameSjis, "yubin")
             SetStrCol(sheet, szStr, "AT", iRow1, iRow2, 3, 4)
             ' The value must look like "650-0011". The first 3 characters go to AT, and from index
-            ' 4 on (past the separator) to BH. A value shorter than 4 characters makes Substring
-            ' throw.
-            szStr = szStr.Substring(4)
+            ' 4 on (past the separator) to BH. A value shorter than 5 characters leaves BH blank.
+            szStr = Mid(szStr, 5)
             SetStrCol(sheet, szStr, "BH", iRow1, iRow2, 4, 4)
 
             '(56)電話番号
@@ -768,6 +775,9 @@ Module ModKiboH2806
         Catch ex As Exception
             ' Values and lines written before the error stay in the workbook.
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+            If bVisible Then
+                objExcel.visible = True
+            End If
         End Try
 
     End Sub
