@@ -21,16 +21,26 @@ Module ModKikai
             If MsgBox("すでにファイルがあります。上書きしていいですか？", MsgBoxStyle.OkCancel, "エクセル出力") = MsgBoxResult.Cancel Then
                 Exit Sub
             Else
-                System.IO.File.Delete(szgDstFullPath)
+                Try
+                    System.IO.File.Delete(szgDstFullPath)
+                Catch ex As Exception
+                    MsgBox(ex.Message, MsgBoxStyle.Exclamation)
+                    Exit Sub
+                End Try
             End If
         End If
 
-        ' File.Copy does not overwrite, which is why an existing output is deleted above. It sits
-        ' outside the Try, so a copy failure is not reported by the message below.
-        System.IO.File.Copy(szgSrcFullPath, szgDstFullPath)
-
+        ' File.Copy does not overwrite, which is why an existing output is deleted above. A copy
+        ' failure is reported here rather than by the message below.
         Try
-            Dim objXls As Object
+            System.IO.File.Copy(szgSrcFullPath, szgDstFullPath)
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
+            Exit Sub
+        End Try
+
+        Dim objXls As Object = Nothing
+        Try
             objXls = CreateObject("Excel.Application")
             objXls.workbooks.open(szgDstFullPath)
 
@@ -71,14 +81,16 @@ Module ModKikai
                     Call FenvovexKikaiExOut福岡(objXls, True)
                 Case "鹿児島県"
                     Call FenvovexKikaiExOut鹿児島(objXls, True)
-                Case Else
-
             End Select
 
+            ' Each fill routine shows Excel when it has finished. One that stopped on an error or a
+            ' missing data file, and an office with no routine, leave it hidden; it is closed here.
+            If Not objXls.visible Then QuitExcel(objXls)
 
         Catch ex As Exception
             ' Also shown when a fill routine throws, not only when Excel is missing.
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+            QuitExcel(objXls)
         End Try
 
     End Sub
