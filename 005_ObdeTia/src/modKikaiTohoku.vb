@@ -40,10 +40,10 @@ Module ModKikaiTohoku
             Call 必要なシート数をコピー(szFname, objExcel, sheet, iNum)
 
             szsheetName = szgSheetNameOrg
-            iPageNo = 0
-            ' The copy routine replaces sheet through ByRef, so the original form is fetched again
+            ' The copy routine replaces sheet through ByRef, so each page's sheet is fetched again
             ' by name before writing.
-            sheet = objExcel.sheets(szsheetName)
+            For iPageNo = 0 To Math.Max(iNum, 1) - 1
+            sheet = objExcel.sheets(getSheetName(iPageNo))
 
             With sheet
                 ' 基準日をセット
@@ -60,8 +60,7 @@ Module ModKikaiTohoku
                 ' Fifteen machines per page, two rows each: rows 14, 16, ... 42.
                 For i As Integer = 0 To 14
 
-                    ' iPageNo stays 0 here, so only machines 0 to 14 are written, all onto the
-                    ' first sheet.
+                    ' iPageNo selects the page, so each sheet holds its own fifteen machines.
                     iShubetu = iPageNo * 15 + i
                     '名称
                     szData = "k" & iShubetu & "c1"
@@ -126,6 +125,8 @@ Module ModKikaiTohoku
                     iRow = iRow + 2
                 Next
             End With
+            Next
+            sheet = objExcel.sheets(szsheetName)
 
             If bVisible = True Then
                 Call sheet.activate
