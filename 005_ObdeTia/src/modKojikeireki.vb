@@ -49,7 +49,12 @@ Module ModKojiKeireki
                MsgBoxStyle.OkCancel, "エクセル出力") = MsgBoxResult.Cancel) Then
                 Exit Sub
             End If
-            File.Delete(szgDstFullPath)
+            Try
+                File.Delete(szgDstFullPath)
+            Catch ex As Exception
+                MsgBox("ファイルを上書きできませんでした。開いている場合は閉じてください。", MsgBoxStyle.Information, "エクセル出力")
+                Exit Sub
+            End Try
         End If
         Call File.Copy(szgSrcFullPath, szgDstFullPath)
         Dim objExcel
@@ -61,6 +66,11 @@ Module ModKojiKeireki
             Call 工事経歴書ExOut(objExcel, True)
         Catch ex As Exception
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+            If (objExcel IsNot Nothing) Then
+                objExcel.DisplayAlerts = False
+                objExcel.Quit()
+                objExcel = Nothing
+            End If
             Exit Try
         End Try
     End Sub
@@ -75,6 +85,9 @@ Module ModKojiKeireki
         szFnameSjis = szFnameSjis & "tempSjis.txt"
         If (Not System.IO.File.Exists(szFnameSjis)) Then
             Call MsgBox("ファイルがありません（" & szFnameSjis & "）", MsgBoxStyle.Information, "エクセル出力")
+            objExcel.DisplayAlerts = False
+            objExcel.Quit()
+            objExcel = Nothing
             Exit Sub
         End If
         Dim szSheetName As String = szgSheetNameOrg
@@ -172,7 +185,7 @@ Module ModKojiKeireki
                             '元請下請
                             szStr = "r" & iNo & "c7"
                             szStrMoto = getItemData(szFnameSjis, szStr)
-                            If (szStr.Length > 0) Then
+                            If (szStrMoto.Length > 0) Then
                                 .Cells(iRow, "B") = szStrMoto
                                 .Range("B" & iRow).HorizontalAlignment = xlCenter
                             End If
@@ -333,6 +346,11 @@ Module ModKojiKeireki
             End If
         Catch ex As Exception
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+            If (objExcel IsNot Nothing) Then
+                objExcel.DisplayAlerts = False
+                objExcel.Quit()
+                objExcel = Nothing
+            End If
         End Try
     End Sub
 
