@@ -61,6 +61,7 @@ Module ModDataBase
             cmSql.ExecuteNonQuery()
             cnSql.Close()
         Catch ex As Exception
+            If cnSql IsNot Nothing Then cnSql.Close()
             MsgBox("データベース削除に失敗しました", MsgBoxStyle.Exclamation)
         End Try
     End Sub
@@ -91,7 +92,7 @@ Module ModDataBase
 
 
     ''' <summary>
-    ''' There is no Try, so a bad table, field or connection raises to the caller. Returns the
+    ''' Errors are not caught, so a bad table, field or connection raises to the caller. Returns the
     ''' ColumnSize of the last schema row, so szField should name one column. With no rows the
     ''' result stays 0.
     ''' </summary>
@@ -110,6 +111,7 @@ Module ModDataBase
         cnSql = New SqlConnection(szCon)
         dbcmSql = New SqlCommand(szCmd, cnSql)
         cnSql.Open()    '//接続開始
+        Try
 
         dbrSql = dbcmSql.ExecuteReader
 
@@ -127,7 +129,9 @@ Module ModDataBase
             Next
         Next
         dbrSql.Close()
-        cnSql.Close()
+        Finally
+            cnSql.Close()
+        End Try
     End Function
 
     ''' <summary>
@@ -149,6 +153,7 @@ Module ModDataBase
             IsExistTable = True
 
         Catch ex As Exception
+            If cnSql IsNot Nothing Then cnSql.Close()
             IsExistTable = False
         End Try
     End Function
@@ -172,6 +177,7 @@ Module ModDataBase
             IsExistField = True
 
         Catch ex As Exception
+            If cnSql IsNot Nothing Then cnSql.Close()
             IsExistField = False
         End Try
     End Function
