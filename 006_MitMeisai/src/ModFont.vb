@@ -46,7 +46,7 @@ Module ModFont
         ' same estimate here.
         CreateFntCnvIniFile(iMitIDSrc, iMitIDSrc)
 
-        Dim p As New System.Diagnostics.Process
+        Using p As New System.Diagnostics.Process
         p.StartInfo.FileName = "FntCnv.exe"
 
         ' The first argument is MIT when bgSuper is False and SUP when it is True. Get or Set
@@ -57,9 +57,11 @@ Module ModFont
             p.StartInfo.Arguments = "SUP,Get"
         End If
 
-        ' Start returns without waiting for FntCnv.exe to exit, so its work may still be running
+        ' WaitForExit follows Start, so FntCnv.exe has finished its work
         ' when this Sub returns.
         p.Start()
+        p.WaitForExit()
+        End Using
 
     End Sub
 
@@ -67,7 +69,7 @@ Module ModFont
 
         CreateFntCnvIniFile(iMitIDDst, iMitIDDst)
 
-        Dim p As New System.Diagnostics.Process
+        Using p As New System.Diagnostics.Process
         p.StartInfo.FileName = "FntCnv.exe"
 
         If bgSuper = False Then
@@ -77,6 +79,8 @@ Module ModFont
         End If
 
         p.Start()
+        p.WaitForExit()
+        End Using
 
     End Sub
 
@@ -109,11 +113,11 @@ Module ModFont
         Try
             Dim szSQL As String = "SELECT FontSetInd FROM t_Mitumori WHERE ID = " & iMitID
             ' Uses the bgServer connection, whereas the other queries here always pass True.
-            Dim cnSql As New SqlConnection(ModDataBase.GetCnStringMitumori(bgServer))
+            Using cnSql As New SqlConnection(ModDataBase.GetCnStringMitumori(bgServer))
             Dim cmSql As New SqlCommand(szSQL, cnSql)
 
             cnSql.Open()
-            Dim mySqlDataReader As SqlDataReader = cmSql.ExecuteReader()
+            Using mySqlDataReader As SqlDataReader = cmSql.ExecuteReader()
 
             If mySqlDataReader.Read = False Then
                 MsgBox("GetFontSetInd() error", MsgBoxStyle.Information)
@@ -126,7 +130,9 @@ Module ModFont
                 End If
             End If
             mySqlDataReader.Close()
+            End Using
             cnSql.Close()
+            End Using
         Catch ex As Exception
             GetFontSetInd = False
         End Try
@@ -152,11 +158,11 @@ Module ModFont
 
         Try
             Dim szSQL As String = "SELECT " & szFontInfo & " AS FontInfo FROM tblMeisaiTmp WHERE ID = " & iMeisaiID
-            Dim cnSql As New SqlConnection(ModDataBase.GetCnStringMitumori(True))
+            Using cnSql As New SqlConnection(ModDataBase.GetCnStringMitumori(True))
             Dim cmSql As New SqlCommand(szSQL, cnSql)
 
             cnSql.Open()
-            Dim mySqlDataReader As SqlDataReader = cmSql.ExecuteReader()
+            Using mySqlDataReader As SqlDataReader = cmSql.ExecuteReader()
 
             If mySqlDataReader.Read = False Then
                 MsgBox("GetFontInfoMeisaiFromSqlData() error", MsgBoxStyle.Information)
@@ -165,7 +171,9 @@ Module ModFont
                 GetFontInfoMeisaiFromSqlData = mySqlDataReader.Item("FontInfo")
             End If
             mySqlDataReader.Close()
+            End Using
             cnSql.Close()
+            End Using
         Catch ex As Exception
             GetFontInfoMeisaiFromSqlData = ""
         End Try
@@ -310,13 +318,14 @@ Module ModFont
 
         Dim szSql As String = "UPDATE tblMeisaiTmp SET " & szFontInfo & " = @FontData WHERE MitID = " & iMitID
         Try
-            Dim cnSql As New SqlConnection(GetCnStringMitumori(True))
+            Using cnSql As New SqlConnection(GetCnStringMitumori(True))
             Dim cmSql As New SqlCommand(szSql, cnSql)
             ' Nothing becomes "", so the parameter always carries a value.
             cmSql.Parameters.AddWithValue("@FontData", If(szFontData, ""))
             cnSql.Open()
             cmSql.ExecuteNonQuery()
             cnSql.Close()
+            End Using
         Catch ex As Exception
             MsgBox("ﾌｫﾝﾄ更新に失敗しました", MsgBoxStyle.Exclamation)
             Exit Sub
@@ -341,12 +350,13 @@ Module ModFont
 
         Dim szSql As String = "UPDATE tblMeisaiTmp SET " & szFontInfo & " = @FontData WHERE ID = " & iMeisaiID
         Try
-            Dim cnSql As New SqlConnection(GetCnStringMitumori(True))
+            Using cnSql As New SqlConnection(GetCnStringMitumori(True))
             Dim cmSql As New SqlCommand(szSql, cnSql)
             cmSql.Parameters.AddWithValue("@FontData", If(szFontData, ""))
             cnSql.Open()
             cmSql.ExecuteNonQuery()
             cnSql.Close()
+            End Using
         Catch ex As Exception
             MsgBox("ﾌｫﾝﾄ更新に失敗しました", MsgBoxStyle.Exclamation)
             Exit Sub

@@ -21,6 +21,7 @@ Namespace Global.System.Data.SqlClient
     End Class
 
     Public Class SqlConnection
+        Implements IDisposable
         Public Property ConnectionString As String
         Friend Store As SqliteConnection
         ' The connection whose statement is running, for IDENT_CURRENT.
@@ -98,6 +99,10 @@ Namespace Global.System.Data.SqlClient
         Public Sub Close()
             If Store IsNot Nothing Then Store.Close()
             Store = Nothing
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Close()
         End Sub
     End Class
 
@@ -183,6 +188,7 @@ Namespace Global.System.Data.SqlClient
     End Class
 
     Public Class SqlDataReader
+        Implements IDisposable
         Private ReadOnly cm As SqliteCommand
         Private ReadOnly rd As SqliteDataReader
 
@@ -208,6 +214,10 @@ Namespace Global.System.Data.SqlClient
         Public Sub Close()
             rd.Close()
             cm.Dispose()
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Close()
         End Sub
 
         Friend Function GetName(ByVal i As Integer) As String

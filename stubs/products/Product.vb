@@ -13,8 +13,8 @@ Module Product
     Function Main(ByVal args() As String) As Integer
         Dim szName As String = Path.GetFileName(System.Reflection.Assembly.GetEntryAssembly().Location)
         Dim szLog As String = Path.Combine(Path.GetTempPath(), "products.log")
-        ' Mono's append is not an atomic write, and 006 starts FntCnv.exe and Mitumori.exe together on a
-        ' preview: the programs take turns through a lock file that only one of them can create.
+        ' Mono's append is not an atomic write, and 006 can start FntCnv.exe while a Mitumori.exe it
+        ' started to print still runs: the programs take turns through a lock file that only one of them can create.
         For i As Integer = 1 To 200
             Try
                 Using lck As New FileStream(szLog & ".lock", FileMode.CreateNew, FileAccess.Write, FileShare.None, 1, FileOptions.DeleteOnClose)
