@@ -12,8 +12,8 @@ Module ModLanSuper
         ' error all give "", so an empty result does not prove the row is free.
         Dim szSQLstr As String
         Dim sc As SqlCommand
-        Dim sdr As SqlDataReader
-        Dim sCn As SqlConnection
+        Dim sdr As SqlDataReader = Nothing
+        Dim sCn As SqlConnection = Nothing
 
         Try
             szSQLstr = "SELECT EditPCName FROM t_MitMeisai" & _
@@ -36,6 +36,9 @@ Module ModLanSuper
             sCn.Close()
         Catch ex As Exception
             GetEditPcName = "" : Exit Function
+        Finally
+            If sdr IsNot Nothing Then sdr.Close()
+            If sCn IsNot Nothing Then sCn.Close()
         End Try
         Exit Function
     End Function
@@ -55,8 +58,8 @@ Module ModLanSuper
     Private Function 他のユーザが編集中か(ByVal iMitID As Integer) As Boolean
         Dim szSQLstr As String
         Dim sc As SqlCommand
-        Dim sdr As SqlDataReader
-        Dim sCn As SqlConnection
+        Dim sdr As SqlDataReader = Nothing
+        Dim sCn As SqlConnection = Nothing
 
         Try
             ' NULL and empty names are filtered out in SQL; whether the host name comparison
@@ -82,6 +85,9 @@ Module ModLanSuper
             sCn.Close()
         Catch ex As Exception
             他のユーザが編集中か = False : Exit Function
+        Finally
+            If sdr IsNot Nothing Then sdr.Close()
+            If sCn IsNot Nothing Then sCn.Close()
         End Try
         Exit Function
     End Function
@@ -138,7 +144,7 @@ Module ModLanSuper
     Private Sub UpdateEditPcNameMitumori(ByVal iMitID As Integer, ByVal szHostName As String)
         Dim szSQLstr As String
         Dim sc As SqlCommand
-        Dim sCn As SqlConnection
+        Dim sCn As SqlConnection = Nothing
 
         Try
             ' The mark is written on the quotation row of t_Mitumori, while the checks in this
@@ -158,6 +164,8 @@ Module ModLanSuper
             ' Errors are only shown to the user; the caller cannot tell that the mark was not
             ' written.
             MsgBox("UpdateEditPcNameMitumori() Error", MsgBoxStyle.Exclamation) : Exit Sub
+        Finally
+            If sCn IsNot Nothing Then sCn.Close()
         End Try
         Exit Sub
     End Sub
@@ -173,8 +181,8 @@ Module ModLanSuper
     Public Function EditableLayer(ByVal iMitID As Integer, ByVal iOyaID As Integer) As Boolean
         Dim szSQLstr As String
         Dim sc As SqlCommand
-        Dim sdr As SqlDataReader
-        Dim sCn As SqlConnection
+        Dim sdr As SqlDataReader = Nothing
+        Dim sCn As SqlConnection = Nothing
         ' Any database error leaves the result at its default, False, so the layer is treated as
         ' locked.
         Try
@@ -216,6 +224,9 @@ Module ModLanSuper
             sdr.Close()
             sCn.Close()
         Catch ex As Exception
+        Finally
+            If sdr IsNot Nothing Then sdr.Close()
+            If sCn IsNot Nothing Then sCn.Close()
         End Try
     End Function
 
