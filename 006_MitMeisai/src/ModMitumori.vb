@@ -45,6 +45,7 @@ Module ModMitumori
             ",  Arari = " & dArari.ToString & _
             ",  ArariRitu = " & dArariRitu.ToString & _
             ", "
+            szSQL = szSQL & "Menseki = " & dMensaki.ToString & ", "
             szSQL = szSQL & "TuboTanka = " & dTuboTanka.ToString
             szSQL = szSQL & " WHERE ID = " & iMitID.ToString
             Dim cnn As New SqlClient.SqlConnection(GetCnStringMitumori(True))
@@ -88,7 +89,7 @@ Module ModMitumori
             rd.Close()
             cnn.Close()
         Catch ex As Exception
-
+            MsgBox("CopyMitMeisaiData() Error", MsgBoxStyle.Exclamation)
         End Try
     End Sub
 
@@ -141,14 +142,15 @@ Module ModMitumori
         szSQL = szSQL & GetNullStringSingleQuate(rd("ArariRitu")) & ", "
         szSQL = szSQL & "'" & GetStrSql(rd("Tekiyo")) & "', '" & GetStrSql(rd("TekiyoFont")) & "' )"
 
+        Dim cnn As New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
         Try
-            Dim cnn As New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
             Dim cmd As New SqlClient.SqlCommand(szSQL, cnn)
             cnn.Open()
             cmd.ExecuteNonQuery()
-            cnn.Close()
         Catch ex As Exception
             MsgBox("CopyMitMeisaiDataItem() Error", MsgBoxStyle.Exclamation)
+        Finally
+            cnn.Close()
         End Try
     End Sub
 
@@ -400,16 +402,19 @@ Module ModMitumori
 
             ' The value list is built from the current row only. Any further rows the query would
             ' return are ignored.
-            szSQL_Insert = CopyMitumoriTableExGetInsertString(bSrcLocal, szSrcTable, iSrcID, bDstLocal, szDstTable, iNewFlag, bSetMitID, rsO)
-
             Dim cnN As New SqlClient.SqlConnection(GetCnStringMitumori(bDstLocal))
-            Dim cmdN As New SqlClient.SqlCommand(szSQL_Insert, cnN)
-            cnN.Open()
-            cmdN.ExecuteNonQuery()
-            cnN.Close()
+            Try
+                szSQL_Insert = CopyMitumoriTableExGetInsertString(bSrcLocal, szSrcTable, iSrcID, bDstLocal, szDstTable, iNewFlag, bSetMitID, rsO)
 
-            rsO.Close()
-            cnO.Close()
+                Dim cmdN As New SqlClient.SqlCommand(szSQL_Insert, cnN)
+                cnN.Open()
+                cmdN.ExecuteNonQuery()
+            Finally
+                cnN.Close()
+
+                rsO.Close()
+                cnO.Close()
+            End Try
         Catch ex As Exception
             MsgBox("見積書テーブルのコピーに失敗しました", MsgBoxStyle.Exclamation)
         End Try
