@@ -43,6 +43,8 @@ Module ModPrint
             cnSQL = New SqlConnection(GetCnStringMitumori(bgServer))
             cmSQL = New SqlCommand(strSQL, cnSQL)
             cnSQL.Open()
+            dr = Nothing
+            Try
             dr = cmSQL.ExecuteReader()
             ' Only the first returned row is read. With no matching row the size falls back to 1,
             ' the code used for A4 elsewhere in this module. A NULL Size makes CType throw
@@ -52,8 +54,10 @@ Module ModPrint
             Else
                 iSize = 1
             End If
-            dr.Close()
-            cnSQL.Close()
+            Finally
+                If dr IsNot Nothing Then dr.Close()
+                cnSQL.Close()
+            End Try
         End If
 
         GetPrnSize = iSize
@@ -95,6 +99,8 @@ Module ModPrint
             cnSQL = New SqlConnection(GetCnStringMitumori(bgServer))
             cmSQL = New SqlCommand(strSQL, cnSQL)
             cnSQL.Open()
+            dr = Nothing
+            Try
             dr = cmSQL.ExecuteReader()
             ' Only the first returned row is read. With no matching row the orientation falls back
             ' to 1, the portrait code. A NULL Orientation makes CType throw InvalidCastException.
@@ -103,8 +109,10 @@ Module ModPrint
             Else
                 iOrien = 1
             End If
-            dr.Close()
-            cnSQL.Close()
+            Finally
+                If dr IsNot Nothing Then dr.Close()
+                cnSQL.Close()
+            End Try
         End If
 
         GetPrnOrientation = iOrien
