@@ -14,6 +14,20 @@ Public Class KikaiIsoKojiTests
         Assert.Equal("ブルドーザ", w.Cell(S, "B8"))
     End Sub
 
+    ' Sixteen machines take two pages; the sixteenth heads the copied sheet.
+    <Fact>
+    Public Sub MachinesOfTohokuBureauBeyondFifteen()
+        Dim w As New Workbench("建設機械", "東北地方整備局", "別表2")
+        Dim items As New List(Of String)
+        For i As Integer = 0 To 15
+            items.AddRange({"k" & i & "c1", "機械" & (i + 1)})
+        Next
+        w.Items(items.ToArray())
+        w.Run(AddressOf ObdeTia.ModKikai.FenvovexKikaiExOutMain)
+        Assert.Equal("機械15", w.Cell("別表2", "K42"))
+        Assert.Equal("機械16", w.Cell("別表2 (2)", "K14"))
+    End Sub
+
     <Fact>
     Public Sub IsoOfTohokuBureau()
         Dim w As New Workbench("ISO", "東北地方整備局", "別表2")
