@@ -31,4 +31,22 @@ Public Class KiboTests
         Assert.Equal("", String.Join("|", w.Errors))
     End Sub
 
+    ' 北海道: a permit of the minister strikes the governor's row 33 from BR; an empty 申請区分
+    ' leaves its cell blank and the rest of the form is still filled.
+    <Fact>
+    Public Sub HokkaidoFormStrikesForMinisterAndFillsPastEmptyKind()
+        Const S As String = "経審申請書"
+        Dim w As New Workbench("経営規模", "北海道", S)
+        w.Shapes(S, "Rectangle 1", "Rectangle 2", "Rectangle 3", "Rectangle 4")
+        w.Items("date", "2023/04/01", "sinseiKubun", "", "KNOcode0", "2", "KNOkubun0", "国土交通大臣", "KNOtiji0", "",
+                "KNOtoku0", "般", "KNOsen0", "5", "KNOno0", "1234", "KNOdate0", "2020/05/01", "sinDate", "2023/03/31",
+                "hojin", "1", "sihonkin", "5,000", "yubin", "060-0001", "tel", "017-123-4567")
+        w.Run(AddressOf ObdeTia.ModKiboH2811Hokkaido.FenvovexKeieiKiboH2811HokkaidoExOutMain)
+        Assert.Equal("", String.Join("|", w.Errors))
+        Assert.Equal("0", w.Cell(S, "DE78"))
+        Dim d = CType(w.Result().GetSheet(S).DrawingPatriarch, NPOI.XSSF.UserModel.XSSFDrawing)
+        Assert.Contains(d.GetShapes(), Function(l) CType(l.GetAnchor(), NPOI.XSSF.UserModel.XSSFClientAnchor).Row1 = 32 AndAlso
+                                                   CType(l.GetAnchor(), NPOI.XSSF.UserModel.XSSFClientAnchor).Col1 = 69)
+    End Sub
+
 End Class
