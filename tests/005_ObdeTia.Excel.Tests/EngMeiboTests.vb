@@ -27,6 +27,19 @@ Public Class EngMeiboTests
         Assert.Equal("2", w.Cell(S & " (2)", "DN8"))
     End Sub
 
+    ' CPD roster: a row with an empty facility name still takes its place, so row 20 opens sheet 2.
+    <Fact>
+    Public Sub CpdRosterCountsRowsWithAnEmptyName()
+        Dim w As New Workbench("CPDEngMeibo", "", "Sheet1")
+        Dim items As New List(Of String) From {"date", "2024/05/01"}
+        For i As Integer = 0 To 20
+            items.AddRange({"r" & i & "c0", If(i = 3, "", "施設" & i)})
+        Next
+        w.Items(items.ToArray())
+        w.Run(AddressOf ObdeTia.ModCpdEngMeibo.FenvovexCpdEngMeiboExOutMain)
+        Assert.Equal("施設20", w.Cell("Sheet1 (2)", "B8"))
+    End Sub
+
     <Fact>
     Public Sub H27RosterOfHokkaido()
         Const S As String = "技術職員名簿"
@@ -35,6 +48,18 @@ Public Class EngMeiboTests
         w.Run(AddressOf ObdeTia.ModEngMeibo.FenvovexEngMeiboExOutMain)
         Assert.Equal("技術 2", w.Cell(S, "N18"))
         Assert.Equal("昭和", w.Cell(S, "R18"))
+    End Sub
+
+    ' 石川県 has no sheet name of its own: it uses 技術職員名簿 even after an export for 兵庫県.
+    <Fact>
+    Public Sub H27RosterOfIshikawaAfterHyogo()
+        Dim w As New Workbench("職員名簿", "兵庫県", "技術職員名簿（別紙２）")
+        w.Items(People(1))
+        w.Run(AddressOf ObdeTia.ModEngMeibo.FenvovexEngMeiboExOutMain)
+        w = New Workbench("職員名簿", "石川県", "技術職員名簿")
+        w.Items(People(1))
+        w.Run(AddressOf ObdeTia.ModEngMeibo.FenvovexEngMeiboExOutMain)
+        Assert.Equal("技術 1", w.Cell("技術職員名簿", "N16"))
     End Sub
 
     <Fact>
