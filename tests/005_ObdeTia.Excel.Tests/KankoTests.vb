@@ -16,4 +16,16 @@ Public Class KankoTests
         Assert.Equal("5", w.Cell(S & " (2)", "O30"))
     End Sub
 
+    ' In simple mode the code comes from the mapped kind's name, one digit a cell in K, O and S.
+    <Fact>
+    Public Sub SimpleModeCodesTheMappedKinds()
+        Const S As String = "工事種類別（元請）完成工事高"
+        Dim w As New Workbench("種類別完工高", "国交省", S)
+        ObdeTia.ModMain.bgKani = True
+        w.Items("k0c2", "（鋼橋上）", "k1c2", "タイル", "k2c2", "合計")
+        w.Run(AddressOf ObdeTia.ModKanko.FenvovexKankoExOutMain)
+        Assert.Equal("111", w.Cell(S, "K30") & w.Cell(S, "O30") & w.Cell(S, "S30"))
+        Assert.Equal("100", w.Cell(S, "K40") & w.Cell(S, "O40") & w.Cell(S, "S40"))
+    End Sub
+
 End Class
