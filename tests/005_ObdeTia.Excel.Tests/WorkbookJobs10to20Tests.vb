@@ -67,6 +67,12 @@ Public Class WorkbookJobs10to20Tests
         w.Run(AddressOf ObdeTia.ModKeizokuKoyo.FenvovexKeizokuKoyoExOutMain)
         Assert.Equal("新規", w.Cell("様式第3号（継続雇用）", "E19"))
         Assert.Equal("2", w.Cell("様式第3号（継続雇用）", "AM19"))
+
+        ' A later run in the same session for another prefecture takes the default sheet again.
+        w = New Workbench("継続雇用", "東京都", "様式３（継続雇用）")
+        w.Items("r0c1", "新規")
+        w.Run(AddressOf ObdeTia.ModKeizokuKoyo.FenvovexKeizokuKoyoExOutMain)
+        Assert.Equal("新規", w.Cell("様式３（継続雇用）", "E19"))
     End Sub
 
     <Fact>
