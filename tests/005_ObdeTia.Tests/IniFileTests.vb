@@ -35,6 +35,10 @@ Public Class IniFileTests
         szRet = "def"
         ObdeTia.ModIniFile.GetPrivateProfileString("Env", "Corp", szRet, szIni)
         Assert.Equal("def", szRet)
+        ' A "[" inside a value does not end the section.
+        WriteSjis(szIni, "[Env]", "Sheet=x", "ExcelFolder=D:\[共有]", "Corp=山田建設")
+        ObdeTia.ModIniFile.GetPrivateProfileString("Env", "Corp", szRet, szIni)
+        Assert.Equal("山田建設", szRet)
     End Sub
 
     <Fact>
