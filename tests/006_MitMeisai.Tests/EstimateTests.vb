@@ -116,6 +116,8 @@ Public Class EstimateTests
         Assert.Equal(18000D, CDec(frm.dv1.Rows(6).Cells("Kingaku").Value))
         Assert.Equal(18000D, CDec(frm.dv1.Rows(0).Cells("Kingaku").Value))
         Handler(frm, "保存SToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+        ' The fonts have gone to the store (FntCnv.exe, the stand-in, logs it) when the save returns.
+        Assert.Contains("FntCnv.exe MIT,Set", File.ReadAllText(Path.Combine(Environment.GetEnvironmentVariable("TMPDIR"), "products.log")))
         frm.Close()
         Application.DoEvents()
 
