@@ -30,6 +30,24 @@ Public Class KcxTests
     End Sub
 
     <Fact>
+    Public Sub TextFilesInFoldersNamedSjisOrUtfStayInTheirFolder()
+        Dim c As New Caller()
+        Dim szTool As String = Path.Combine(c.Home, "tool")
+        For Each szSub As String In {"SJIS", "UTF"}
+            Directory.CreateDirectory(Path.Combine(szTool, szSub))
+            File.WriteAllText(Path.Combine(szTool, szSub, "dataSJIS.txt"), szSub & " 工事経歴", Encoding.GetEncoding("Shift_JIS"))
+        Next
+        Dim szKcx As String = Path.Combine(c.Home, "a.kcx")
+
+        c.RunHere(Sub() ObdeTia.ModKcxExport.makeKcxFile(szTool, szKcx))
+        c.RunHere(Sub() ObdeTia.ModKcxImport.extractKcxFile(szKcx, szTool))
+        For Each szSub As String In {"SJIS", "UTF"}
+            Assert.Equal({Path.Combine(szTool, szSub, "dataSJIS.txt")}, Directory.GetFiles(Path.Combine(szTool, szSub)))
+            Assert.Equal(szSub & " 工事経歴", File.ReadAllText(Path.Combine(szTool, szSub, "dataSJIS.txt"), Encoding.GetEncoding("Shift_JIS")))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub FileWithoutTheKcxHeaderIsRefused()
         Dim c As New Caller()
         Dim szDst As String = Path.Combine(c.Home, "tool")
