@@ -63,6 +63,16 @@ Public Class ExportTests
         Assert.Equal("""0002"",""上<br>下"","""",""式"",""2.0000"",""1000.0000"","""","""","""",""1"",""F"",""1"",""0"",""0.0000"",""0.0000"",""0.0000"",""0.0000"",""0.0000"",""0.0000"",""0""", csv(48))
     End Sub
 
+    ' A double quote in an item's text (an inch mark) is doubled, so the row keeps its columns.
+    <Fact>
+    Public Sub MitDoublesAQuoteInAnItemsText()
+        Dim szTemp As String = IniFileTests.NewTempFolder()
+        Exec("INSERT INTO t_Mitumori (FileInfo) VALUES ('info')")
+        Exec("INSERT INTO t_MitMeisai (MitID, No, Meisho, Kikaku, Align, Format) VALUES (1, 1, @p0, @p1, 0, '')", "塩ビ管", "1/2""")
+
+        Assert.StartsWith("""0001"",""塩ビ管"",""1/2"""""","""",", Export(szTemp, "MitID=1")(47))
+    End Sub
+
     <Fact>
     Public Sub EmpExportsTheStaffInNoOrder()
         Dim szTemp As String = IniFileTests.NewTempFolder()

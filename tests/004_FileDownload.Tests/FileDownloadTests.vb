@@ -70,7 +70,7 @@ Public Class FileDownloadTests
     <Fact>
     Public Sub DownloladExtractZipFetchesTheUrlAndExtractsTheNeededOrAllFiles()
         Directory.CreateDirectory(Work("www"))
-        WriteZip(Work("www", "帳票.zip"), "forms/a.xlsx", "forms/b.xlsx")
+        WriteZip(Work("www", "帳票.zip"), "forms/a.xlsx", "forms/b.xlsx", "forms/readme.txt")
         UseThisProcess()
         Using server As New ServerRun(Work("www"))
             For Each bAll As Boolean In {False, True}
