@@ -15,7 +15,12 @@ Module ModKiboH2811Aomori
                 Exit Sub
             End If
             ' File.Copy below does not overwrite, so the old file must go first.
-            File.Delete(szgDstFullPath)
+            Try
+                File.Delete(szgDstFullPath)
+            Catch ex As Exception
+                MsgBox("ファイルを削除できませんでした。", MsgBoxStyle.Information, "エクセル出力")
+                Exit Sub
+            End Try
         End If
 
         '出力先ファイル生成
@@ -184,7 +189,7 @@ Module ModKiboH2811Aomori
                 ' Row 32 holds the minister option and row 33 the governor option; the one not
                 ' chosen is struck.
                 Select Case ModString.getStrLeft(szdata, 2)
-                    Case "国土交通大臣"
+                    Case "国土"
                         Add二重線(sheet, "BR33", "CG33")
                         Exit Select
                     Case "知事"
@@ -240,7 +245,7 @@ Module ModKiboH2811Aomori
                     '申請者（経____審査区分１行目）
                     szdata = ModExcel.getItemData(szFnameSjis, "KNOkubun1")
                     Select Case ModString.getStrLeft(szdata, 2)
-                        Case "国土交通大臣"
+                        Case "国土"
                             Add二重線(sheet, "BR37", "CG37")
                             Exit Select
                         Case "知事"
@@ -290,9 +295,8 @@ Module ModKiboH2811Aomori
 
                 '申請区分
                 szdata = ModExcel.getItemData(szFnameSjis, "sinseiKubun")
-                ' Unlike the guarded use above, an empty value makes Substring throw. The Catch
-                ' then shows the error message and every later cell stays unfilled.
-                .Cells(42, "AU") = szdata.Substring(0, 1)
+                ' An empty value leaves the cell blank.
+                .Cells(42, "AU") = Left(szdata, 1)
 
                 '処理区分１
                 szdata = ModExcel.getItemData(szFnameSjis, "shoriKubun1")
@@ -304,15 +308,14 @@ Module ModKiboH2811Aomori
 
                 '法人の場合
                 szdata = ModExcel.getItemData(szFnameSjis, "hojin")
-                ' An empty value throws here too and ends the fill.
-                .Cells(49, "AU") = szdata.Substring(0, 1)
+                .Cells(49, "AU") = Left(szdata, 1)
 
                 '資本金
                 szdata = ModExcel.getItemData(szFnameSjis, "sihonkin")
                 szdata = szdata.Replace(",", "")
-                ' Pads with null characters rather than spaces, so the digits still land in the
-                ' last boxes. E.g. "1234567" fills the first three boxes with a null character.
-                szdata = szdata.PadLeft(10, vbNullChar)
+                ' Pads with spaces, so the digits land in the last boxes. E.g. "1234567" leaves
+                ' the first three boxes blank.
+                szdata = szdata.PadLeft(10, " ")
                 SetStrColKingaku(sheet, szdata, "BP", 49)
 
                 '法人番号
@@ -369,8 +372,8 @@ Module ModKiboH2811Aomori
                 szdata = ModExcel.getItemData(szFnameSjis, "yubin")
                 SetStrCol(sheet, szdata, "AU", iYoRow, iYoRow2, 3, 4)
                 ' Skips the first three digits and the separator, e.g. "123-4567" gives "4567".
-                ' This needs a value of at least four characters, or it throws.
-                szdata = szdata.Substring(4)
+                ' A value shorter than five characters leaves these boxes blank.
+                szdata = Mid(szdata, 5)
                 SetStrCol(sheet, szdata, "BI", iYoRow, iYoRow2, 4, 4)
 
                 iYoRow = 79

@@ -14,7 +14,12 @@ Module ModKiboR0105Kks
             If ans = MsgBoxResult.Cancel Then
                 Exit Sub
             Else
-                File.Delete(szgDstFullPath)
+                Try
+                    File.Delete(szgDstFullPath)
+                Catch ex As Exception
+                    MsgBox("ファイルを削除できませんでした。", MsgBoxStyle.Information, "エクセル出力")
+                    Exit Sub
+                End Try
             End If
         End If
         File.Copy(szgSrcFullPath, szgDstFullPath)
@@ -218,9 +223,9 @@ Module ModKiboR0105Kks
                 Case "新潟県", "鹿児島県", "京都府"
                 Case Else
                     szTmp = getStrLeft(szKey, 2)
-                    ' 国土交通大臣 strikes row 33 and 知事 strikes row 32. Any other value strikes
+                    ' 国土(交通大臣) strikes row 33 and 知事 strikes row 32. Any other value strikes
                     ' neither.
-                    If szTmp <> "国土交通大臣" Then
+                    If szTmp <> "国土" Then
                         If szTmp = "知事" Then
                             Add二重線(sheet, "BR32", "CG32")
                         End If
@@ -276,7 +281,7 @@ Module ModKiboR0105Kks
                 End If
                 szKey = GetItemData(szFNameSjis, "KNOkubun1")
                 szTmp = getStrLeft(szKey, 2)
-                If szTmp <> "国土交通大臣" Then
+                If szTmp <> "国土" Then
                     If szTmp = "知事" Then
                         Add二重線(sheet, "BR36", "CG36")
                     End If
@@ -314,20 +319,19 @@ Module ModKiboR0105Kks
             szKey = GetItemData(szFNameSjis, "sinDate")
             SetStrColDate審査基準日(sheet, szKey, 39)
             szKey = GetItemData(szFNameSjis, "sinseiKubun")
-            ' Needs a non-empty value. An empty one raises, and the catch below ends the fill with
-            ' the remaining cells unwritten.
-            sheet.Cells(42, "AU") = szKey.Substring(0, 1)
+            ' An empty value leaves the cell blank.
+            sheet.Cells(42, "AU") = Left(szKey, 1)
             szKey = GetItemData(szFNameSjis, "shoriKubun1")
             SetStrCol(sheet, szKey, "AU", 45, 0, 2, 4)
             szKey = GetItemData(szFNameSjis, "shoriKubun2")
             SetStrCol(sheet, szKey, "BE", 45, 0, 2, 4)
             szKey = GetItemData(szFNameSjis, "hojin")
-            sheet.Cells(49, "AU") = szKey.Substring(0, 1)
+            sheet.Cells(49, "AU") = Left(szKey, 1)
             szKey = GetItemData(szFNameSjis, "sihonkin")
             szKey = szKey.Replace(",", "")
             ' Pads to 10 so the digits end in the last of the 10 cells. E.g. "5000" leaves six
             ' padding characters, then 5, 0, 0, 0.
-            szKey = szKey.PadLeft(10, vbNullChar)
+            szKey = szKey.PadLeft(10, " ")
             SetStrColKingaku(sheet, szKey, "BP", 49)
             szKey = GetItemData(szFNameSjis, "hojinNo")
             ' The 13 digits start at DT and step 4 columns, so the 13th lands at DT + 48 = FP;
@@ -361,8 +365,8 @@ Module ModKiboR0105Kks
             szKey = GetItemData(szFNameSjis, "yubin")
             SetStrCol(sheet, szKey, "AU", lRow, col, 3, 4)
             ' Expects the postal code as 3 digits, a separator, then 4 digits. Characters from
-            ' index 4 go to BI, so a value shorter than 4 characters raises.
-            szKey = szKey.Substring(4)
+            ' the fifth go to BI; a shorter value leaves BI blank.
+            szKey = Mid(szKey, 5)
             SetStrCol(sheet, szKey, "BI", lRow, col, 4, 4)
             lRow = 79 : col = 0
             szKey = GetItemData(szFNameSjis, "tel")
