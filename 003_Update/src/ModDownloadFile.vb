@@ -23,6 +23,8 @@ Module ModDownloadFile
         Catch ex As Exception
             MsgBox(ex.Message)
             DownloadFile = False
+        Finally
+            Client.Dispose()
         End Try
     End Function
 End Module
