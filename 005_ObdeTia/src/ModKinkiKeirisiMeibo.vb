@@ -13,18 +13,27 @@ Module ModKinkiKeirisiMeibo
             End If
             ' The old file is deleted first because File.Copy without overwrite fails when the
             ' target exists.
-            System.IO.File.Delete(szgDstFullPath)
+            Try
+                System.IO.File.Delete(szgDstFullPath)
+            Catch ex As Exception
+                MsgBox("ファイルを上書きできませんでした（" & szgDstFullPath & "）", MsgBoxStyle.Information, "エクセル出力")
+                Exit Sub
+            End Try
         End If
         System.IO.File.Copy(szgSrcFullPath, szgDstFullPath)
 
+        Dim objExcel As Object = Nothing
         Try
-            Dim objExcel As Object
             objExcel = CreateObject("Excel.Application")
             ' Only the copy is opened, so the template stays unchanged.
             objExcel.workbooks.open(szgDstFullPath)
             ExOut(objExcel, True)
+            If objExcel.visible = False Then
+                QuitExcel(objExcel)
+            End If
         Catch ex As Exception
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
+            QuitExcel(objExcel)
         End Try
 
     End Sub
