@@ -212,7 +212,6 @@ Module ModEtcNagano
                 ' 確定年月日
                 ' （平成　　年　　月　　日）
                 szData = getItemData(szIniFile, "minjiSaisei3")
-                szData = getWareki(szData, 1)
                 If isYukoDate(szData) = True Then
                     szData = getWareki(szData, 1)
                     If szData.Length > 2 Then
