@@ -1,12 +1,12 @@
 Module ModEtcR0501
     ''' <summary>
-    ''' Module-level, so the value persists between calls. A combination of igSeibikyoku and szgTodo
-    ''' that matches no case below reuses the name set by the previous call, or this default on the
-    ''' first call.
+    ''' Module-level; each call starts from this default, and a combination of igSeibikyoku and
+    ''' szgTodo that matches no case below keeps it.
     ''' </summary>
     Private szgSheetNameOrg As String = "様式第二十五号の十一・別紙三"
 
     Public Sub FenvovexEtcExOutR0501(ByRef objExcel As Object, ByVal bVisible As Boolean)
+        szgSheetNameOrg = "様式第二十五号の十一・別紙三"
         Select Case igSeibikyoku
             Case SEIBIKYOKU.Honbu
                 szgSheetNameOrg = "別紙三"
