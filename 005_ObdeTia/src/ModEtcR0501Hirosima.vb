@@ -7,8 +7,8 @@ Imports System.IO
 Module ModEtcR0501Hirosima
 
     ''' <summary>
-    ''' This name is module-level and keeps its value between calls. A region or prefecture with no
-    ''' matching Case reuses the name from the previous call, or this initial one on the first call.
+    ''' This name is module-level. Each call starts from this initial name, and a region or
+    ''' prefecture with no matching Case keeps it.
     ''' </summary>
     Dim szgSheetNameOrg As String = "様式第二十五号の十一・別紙三"
     '*******************************************************************************
@@ -17,6 +17,7 @@ Module ModEtcR0501Hirosima
     Public Sub FenvovexEtcExOutR0501Hirosima(ByRef objExcel As Object, ByVal bVisible As Boolean)
 
         ' Seibikyoku 1 uses one sheet for all. 2 picks the sheet by region and 3 by prefecture.
+        szgSheetNameOrg = "様式第二十五号の十一・別紙三"
         Select Case igSeibikyoku
             Case 1
                 szgSheetNameOrg = "別紙三"
