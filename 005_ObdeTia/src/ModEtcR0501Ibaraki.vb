@@ -10,8 +10,8 @@ Imports ObdeTia.ModString
 
 Module ModEtcR0501Ibaraki
     ''' <summary>
-    ''' This is a module field, so it keeps its value between calls. If a selector or prefecture
-    ''' matches no Case below, the sheet name from the previous call, or this default, is used.
+    ''' This is a module field. Each call starts from this default, which is used if a selector or
+    ''' prefecture matches no Case below.
     ''' </summary>
     Dim szgSheetNameOrg As String = "様式第二十五号の十一・別紙三"
 
@@ -22,6 +22,7 @@ Module ModEtcR0501Ibaraki
     Public Sub FenvovexEtcExOutR0501Ibaraki(ByRef objExcel As Object, ByVal bVisible As Boolean)
 
         ' If the selector is not 1, 2 or 3, the current sheet name is kept.
+        szgSheetNameOrg = "様式第二十五号の十一・別紙三"
         Select Case igSeibikyoku
             Case 1
                 szgSheetNameOrg = "別紙三"
