@@ -10,8 +10,8 @@ Module ModEtcR0501nagasaki
 
 
     ''' <summary>
-    ''' Module-level and never reset at the start of a call, so a region or prefecture that matches
-    ''' no case below keeps the sheet name left by the previous call, or this initial value.
+    ''' Module-level and reset to this initial value at the start of each call, so a region or
+    ''' prefecture that matches no case below keeps it.
     ''' </summary>
     Private szgSheetNameOrg As String = "様式第二十五号の十一・別紙三"
 
@@ -19,6 +19,7 @@ Module ModEtcR0501nagasaki
     '2018/10/17
     Public Sub FenvovexEtcExOutR0501Nagasaki(ByRef objExcel As Object, ByVal bVisible As Boolean)
 
+        szgSheetNameOrg = "様式第二十五号の十一・別紙三"
         If igSeibikyoku = 1 Then
             szgSheetNameOrg = "別紙三"
         ElseIf igSeibikyoku = 2 Then
