@@ -1,12 +1,13 @@
 Module ModEtcR0501Yamaguchi
     ''' <summary>
-    ''' This is module-level, so a prefecture or region with no matching Case keeps the name set by
-    ''' the previous call, or this initial value.
+    ''' This is module-level. Each call starts from this initial value, and a prefecture or region
+    ''' with no matching Case keeps it.
     ''' </summary>
     Dim szgSheetNameOrg As String = "様式第二十五号の十一・別紙三"
     Public Sub FenvovexEtcExOutR0501Yamaguchi(ByRef objExcel As Object, bVisible As Boolean)
         ' 1 uses one fixed sheet, 2 chooses by region and 3 by prefecture. The prefectures that
         ' delegate return here, before the temp file is checked.
+        szgSheetNameOrg = "様式第二十五号の十一・別紙三"
         Select Case igSeibikyoku
             Case 1
                 szgSheetNameOrg = "別紙三"
