@@ -10,7 +10,7 @@ Module ModXmlKyokaEigyoIchiranSinki
 
         Dim szOutFname As String = ModMain.szgXmlFname
         Dim srPage As New System.IO.StreamReader(szSinPageFname, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRow As New System.IO.StreamReader(szSinRowFname, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srRow As System.IO.StreamReader = Nothing
 
         Dim xws As New System.Xml.XmlWriterSettings()
         xws.Encoding = System.Text.Encoding.UTF8   'エンコーディング方式の指定
@@ -18,9 +18,11 @@ Module ModXmlKyokaEigyoIchiranSinki
         xws.IndentChars = vbTab
         xws.NewLineOnAttributes = True
         xws.NewLineChars = vbLf
-        Dim xw As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(szOutFname, xws)
+        Dim xw As System.Xml.XmlWriter = Nothing
 
         Try
+            srRow = New System.IO.StreamReader(szSinRowFname, System.Text.Encoding.GetEncoding("shift_jis"))
+            xw = System.Xml.XmlWriter.Create(szOutFname, xws)
             xw.WriteStartElement("申請書")
 
             xw.WriteStartElement("営業所一覧表新規許可等")
@@ -35,10 +37,11 @@ Module ModXmlKyokaEigyoIchiranSinki
             xw.Flush()
 
         Finally
-            xw.Close()
-            srRow.Close()
+            If xw IsNot Nothing Then xw.Close()
+            If srRow IsNot Nothing Then srRow.Close()
             srPage.Close()
         End Try
+        Return True
 
     End Function
     Private Function sinPageExport(ByRef xw As System.Xml.XmlWriter, ByRef srPage As System.IO.StreamReader,
