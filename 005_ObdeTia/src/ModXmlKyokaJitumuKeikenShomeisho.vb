@@ -7,7 +7,7 @@ Module ModXmlKyokaJitumuKeikenShomeisho
         Dim szSeikyushoXmlFname As String = ModMain.szgXmlFname
 
         Dim srPage As New System.IO.StreamReader(szPageTxiFnam, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRow As New System.IO.StreamReader(szRowTxiFnam, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srRow As System.IO.StreamReader = Nothing
 
         '出力するXMLファイル
         'XmlWriterSettingsインスタンスの生成
@@ -22,9 +22,11 @@ Module ModXmlKyokaJitumuKeikenShomeisho
         xs.NewLineOnAttributes = True
         xs.NewLineChars = vbLf
         'XmlWriterインスタンスの作成
-        Dim xw As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(szSeikyushoXmlFname, xs)
+        Dim xw As System.Xml.XmlWriter = Nothing
 
         Try
+            srRow = New System.IO.StreamReader(szRowTxiFnam, System.Text.Encoding.GetEncoding("shift_jis"))
+            xw = System.Xml.XmlWriter.Create(szSeikyushoXmlFname, xs)
             xw.WriteStartElement("申請書")
 
             xw.WriteStartElement("実務経験証明書")
@@ -45,10 +47,11 @@ Module ModXmlKyokaJitumuKeikenShomeisho
             '確定する
             xw.Flush()
         Finally
-            xw.Close()
-            srRow.Close()
+            If xw IsNot Nothing Then xw.Close()
+            If srRow IsNot Nothing Then srRow.Close()
             srPage.Close()
         End Try
+        Return True
     End Function
 
     Private Function itemExp(ByRef xw As System.Xml.XmlWriter, ByRef srPage As System.IO.StreamReader, szCntName As String) As Boolean
