@@ -14,12 +14,14 @@ Module ModXmlKyokaSiyoninChosho
         Dim szOutFpath = szgXmlFname
 
         Dim srPage As System.IO.StreamReader = New System.IO.StreamReader(szPageFpath, System.Text.Encoding.GetEncoding("shift_jis"))
-        Dim srRow As System.IO.StreamReader = New System.IO.StreamReader(szRowFpath, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim srRow As System.IO.StreamReader = Nothing
 
         Dim xwSetting As System.Xml.XmlWriterSettings = ModXmlWriter.getXwSetting()
-        Dim xw As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(szOutFpath, xwSetting)
+        Dim xw As System.Xml.XmlWriter = Nothing
 
         Try
+            srRow = New System.IO.StreamReader(szRowFpath, System.Text.Encoding.GetEncoding("shift_jis"))
+            xw = System.Xml.XmlWriter.Create(szOutFpath, xwSetting)
 
             xw.WriteStartElement("申請書")
             xw.WriteStartElement("建設業施行令第3条に規定する使用人の住所生年月日等に関する調書")
@@ -57,10 +59,11 @@ Module ModXmlKyokaSiyoninChosho
             xw.Flush()
 
         Finally
-            xw.Close()
-            srRow.Close()
+            If xw IsNot Nothing Then xw.Close()
+            If srRow IsNot Nothing Then srRow.Close()
             srPage.Close()
         End Try
+        Return True
 
     End Function
 
