@@ -15,10 +15,9 @@ Module ModXmlKyokaSidoJitumuKeikenShomeisho
         Dim fXml As String
         fXml = szgXmlFname
         Dim sr_Page As System.IO.StreamReader
-        Dim sr_Row As System.IO.StreamReader
+        Dim sr_Row As System.IO.StreamReader = Nothing
 
         sr_Page = New System.IO.StreamReader(szPage, System.Text.Encoding.GetEncoding("shift_jis"))
-        sr_Row = New System.IO.StreamReader(szRow, System.Text.Encoding.GetEncoding("shift_jis"))
 
         Dim xmlWS As System.Xml.XmlWriterSettings
         xmlWS = New System.Xml.XmlWriterSettings()
@@ -27,10 +26,11 @@ Module ModXmlKyokaSidoJitumuKeikenShomeisho
         xmlWS.IndentChars = vbTab
         xmlWS.NewLineOnAttributes = True
         xmlWS.NewLineChars = vbLf
-        Dim xw As System.Xml.XmlWriter
-        xw = System.Xml.XmlWriter.Create(fXml, xmlWS)
+        Dim xw As System.Xml.XmlWriter = Nothing
 
         Try
+            sr_Row = New System.IO.StreamReader(szRow, System.Text.Encoding.GetEncoding("shift_jis"))
+            xw = System.Xml.XmlWriter.Create(fXml, xmlWS)
             xw.WriteStartElement("申請書")
 
             xw.WriteStartElement("指導監督的実務経験証明書")
@@ -54,10 +54,11 @@ Module ModXmlKyokaSidoJitumuKeikenShomeisho
             xw.Flush()
 
         Finally
-            xw.Close()
-            sr_Row.Close()
+            If xw IsNot Nothing Then xw.Close()
+            If sr_Row IsNot Nothing Then sr_Row.Close()
             sr_Page.Close()
         End Try
+        Return True
 
     End Function
 
