@@ -24,8 +24,9 @@ Module ModXmlFenvovexEngMeibo
         ' Lines end with LF only, which is the same line ending the merged change-notification XML
         ' uses.
         xwXmlSet.NewLineChars = Chr(10)
-        Dim xwXmlFile As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(szXmlFile, xwXmlSet)
+        Dim xwXmlFile As System.Xml.XmlWriter = Nothing
         Try
+            xwXmlFile = System.Xml.XmlWriter.Create(szXmlFile, xwXmlSet)
             xwXmlFile.WriteStartElement("申請書")
 
             xwXmlFile.WriteStartElement("技術職員名簿")
@@ -38,9 +39,10 @@ Module ModXmlFenvovexEngMeibo
 
             xwXmlFile.Flush()
         Finally
-            xwXmlFile.Close()
+            If xwXmlFile IsNot Nothing Then xwXmlFile.Close()
             srSinRow.Close()
         End Try
+        Return True
     End Function
 
     Private Function sinPageExport(ByRef xw As System.Xml.XmlWriter, _
