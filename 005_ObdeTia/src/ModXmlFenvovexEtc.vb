@@ -21,8 +21,9 @@ Module ModXmlFenvovexEtc
         xwXmlSet.IndentChars = ControlChars.Tab
         xwXmlSet.NewLineOnAttributes = True
         xwXmlSet.NewLineChars = Chr(10)
-        Dim xwXmlFile As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(szXmlFile, xwXmlSet)
+        Dim xwXmlFile As System.Xml.XmlWriter = Nothing
         Try
+            xwXmlFile = System.Xml.XmlWriter.Create(szXmlFile, xwXmlSet)
             xwXmlFile.WriteStartElement("申請書")
 
             xwXmlFile.WriteStartElement("その他の審査項目社会性等")
@@ -35,9 +36,10 @@ Module ModXmlFenvovexEtc
 
             xwXmlFile.Flush()
         Finally
-            xwXmlFile.Close()
+            If xwXmlFile IsNot Nothing Then xwXmlFile.Close()
             srSinPage.Close()
         End Try
+        Return True
     End Function
 
     ''' <summary>
