@@ -16,9 +16,10 @@ Module ModXmlKyokaHaigyo
         xws.IndentChars = vbTab
         xws.NewLineOnAttributes = True
         xws.NewLineChars = vbLf
-        Dim xw As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(szOutFname, xws)
+        Dim xw As System.Xml.XmlWriter = Nothing
 
         Try
+            xw = System.Xml.XmlWriter.Create(szOutFname, xws)
 
             xw.WriteStartElement("申請書")
 
@@ -34,9 +35,10 @@ Module ModXmlKyokaHaigyo
             xw.Flush()
 
         Finally
-            xw.Close()
+            If xw IsNot Nothing Then xw.Close()
             srPage.Close()
         End Try
+        Return True
 
     End Function
     Private Function itemExp(ByRef xw As System.Xml.XmlWriter, ByRef srPage As System.IO.StreamReader,
