@@ -21,9 +21,10 @@ Module ModXmlKyokaJyokinYakuinHosaNinteiChosho
         xs.NewLineOnAttributes = True
         xs.NewLineChars = vbLf
         'XmlWriterインスタンスの作成
-        Dim xw As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(szSeikyushoXmlFname, xs)
+        Dim xw As System.Xml.XmlWriter = Nothing
 
         Try
+            xw = System.Xml.XmlWriter.Create(szSeikyushoXmlFname, xs)
             xw.WriteStartElement("申請書")
             xw.WriteStartElement("常勤役員等を直接に補佐する者が有する業務経験の認定に関する調書")
 
@@ -131,9 +132,10 @@ Module ModXmlKyokaJyokinYakuinHosaNinteiChosho
             '確定する
             xw.Flush()
         Finally
-            xw.Close()
+            If xw IsNot Nothing Then xw.Close()
             srPage.Close()
         End Try
+        Return True
     End Function
 
     ''' <summary>
