@@ -18,7 +18,7 @@ Module ModXmlKyokaJyokinYakuinNinteiChosho
         Dim szXmlFname As String
         Dim srPage As System.IO.StreamReader
         Dim xmlSetting As XmlWriterSettings
-        Dim xmlOut As XmlWriter
+        Dim xmlOut As XmlWriter = Nothing
 
         szXmlFname = szgXmlFname
         srPage = New System.IO.StreamReader(szTmpPage, System.Text.Encoding.GetEncoding("shift_jis"))
@@ -29,9 +29,8 @@ Module ModXmlKyokaJyokinYakuinNinteiChosho
         xmlSetting.NewLineOnAttributes = True
         xmlSetting.NewLineChars = vbLf
 
-        xmlOut = XmlWriter.Create(szXmlFname, xmlSetting)
-
         Try
+            xmlOut = XmlWriter.Create(szXmlFname, xmlSetting)
             ' root start:
             xmlOut.WriteStartElement("申請書")
             xmlOut.WriteStartElement("常勤役員等が有する業務経験の認定に関する調書")
@@ -151,9 +150,10 @@ Module ModXmlKyokaJyokinYakuinNinteiChosho
             xmlOut.Flush()
         Finally
             ' 後処理（実行されます）
-            xmlOut.Close()
+            If xmlOut IsNot Nothing Then xmlOut.Close()
             srPage.Close()
         End Try
+        Return True
 
     End Function
 
