@@ -28,11 +28,12 @@ Module ModXmlKyokaJyokinYakuinShomeisho
         settings.NewLineOnAttributes = True
         ' Lines end with LF only, not CRLF.
         settings.NewLineChars = vbLf
-        Dim xw As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(wFnameXml, settings)
+        Dim xw As System.Xml.XmlWriter = Nothing
 
         ' The Finally block closes the writer and the reader even when a read fails partway, so a
         ' failed run can leave a partial XML file behind.
         Try
+            xw = System.Xml.XmlWriter.Create(wFnameXml, settings)
             'ヘッダ情報
             xw.WriteStartElement("申請書")
             xw.WriteStartElement("常勤役員等及び当該常勤役員等を直接に補佐する者の証明書")
@@ -179,10 +180,11 @@ Module ModXmlKyokaJyokinYakuinShomeisho
             xw.Flush()
         Finally
             'ファイルライタを閉じる
-            xw.Close()
+            If xw IsNot Nothing Then xw.Close()
             'テキストファイルを閉じる
             srPage1.Close()
         End Try
+        Return True
 
     End Function
 
