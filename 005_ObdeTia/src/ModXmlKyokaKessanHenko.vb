@@ -23,9 +23,10 @@ Module ModXmlKyokaKessanHenko
         settings.IndentChars = ("" & vbTab)
         settings.NewLineOnAttributes = True
         settings.NewLineChars = vbLf
-        Dim xw As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(wFnameXml, settings)
+        Dim xw As System.Xml.XmlWriter = Nothing
 
         Try
+            xw = System.Xml.XmlWriter.Create(wFnameXml, settings)
             'ヘッダ情報
             xw.WriteStartElement("申請書")
             xw.WriteStartElement("変更届出書決算変更届出用")
@@ -40,10 +41,11 @@ Module ModXmlKyokaKessanHenko
             xw.Flush()
         Finally
             'ファイルライタを閉じる
-            xw.Close()
+            If xw IsNot Nothing Then xw.Close()
             'テキストファイルを閉じる
             srPage1.Close()
         End Try
+        Return True
 
     End Function
 
