@@ -22,8 +22,9 @@ Module ModXmlKyokaSinseisho
         xwSetting.NewLineOnAttributes = True
         xwSetting.NewLineChars = vbLf
 
-        Dim xw As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(szOutFpath, xwSetting)
+        Dim xw As System.Xml.XmlWriter = Nothing
         Try
+            xw = System.Xml.XmlWriter.Create(szOutFpath, xwSetting)
             xw.WriteStartElement("申請書")
 
             xw.WriteStartElement("建設業許可申請書")
@@ -41,9 +42,10 @@ Module ModXmlKyokaSinseisho
             xw.Flush()
 
         Finally
-            xw.Close()
+            If xw IsNot Nothing Then xw.Close()
             srPage2.Close()
         End Try
+        Return True
 
     End Function
 
