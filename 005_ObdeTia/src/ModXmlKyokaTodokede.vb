@@ -25,9 +25,10 @@ Module ModXmlKyokaTodokede
         settings.IndentChars = vbTab
         settings.NewLineOnAttributes = True
         settings.NewLineChars = vbLf
-        Dim xw As XmlWriter = XmlWriter.Create(fname, settings)
+        Dim xw As XmlWriter = Nothing
 
         Try
+            xw = XmlWriter.Create(fname, settings)
             xw.WriteStartElement("申請書")
             xw.WriteStartElement("届出書")
             ' An empty SinPage.txt still yields 申請書/届出書 with no children.
@@ -39,9 +40,10 @@ Module ModXmlKyokaTodokede
             xw.WriteEndElement()
             xw.Flush()
         Finally
-            xw.Close()
+            If xw IsNot Nothing Then xw.Close()
             srcPage.Close()
         End Try
+        Return True
 
     End Function
 
