@@ -21,10 +21,10 @@ Module ModXmlKyokaSenninGijyutushaSinki
         xmlWS.IndentChars = vbTab
         xmlWS.NewLineOnAttributes = True
         xmlWS.NewLineChars = vbLf
-        Dim xw As System.Xml.XmlWriter
-        xw = System.Xml.XmlWriter.Create(fXml, xmlWS)
+        Dim xw As System.Xml.XmlWriter = Nothing
 
         Try
+            xw = System.Xml.XmlWriter.Create(fXml, xmlWS)
             xw.WriteStartElement("申請書")
 
             xw.WriteStartElement("専任技術者証明書新規変更")
@@ -43,9 +43,10 @@ Module ModXmlKyokaSenninGijyutushaSinki
             xw.Flush()
 
         Finally
-            xw.Close()
+            If xw IsNot Nothing Then xw.Close()
             sr_Row.Close()
         End Try
+        Return True
 
     End Function
 
