@@ -32,6 +32,7 @@ Module ModXmlHaigyoAll
         ' The closing root is always written, so the output stays well-formed after any message.
         sw.Write("</申請書>" & sw.NewLine)
         sw.Close()
+        Return True
     End Function
 
     '廃業届なしファイル
@@ -56,6 +57,7 @@ Module ModXmlHaigyoAll
 
         sw.Write("</申請書>" & sw.NewLine)
         sw.Close()
+        Return True
     End Function
     '変更第二面
     Public Sub appendHenkotodoke2222menXmlFile(sw As System.IO.StreamWriter, szFnameHeader As String)
