@@ -27,5 +27,6 @@ Module ModXmlHojinYakuinHenko
 
         sw.Write("</申請書>" & sw.NewLine)
         sw.Close()
+        Return True
     End Function
 End Module
