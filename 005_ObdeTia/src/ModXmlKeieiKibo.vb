@@ -30,6 +30,7 @@ Module ModXmlKeieiKibo
 
         sw.Write("</申請書>" & sw.NewLine)
         sw.Close()
+        Return True
 
     End Function
 
@@ -172,5 +173,6 @@ Module ModXmlKeieiKibo
         ' was left out.
         sw.Write("</申請書>" & sw.NewLine)
         sw.Close()
+        Return True
     End Function
 End Module
