@@ -38,6 +38,7 @@ Module ModXmlKessanHenkoKojin
         ' rather than an aborted file.
         swOutputFile.Write("</申請書>" & swOutputFile.NewLine)  'ルートタグ書き込み
         swOutputFile.Close()
+        Return True
 
     End Function
 
