@@ -8,8 +8,8 @@ Imports System.Xml
 Module ModXmlSenninGijyutushaSinkiKosin
     ''' <summary>
     ''' The output holds only the 届出書 section from &lt;header&gt;223_Todokedesho.xml. When that file
-    ''' is missing or fails the check, only the empty 申請書 root is written. Returns False in every
-    ''' case.
+    ''' is missing or fails the check, only the empty 申請書 root is written. Returns True once the
+    ''' file is written.
     ''' </summary>
     Public Function makeSenninGijyutushaSakujyoXmlFile() As Boolean
         Dim fnameXml As String = szgXmlFname
@@ -38,13 +38,13 @@ Module ModXmlSenninGijyutushaSinkiKosin
 
         sw.Write("</申請書>" & sw.NewLine)
         sw.Close()
-        Return False
+        Return True
     End Function
 
 
     ''' <summary>
     ''' Sections appear in the order of the calls below. Each append reports only its own problem,
-    ''' so the rest still runs. Returns False in every case.
+    ''' so the rest still runs. Returns True once the file is written.
     ''' </summary>
     Public Function makeSenninGijyutushaSinkiKosinXmlFile() As Boolean
         Dim fnameXml As String = szgXmlFname
@@ -69,7 +69,7 @@ Module ModXmlSenninGijyutushaSinkiKosin
         sw.Write("</申請書>" & sw.NewLine)
         sw.Close()
 
-        Return False
+        Return True
 
     End Function
 
@@ -93,7 +93,7 @@ Module ModXmlSenninGijyutushaSinkiKosin
         sw.Write("</申請書>" & sw.NewLine)
         sw.Close()
 
-        Return False
+        Return True
 
     End Function
 
