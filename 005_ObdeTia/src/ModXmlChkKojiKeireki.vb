@@ -19,9 +19,14 @@ Module ModXmlChkKojiKeireki
         Dim sLine As String = ""      '行
         Dim sr As System.IO.StreamReader =
             New System.IO.StreamReader(fnameSrc, System.Text.Encoding.GetEncoding("utf-8"))
-        Dim sw As System.IO.StreamWriter =
-            New System.IO.StreamWriter(fnameDst, False,
+        Dim sw As System.IO.StreamWriter
+        Try
+            sw = New System.IO.StreamWriter(fnameDst, False,
                         System.Text.Encoding.GetEncoding("utf-8"))
+        Catch
+            sr.Close()
+            Throw
+        End Try
         sw.NewLine = vbLf
 
         While sr.Peek() > -1
