@@ -39,10 +39,6 @@ Module ModXmlKyokaSenninGijyuyushaIchiran
 
             xw.WriteStartElement("専任技術者")
 
-            ' Opened once outside the loop, so the fields of every record are written side by side
-            ' inside this single element.
-            xw.WriteStartElement("専任技術者繰り返し")
-
             Do Until sr_Row.Peek() < 0
 
                 '専任技術者繰り返し
@@ -50,9 +46,7 @@ Module ModXmlKyokaSenninGijyuyushaIchiran
 
             Loop
 
-            ' The four closes match 専任技術者繰り返し, 専任技術者, 専任技術者一覧表 and 申請書.
-            xw.WriteEndElement()
-
+            ' The three closes match 専任技術者, 専任技術者一覧表 and 申請書.
             xw.WriteEndElement()
 
             xw.WriteEndElement()
@@ -85,6 +79,8 @@ Module ModXmlKyokaSenninGijyuyushaIchiran
     Private Function sinRowExport(ByRef xw As System.Xml.XmlWriter, ByRef srRow As System.IO.StreamReader) As Boolean
 
         If srRow.Peek() > -1 Then
+            ' One 専任技術者繰り返し per record.
+            xw.WriteStartElement("専任技術者繰り返し")
 
             '営業所の名称
             itemExp(xw, srRow, "営業所の名称")
@@ -100,6 +96,7 @@ Module ModXmlKyokaSenninGijyuyushaIchiran
 
             xw.WriteEndElement()
 
+            xw.WriteEndElement()
         End If
 
         Return True
