@@ -47,6 +47,8 @@ Public Class UpdateTests
     <Fact>
     Public Sub CheckOnlyWritesWhetherTheServerHasANewerVersion()
         Dim szCheck As String = Path.Combine(szHome, "AlmeVel", "UpdateCheck.ini")
+        ' What else the caller keeps in the file stays.
+        File.WriteAllText(szCheck, "[Other]" & vbCrLf & "名前=山田" & vbCrLf, Encoding.GetEncoding("Shift_JIS"))
         For Each c In {New With {.From = "1.200", .Exist = "True"}, New With {.From = "1.260", .Exist = "False"}}
             WritePatchIni(c.From, True)
             Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Update.exe") & """")
@@ -59,7 +61,8 @@ Public Class UpdateTests
             Using p As Process = Process.Start(psi)
                 Assert.True(p.WaitForExit(60000), "Update.exe did not end")
             End Using
-            Assert.Equal("[Env]" & Environment.NewLine & "Exist UpdateFile=" & c.Exist & Environment.NewLine, File.ReadAllText(szCheck))
+            Assert.Equal(String.Join(Environment.NewLine, "[Other]", "名前=山田", "[Env]", "Exist UpdateFile=" & c.Exist, ""),
+                         File.ReadAllText(szCheck, Encoding.GetEncoding("Shift_JIS")))
         Next
     End Sub
 
