@@ -6,7 +6,8 @@
 ' SqlClient under the user's application data); server, instance and login are accepted as given.
 ' A store that does not exist yet is made from the schema file X.sql beside the exe. Values come
 ' back typed as SQL Server gives them (Integer, Decimal, Double, Boolean, DateTime, String, DBNull),
-' and the T-SQL the programs use that SQLite lacks (IDENT_CURRENT, LEN) is registered as functions.
+' and the T-SQL the programs use that SQLite lacks (IDENT_CURRENT, SCOPE_IDENTITY, LEN) is registered as
+' functions.
 Imports System.Globalization
 Imports System.IO
 Imports Mono.Data.Sqlite
@@ -24,11 +25,12 @@ Namespace Global.System.Data.SqlClient
         Implements IDisposable
         Public Property ConnectionString As String
         Friend Store As SqliteConnection
-        ' The connection whose statement is running, for IDENT_CURRENT.
+        ' The connection whose statement is running, for IDENT_CURRENT and SCOPE_IDENTITY.
         <ThreadStatic> Friend Shared Running As SqliteConnection
 
         Shared Sub New()
             SqliteFunction.RegisterFunction(GetType(IdentCurrentFunction))
+            SqliteFunction.RegisterFunction(GetType(ScopeIdentityFunction))
             SqliteFunction.RegisterFunction(GetType(LenFunction))
         End Sub
 
@@ -179,6 +181,17 @@ Namespace Global.System.Data.SqlClient
             Try
                 Using cm As SqliteCommand = Prepare()
                     Return cm.ExecuteNonQuery()
+                End Using
+            Catch ex As SqliteException
+                Throw New SqlException(ex.Message, ex)
+            End Try
+        End Function
+
+        ' The first column of the first row; a batch's statements before it run first.
+        Public Function ExecuteScalar() As Object
+            Try
+                Using cm As SqliteCommand = Prepare()
+                    Return cm.ExecuteScalar()
                 End Using
             Catch ex As SqliteException
                 Throw New SqlException(ex.Message, ex)
@@ -368,6 +381,18 @@ Namespace Global.System.Data.SqlClient
                 cm.CommandText = "SELECT seq FROM sqlite_sequence WHERE name = @name COLLATE NOCASE"
                 cm.Parameters.Add(New SqliteParameter("@name", args(0)))
                 Return If(cm.ExecuteScalar(), DBNull.Value)
+            End Using
+        End Function
+    End Class
+
+    ' SCOPE_IDENTITY(): the last identity value this connection made, from SQLite's last_insert_rowid.
+    <SqliteFunction(Name:="SCOPE_IDENTITY", Arguments:=0, FuncType:=FunctionType.Scalar)>
+    Friend Class ScopeIdentityFunction
+        Inherits SqliteFunction
+        Public Overrides Function Invoke(ByVal args() As Object) As Object
+            Using cm As SqliteCommand = SqlConnection.Running.CreateCommand()
+                cm.CommandText = "SELECT last_insert_rowid()"
+                Return cm.ExecuteScalar()
             End Using
         End Function
     End Class
