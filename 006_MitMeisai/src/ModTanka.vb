@@ -16,8 +16,8 @@ Module ModTanka
         Dim iCnt As Integer
         Dim iCntSelect As Integer
         Dim cm As SqlCommand
-        Dim cn As SqlConnection
-        Dim dr As SqlDataReader
+        Dim cn As SqlConnection = Nothing
+        Dim dr As SqlDataReader = Nothing
         Dim strsql As String
         Dim dtRow As DataRow
 
@@ -59,6 +59,9 @@ Module ModTanka
             End If
         Catch ex As Exception
 
+        Finally
+            If dr IsNot Nothing Then dr.Close()
+            If cn IsNot Nothing Then cn.Close()
         End Try
 
     End Sub
@@ -72,8 +75,8 @@ Module ModTanka
         Dim iCntSelect As Integer
         Dim iBunruiID As Integer
         Dim cm As SqlCommand
-        Dim cn As SqlConnection
-        Dim dr As SqlDataReader
+        Dim cn As SqlConnection = Nothing
+        Dim dr As SqlDataReader = Nothing
         Dim strsql As String
         Dim dtRow As DataRow
 
@@ -123,6 +126,9 @@ Module ModTanka
             End If
         Catch ex As Exception
 
+        Finally
+            If dr IsNot Nothing Then dr.Close()
+            If cn IsNot Nothing Then cn.Close()
         End Try
     End Sub
 
@@ -134,8 +140,8 @@ Module ModTanka
     Public Function GetTankaBunruiID(ByVal szBunrui As String) As Integer
         Dim iBunruiID As Integer
         Dim cm As SqlCommand
-        Dim cn As SqlConnection
-        Dim dr As SqlDataReader
+        Dim cn As SqlConnection = Nothing
+        Dim dr As SqlDataReader = Nothing
         Dim strsql As String
 
         Try
@@ -161,14 +167,17 @@ Module ModTanka
             Return iBunruiID
         Catch ex As Exception
             Return 0
+        Finally
+            If dr IsNot Nothing Then dr.Close()
+            If cn IsNot Nothing Then cn.Close()
         End Try
     End Function
 
     Public Function GetTankaBunruiSubID(ByVal iBunruiID As Integer, ByVal szBunruiSub As String) As Integer
         Dim iBunruiSubID As Integer
         Dim cm As SqlCommand
-        Dim cn As SqlConnection
-        Dim dr As SqlDataReader
+        Dim cn As SqlConnection = Nothing
+        Dim dr As SqlDataReader = Nothing
         Dim strsql As String
 
         Try
@@ -200,6 +209,9 @@ Module ModTanka
             Return iBunruiSubID
         Catch ex As Exception
             Return 0
+        Finally
+            If dr IsNot Nothing Then dr.Close()
+            If cn IsNot Nothing Then cn.Close()
         End Try
     End Function
 
@@ -209,10 +221,10 @@ Module ModTanka
     ''' </summary>
     Public Function GetTankaMeisaiBiko(ByVal iID As Integer) As String
         Dim szBiko As String
-        Dim dr As SqlDataReader
+        Dim dr As SqlDataReader = Nothing
         Dim strsql As String
         Dim cm As SqlCommand
-        Dim cn As SqlConnection
+        Dim cn As SqlConnection = Nothing
 
         Try
             strsql = "SELECT Tekiyo FROM t_Meisai WHERE ID = " & iID.ToString
@@ -235,6 +247,9 @@ Module ModTanka
             Return szBiko
         Catch ex As Exception
             Return ""
+        Finally
+            If dr IsNot Nothing Then dr.Close()
+            If cn IsNot Nothing Then cn.Close()
         End Try
     End Function
 
