@@ -29,8 +29,8 @@ Module ModTax
         ByRef iTaxRate As Integer, ByRef iTaxDecimal As Integer, ByRef iHasuDecimal As Integer)
         Dim iSei As Integer
         Dim cm As SqlCommand
-        Dim cn As SqlConnection
-        Dim dr As SqlDataReader
+        Dim cn As SqlConnection = Nothing
+        Dim dr As SqlDataReader = Nothing
         Dim strsql As String
 
         Try
@@ -56,6 +56,9 @@ Module ModTax
 
         Catch ex As Exception
             MsgBox("消費税設定取得()に失敗しました", MsgBoxStyle.Information)
+        Finally
+            If dr IsNot Nothing Then dr.Close()
+            If cn IsNot Nothing Then cn.Close()
         End Try
     End Sub
 
