@@ -49,11 +49,9 @@ Module ModTree
             End If
 
             ' 再帰処理により、その下がChildを持っているかしっかりとチェック
-            If GetLowestNode(checkNode) Is checkNode Then
-                ' そのCheckのノードが同じなら、もう一度 Childを持っていないので
-                ' ここでこのノードを返す
-                Return checkNode
-            End If
+            ' 再帰処理で得られた最も深いノードを
+            ' ここで返す
+            Return GetLowestNode(checkNode)
         Next checkNode
 
         Return node
