@@ -9,8 +9,8 @@ Module ModUnit
     ''' </summary>
     Public Sub SetCmbUnit(ByRef cmbUnit As ComboBox)
         Dim iCntSelect As Integer
-        Dim dr As SqlDataReader
-        Dim cn As SqlConnection
+        Dim dr As SqlDataReader = Nothing
+        Dim cn As SqlConnection = Nothing
         Dim cm As SqlCommand
         Dim strsql As String
 
@@ -42,6 +42,9 @@ Module ModUnit
             cmbUnit.SelectedIndex = 0
         Catch ex As Exception
 
+        Finally
+            If dr IsNot Nothing Then dr.Close()
+            If cn IsNot Nothing Then cn.Close()
         End Try
     End Sub
 End Module
