@@ -68,6 +68,7 @@ Module ModXml
         readerXml.Close()
         Exit Sub
 L_Err:
+        If readerXml IsNot Nothing Then readerXml.Close()
     End Sub
 
     ''' <summary>
