@@ -10,237 +10,261 @@ Module Mod労務単価
         Dim SQL As String = "SELECT RomuMitTanka" _
         & " FROM tblMeisaiTmp" _
         & " WHERE ID = @ID"
-        Dim MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
-        Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
-        Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
+        Using MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
+            Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
+            Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
 
-        ' No error is caught here. A failed open, a bad query or a failed conversion throws to the
-        ' caller. The Update methods below behave differently and show a message box instead.
-        MitCn2.Open()
-        Dim dr As SqlClient.SqlDataReader = Cmd.ExecuteReader()
-        ' Stays 0 when no row has this ID, so the caller cannot tell a missing estimate line from
-        ' one whose stored value is zero.
-        Dim cResult As Decimal = 0
+            ' No error is caught here. A failed open, a bad query or a failed conversion throws to the
+            ' caller. The Update methods below behave differently and show a message box instead.
+            MitCn2.Open()
+            Using dr As SqlClient.SqlDataReader = Cmd.ExecuteReader()
+                ' Stays 0 when no row has this ID, so the caller cannot tell a missing estimate line from
+                ' one whose stored value is zero.
+                Dim cResult As Decimal = 0
 
-        If dr.Read Then
-            ' CDec on a database NULL (DBNull) throws InvalidCastException rather than returning
-            ' 0. For any existing row, the column therefore needs a value.
-            cResult = CDec(dr.Item("RomuMitTanka"))
-        End If
-        ' Only the first row is read, since ID is expected to match at most one line. The reader
-        ' is closed before its connection.
-        dr.Close()
-        MitCn2.Close()
-        Return cResult
+                If dr.Read Then
+                    ' CDec on a database NULL (DBNull) throws InvalidCastException rather than returning
+                    ' 0. For any existing row, the column therefore needs a value.
+                    cResult = CDec(dr.Item("RomuMitTanka"))
+                End If
+                ' Only the first row is read, since ID is expected to match at most one line. The reader
+                ' is closed before its connection.
+                dr.Close()
+                MitCn2.Close()
+                Return cResult
+            End Using
+        End Using
     End Function
     Public Function GetRomuGenTanka(iMeisaiID As Integer) As Decimal
         Dim SQL As String = "SELECT RomuGenTanka" _
         & " FROM tblMeisaiTmp" _
         & " WHERE ID = @ID"
-        Dim MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
-        Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
-        Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
+        Using MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
+            Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
+            Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
 
-        MitCn2.Open()
-        Dim dr As SqlClient.SqlDataReader = Cmd.ExecuteReader()
-        Dim cResult As Decimal = 0
+            MitCn2.Open()
+            Using dr As SqlClient.SqlDataReader = Cmd.ExecuteReader()
+                Dim cResult As Decimal = 0
 
-        If dr.Read Then
-            cResult = CDec(dr.Item("RomuGenTanka"))
-        End If
-        dr.Close()
-        MitCn2.Close()
-        Return cResult
+                If dr.Read Then
+                    cResult = CDec(dr.Item("RomuGenTanka"))
+                End If
+                dr.Close()
+                MitCn2.Close()
+                Return cResult
+            End Using
+        End Using
     End Function
     Public Function GetRomuMitBugake(iMeisaiID As Integer) As Decimal
         Dim SQL As String = "SELECT RomuMitBugake" _
         & " FROM tblMeisaiTmp" _
         & " WHERE ID = @ID"
-        Dim MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
-        Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
-        Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
+        Using MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
+            Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
+            Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
 
-        MitCn2.Open()
-        Dim dr As SqlClient.SqlDataReader = Cmd.ExecuteReader()
-        Dim cResult As Decimal = 0
+            MitCn2.Open()
+            Using dr As SqlClient.SqlDataReader = Cmd.ExecuteReader()
+                Dim cResult As Decimal = 0
 
-        If dr.Read Then
-            cResult = CDec(dr.Item("RomuMitBugake"))
-        End If
-        dr.Close()
-        MitCn2.Close()
-        Return cResult
+                If dr.Read Then
+                    cResult = CDec(dr.Item("RomuMitBugake"))
+                End If
+                dr.Close()
+                MitCn2.Close()
+                Return cResult
+            End Using
+        End Using
     End Function
     Public Function GetRomuGenBugake(iMeisaiID As Integer) As Decimal
         Dim SQL As String = "SELECT RomuGenBugake" _
         & " FROM tblMeisaiTmp" _
         & " WHERE ID = @ID"
-        Dim MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
-        Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
-        Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
+        Using MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
+            Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
+            Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
 
-        MitCn2.Open()
-        Dim dr As SqlClient.SqlDataReader = Cmd.ExecuteReader()
-        Dim cResult As Decimal = 0
+            MitCn2.Open()
+            Using dr As SqlClient.SqlDataReader = Cmd.ExecuteReader()
+                Dim cResult As Decimal = 0
 
-        If dr.Read Then
-            cResult = CDec(dr.Item("RomuGenBugake"))
-        End If
-        dr.Close()
-        MitCn2.Close()
-        Return cResult
+                If dr.Read Then
+                    cResult = CDec(dr.Item("RomuGenBugake"))
+                End If
+                dr.Close()
+                MitCn2.Close()
+                Return cResult
+            End Using
+        End Using
     End Function
     Public Function GetRomuMitKingaku(iMeisaiID As Integer) As Decimal
         Dim SQL As String = "SELECT RomuMitKingaku" _
         & " FROM tblMeisaiTmp" _
         & " WHERE ID = @ID"
-        Dim MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
-        Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
-        Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
+        Using MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
+            Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
+            Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
 
-        MitCn2.Open()
-        Dim dr As SqlClient.SqlDataReader = Cmd.ExecuteReader()
-        Dim cResult As Decimal = 0
+            MitCn2.Open()
+            Using dr As SqlClient.SqlDataReader = Cmd.ExecuteReader()
+                Dim cResult As Decimal = 0
 
-        If dr.Read Then
-            cResult = CDec(dr.Item("RomuMitKingaku"))
-        End If
-        dr.Close()
-        MitCn2.Close()
-        Return cResult
+                If dr.Read Then
+                    cResult = CDec(dr.Item("RomuMitKingaku"))
+                End If
+                dr.Close()
+                MitCn2.Close()
+                Return cResult
+            End Using
+        End Using
     End Function
     Public Function GetRomuGenKingaku(iMeisaiID As Integer) As Decimal
         Dim SQL As String = "SELECT RomuGenKingaku" _
         & " FROM tblMeisaiTmp" _
         & " WHERE ID = @ID"
-        Dim MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
-        Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
-        Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
+        Using MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
+            Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
+            Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
 
-        MitCn2.Open()
-        Dim dr As SqlClient.SqlDataReader = Cmd.ExecuteReader()
-        Dim cResult As Decimal = 0
+            MitCn2.Open()
+            Using dr As SqlClient.SqlDataReader = Cmd.ExecuteReader()
+                Dim cResult As Decimal = 0
 
-        If dr.Read Then
-            cResult = CDec(dr.Item("RomuGenKingaku"))
-        End If
-        dr.Close()
-        MitCn2.Close()
-        Return cResult
+                If dr.Read Then
+                    cResult = CDec(dr.Item("RomuGenKingaku"))
+                End If
+                dr.Close()
+                MitCn2.Close()
+                Return cResult
+            End Using
+        End Using
     End Function
     Public Function GetRomuAddMitTanka(iMeisaiID As Integer) As Decimal
         Dim SQL As String = "SELECT RomuAddMitTanka" _
         & " FROM tblMeisaiTmp" _
         & " WHERE ID = @ID"
-        Dim MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
-        Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
-        Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
+        Using MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
+            Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
+            Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
 
-        MitCn2.Open()
-        Dim dr As SqlClient.SqlDataReader = Cmd.ExecuteReader()
-        Dim cResult As Decimal = 0
+            MitCn2.Open()
+            Using dr As SqlClient.SqlDataReader = Cmd.ExecuteReader()
+                Dim cResult As Decimal = 0
 
-        If dr.Read Then
-            cResult = CDec(dr.Item("RomuAddMitTanka"))
-        End If
-        dr.Close()
-        MitCn2.Close()
-        Return cResult
+                If dr.Read Then
+                    cResult = CDec(dr.Item("RomuAddMitTanka"))
+                End If
+                dr.Close()
+                MitCn2.Close()
+                Return cResult
+            End Using
+        End Using
     End Function
     Public Function GetRomuAddGenTanka(iMeisaiID As Integer) As Decimal
         Dim SQL As String = "SELECT RomuAddGenTanka" _
         & " FROM tblMeisaiTmp" _
         & " WHERE ID = @ID"
-        Dim MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
-        Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
-        Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
+        Using MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
+            Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
+            Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
 
-        MitCn2.Open()
-        Dim dr As SqlClient.SqlDataReader = Cmd.ExecuteReader()
-        Dim cResult As Decimal = 0
+            MitCn2.Open()
+            Using dr As SqlClient.SqlDataReader = Cmd.ExecuteReader()
+                Dim cResult As Decimal = 0
 
-        If dr.Read Then
-            cResult = CDec(dr.Item("RomuAddGenTanka"))
-        End If
-        dr.Close()
-        MitCn2.Close()
-        Return cResult
+                If dr.Read Then
+                    cResult = CDec(dr.Item("RomuAddGenTanka"))
+                End If
+                dr.Close()
+                MitCn2.Close()
+                Return cResult
+            End Using
+        End Using
     End Function
     Public Function GetRomuAddMitBugake(iMeisaiID As Integer) As Decimal
         Dim SQL As String = "SELECT RomuAddMitBugake" _
         & " FROM tblMeisaiTmp" _
         & " WHERE ID = @ID"
-        Dim MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
-        Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
-        Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
+        Using MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
+            Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
+            Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
 
-        MitCn2.Open()
-        Dim dr As SqlClient.SqlDataReader = Cmd.ExecuteReader()
-        Dim cResult As Decimal = 0
+            MitCn2.Open()
+            Using dr As SqlClient.SqlDataReader = Cmd.ExecuteReader()
+                Dim cResult As Decimal = 0
 
-        If dr.Read Then
-            cResult = CDec(dr.Item("RomuAddMitBugake"))
-        End If
-        dr.Close()
-        MitCn2.Close()
-        Return cResult
+                If dr.Read Then
+                    cResult = CDec(dr.Item("RomuAddMitBugake"))
+                End If
+                dr.Close()
+                MitCn2.Close()
+                Return cResult
+            End Using
+        End Using
     End Function
     Public Function GetRomuAddGenBugake(iMeisaiID As Integer) As Decimal
         Dim SQL As String = "SELECT RomuAddGenBugake" _
         & " FROM tblMeisaiTmp" _
         & " WHERE ID = @ID"
-        Dim MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
-        Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
-        Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
+        Using MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
+            Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
+            Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
 
-        MitCn2.Open()
-        Dim dr As SqlClient.SqlDataReader = Cmd.ExecuteReader()
-        Dim cResult As Decimal = 0
+            MitCn2.Open()
+            Using dr As SqlClient.SqlDataReader = Cmd.ExecuteReader()
+                Dim cResult As Decimal = 0
 
-        If dr.Read Then
-            cResult = CDec(dr.Item("RomuAddGenBugake"))
-        End If
-        dr.Close()
-        MitCn2.Close()
-        Return cResult
+                If dr.Read Then
+                    cResult = CDec(dr.Item("RomuAddGenBugake"))
+                End If
+                dr.Close()
+                MitCn2.Close()
+                Return cResult
+            End Using
+        End Using
     End Function
     Public Function GetRomuAddMitKingaku(iMeisaiID As Integer) As Decimal
         Dim SQL As String = "SELECT RomuAddMitKingaku" _
         & " FROM tblMeisaiTmp" _
         & " WHERE ID = @ID"
-        Dim MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
-        Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
-        Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
+        Using MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
+            Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
+            Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
 
-        MitCn2.Open()
-        Dim dr As SqlClient.SqlDataReader = Cmd.ExecuteReader()
-        Dim cResult As Decimal = 0
+            MitCn2.Open()
+            Using dr As SqlClient.SqlDataReader = Cmd.ExecuteReader()
+                Dim cResult As Decimal = 0
 
-        If dr.Read Then
-            cResult = CDec(dr.Item("RomuAddMitKingaku"))
-        End If
-        dr.Close()
-        MitCn2.Close()
-        Return cResult
+                If dr.Read Then
+                    cResult = CDec(dr.Item("RomuAddMitKingaku"))
+                End If
+                dr.Close()
+                MitCn2.Close()
+                Return cResult
+            End Using
+        End Using
     End Function
     Public Function GetRomuAddGenKingaku(iMeisaiID As Integer) As Decimal
         Dim SQL As String = "SELECT RomuAddGenKingaku" _
         & " FROM tblMeisaiTmp" _
         & " WHERE ID = @ID"
-        Dim MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
-        Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
-        Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
+        Using MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
+            Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
+            Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
 
-        MitCn2.Open()
-        Dim dr As SqlClient.SqlDataReader = Cmd.ExecuteReader()
-        Dim cResult As Decimal = 0
+            MitCn2.Open()
+            Using dr As SqlClient.SqlDataReader = Cmd.ExecuteReader()
+                Dim cResult As Decimal = 0
 
-        If dr.Read Then
-            cResult = CDec(dr.Item("RomuAddGenKingaku"))
-        End If
-        dr.Close()
-        MitCn2.Close()
-        Return cResult
+                If dr.Read Then
+                    cResult = CDec(dr.Item("RomuAddGenKingaku"))
+                End If
+                dr.Close()
+                MitCn2.Close()
+                Return cResult
+            End Using
+        End Using
     End Function
     ''' <summary>
     ''' Writes one labour field for the estimate line. The value goes in as a Decimal parameter, so
@@ -255,16 +279,17 @@ Module Mod労務単価
         ' succeeded.
         Try
 
-            Dim MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
-            Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
-            Cmd.Parameters.AddWithValue("@Value", cTanka)
-            Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
+            Using MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
+                Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
+                Cmd.Parameters.AddWithValue("@Value", cTanka)
+                Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
 
-            MitCn2.Open()
-            ' An ID with no matching row updates nothing and raises no error, so no message
-            ' appears in that case either.
-            Cmd.ExecuteNonQuery()
-            MitCn2.Close()
+                MitCn2.Open()
+                ' An ID with no matching row updates nothing and raises no error, so no message
+                ' appears in that case either.
+                Cmd.ExecuteNonQuery()
+                MitCn2.Close()
+            End Using
         Catch ex As Exception
             ' The text names only the table, not the field or the ID. It is identical in all three
             ' Update methods, so it does not show which write failed.
@@ -280,14 +305,15 @@ Module Mod労務単価
         & " WHERE ID = @ID"
         Try
 
-            Dim MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
-            Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
-            Cmd.Parameters.AddWithValue("@Value", cBugake)
-            Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
+            Using MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
+                Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
+                Cmd.Parameters.AddWithValue("@Value", cBugake)
+                Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
 
-            MitCn2.Open()
-            Cmd.ExecuteNonQuery()
-            MitCn2.Close()
+                MitCn2.Open()
+                Cmd.ExecuteNonQuery()
+                MitCn2.Close()
+            End Using
         Catch ex As Exception
             MsgBox("tblMeisaiTmp アップデートに失敗しました", MsgBoxStyle.Exclamation)
         End Try
@@ -301,14 +327,15 @@ Module Mod労務単価
         & " WHERE ID = @ID"
         Try
 
-            Dim MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
-            Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
-            Cmd.Parameters.AddWithValue("@Value", cBugake)
-            Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
+            Using MitCn2 As New SqlClient.SqlConnection(GetCnStringMitumori(True))
+                Dim Cmd As New SqlClient.SqlCommand(SQL, MitCn2)
+                Cmd.Parameters.AddWithValue("@Value", cBugake)
+                Cmd.Parameters.AddWithValue("@ID", iMeisaiID)
 
-            MitCn2.Open()
-            Cmd.ExecuteNonQuery()
-            MitCn2.Close()
+                MitCn2.Open()
+                Cmd.ExecuteNonQuery()
+                MitCn2.Close()
+            End Using
         Catch ex As Exception
             MsgBox("tblMeisaiTmp アップデートに失敗しました", MsgBoxStyle.Exclamation)
         End Try
