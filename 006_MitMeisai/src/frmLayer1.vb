@@ -74,7 +74,7 @@ Public Class frmLayer1
             MsgBox("削除する場所が選択されていません", MsgBoxStyle.Information, "削除")
             Exit Sub
         End If
-        If tv1.SelectedNode Is tv1.TopNode Then    '最上位階層は削除できない
+        If tv1.SelectedNode.Parent Is Nothing Then    '最上位階層は削除できない
             MsgBox("最上位の階層は削除できません", MsgBoxStyle.Information, "削除")
             Exit Sub
         End If
@@ -198,7 +198,7 @@ Public Class frmLayer1
             MsgBox("削除する場所が選択されていません", MsgBoxStyle.Information, "削除")
             Exit Sub
         End If
-        If tv1.SelectedNode Is tv1.TopNode Then
+        If tv1.SelectedNode.Parent Is Nothing Then
             MsgBox("最上位階層は削除できません", MsgBoxStyle.Information, "削除")
             Exit Sub
         End If
@@ -248,6 +248,10 @@ Public Class frmLayer1
                         targetNode.Parent.Nodes.Insert(newIndex, NewNode)
                     End If
                 Else
+                    If GetNodeDepth(targetNode.FullPath) + GetSubtreeHeight(NewNode) > 6 Then
+                        MsgBox("6階層以上は作成できません", MsgBoxStyle.Information, "移動")
+                        Exit Sub
+                    End If
                     targetNode.Nodes.Add(NewNode)
                 End If
                 targetNode.Expand()
@@ -274,6 +278,14 @@ Public Class frmLayer1
         Else
             Return childNode.Parent IsNot Nothing AndAlso IsChildNode(parentNode, childNode.Parent)
         End If
+    End Function
+
+    Private Function GetSubtreeHeight(ByVal node As TreeNode) As Integer
+        Dim iMax As Integer = 0
+        For Each nd As TreeNode In node.Nodes
+            iMax = Math.Max(iMax, GetSubtreeHeight(nd))
+        Next
+        Return iMax + 1
     End Function
 
     Private Sub tv1_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles tv1.DragEnter
@@ -372,15 +384,22 @@ Public Class frmLayer1
             dtsMitumori5 = New DataSet
             ' Encoding.Default is the system ANSI code page, the same one SaveLayer writes with.
             r1 = New System.IO.StreamReader(strFileName, System.Text.Encoding.Default)
-            Dim xs As New System.Xml.XmlReaderSettings
-            ' A file containing a DTD is rejected, and no external resources are fetched while
-            ' reading.
-            xs.DtdProcessing = System.Xml.DtdProcessing.Prohibit
-            xs.XmlResolver = Nothing
-            Dim xr As System.Xml.XmlReader = System.Xml.XmlReader.Create(r1, xs)
-            dtsMitumori5.ReadXml(xr)
-            xr.Close()
-            r1.Close()
+            Dim xr As System.Xml.XmlReader = Nothing
+            Try
+                Dim xs As New System.Xml.XmlReaderSettings
+                ' A file containing a DTD is rejected, and no external resources are fetched while
+                ' reading.
+                xs.DtdProcessing = System.Xml.DtdProcessing.Prohibit
+                xs.XmlResolver = Nothing
+                xr = System.Xml.XmlReader.Create(r1, xs)
+                dtsMitumori5.ReadXml(xr)
+            Catch ex As Exception
+                MsgBox("読み込みに失敗しました", MsgBoxStyle.Information, "階層構造　読み込み")
+                Exit Sub
+            Finally
+                If xr IsNot Nothing Then xr.Close()
+                r1.Close()
+            End Try
 
             ' The hidden grid is the row source for SetTv1Node; only the first table of the file
             ' is used.
@@ -454,7 +473,7 @@ Public Class frmLayer1
             End If
             ' Look-ahead: if the next row is filled one column deeper, it is a child of the node
             ' just added.
-            If TypeOf (dv1.Rows(Row).Cells("Layer" & CStr(iLayDepth + 2)).Value) Is DBNull Then
+            If iLayDepth + 2 > 6 OrElse TypeOf (dv1.Rows(Row).Cells("Layer" & CStr(iLayDepth + 2)).Value) Is DBNull Then
                 Str1 = ""
             Else
                 Str1 = dv1.Rows(Row).Cells("Layer" & CStr(iLayDepth + 2)).Value.ToString
@@ -483,7 +502,7 @@ Public Class frmLayer1
         For iNo = 1 To 99
             Str1 = "階層構造" & iNo.ToString & ".lay"
 
-            If IO.File.Exists(Str1) = False Then
+            If IO.File.Exists(IO.Path.Combine(dir1, Str1)) = False Then
                 Return Str1
             End If
         Next
@@ -507,7 +526,7 @@ Public Class frmLayer1
         Dim w1 As System.IO.StreamWriter
 
         ' The suggested file name is the top-level heading text.
-        Str1 = tv1.TopNode.Text
+        Str1 = tv1.Nodes(0).Text
         If Str1.Length > 0 Then
             Str2 = Str1 & ".lay"
         Else
@@ -549,14 +568,17 @@ Public Class frmLayer1
         Next
         iID = 1
         iLayNo = 0
-        AddLayerSub(dtb1, tv1.TopNode, iID, iLayNo)
+        AddLayerSub(dtb1, tv1.Nodes(0), iID, iLayNo)
 
         Try
             ' Only the write is guarded; a failure shows a message and leaves no other effect
             ' here.
             w1 = New System.IO.StreamWriter(strFileName, False, System.Text.Encoding.Default)
-            dtsMitumori5.WriteXml(w1)
-            w1.Close()
+            Try
+                dtsMitumori5.WriteXml(w1)
+            Finally
+                w1.Close()
+            End Try
         Catch ex As Exception
             MsgBox("保存に失敗しました", MsgBoxStyle.Information, "階層構造　保存")
         End Try
