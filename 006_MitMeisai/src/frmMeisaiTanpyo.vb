@@ -104,8 +104,9 @@ Public Class frmMeisaiTanpyo
                     "RomuAddGenKingaku = " & GetKingaku0(txtRomuAddKingaku1.Text) & _
                     " WHERE ID = " & igMeisaiID
 
+        Dim cnCurrnt As SqlConnection = Nothing
         Try
-            Dim cnCurrnt As New SqlConnection(GetCnStringMitumori(True))
+            cnCurrnt = New SqlConnection(GetCnStringMitumori(True))
             Dim cmCurrnt As New SqlCommand(szSQL, cnCurrnt)
             cnCurrnt.Open()
             cmCurrnt.ExecuteNonQuery()
@@ -113,6 +114,8 @@ Public Class frmMeisaiTanpyo
         Catch ex As Exception
             MsgBox("見積書明細レコード更新に失敗しました", MsgBoxStyle.Exclamation)
             Exit Sub
+        Finally
+            If cnCurrnt IsNot Nothing Then cnCurrnt.Close()
         End Try
 
     End Sub
@@ -1303,9 +1306,9 @@ Public Class frmMeisaiTanpyo
         ' Region and trade are matched by their displayed combo text, passed as parameters.
         szSQL = "SELECT * FROM tblMasRomuTanka WHERE Todo = @Todo AND Meisho = @Meisho"
 
-        Dim cnCurrnt As SqlConnection
+        Dim cnCurrnt As SqlConnection = Nothing
         Dim cmCurrnt As SqlCommand
-        Dim rtn As SqlDataReader
+        Dim rtn As SqlDataReader = Nothing
 
         ' Only the first matching master row is used. If no row matches region and trade, the
         ' unit-price boxes keep their values but the amounts below are still recalculated.
@@ -1328,6 +1331,9 @@ Public Class frmMeisaiTanpyo
         Catch ex As Exception
             MsgBox("見積書明細レコード更新に失敗しました", MsgBoxStyle.Exclamation)
             Exit Sub
+        Finally
+            If rtn IsNot Nothing Then rtn.Close()
+            If cnCurrnt IsNot Nothing Then cnCurrnt.Close()
         End Try
 
         累計分金額更新()
@@ -1518,9 +1524,9 @@ Public Class frmMeisaiTanpyo
         Dim szSQL As String
         szSQL = "SELECT * FROM tblMasRomuTanka WHERE Todo = @Todo AND Meisho = @Meisho"
 
-        Dim cnCurrnt As SqlConnection
+        Dim cnCurrnt As SqlConnection = Nothing
         Dim cmCurrnt As SqlCommand
-        Dim rtn As SqlDataReader
+        Dim rtn As SqlDataReader = Nothing
 
         Try
             cnCurrnt = New SqlConnection(GetCnStringMitumori(bgServer))
@@ -1539,6 +1545,9 @@ Public Class frmMeisaiTanpyo
         Catch ex As Exception
             MsgBox("見積書明細レコード更新に失敗しました", MsgBoxStyle.Exclamation)
             Exit Sub
+        Finally
+            If rtn IsNot Nothing Then rtn.Close()
+            If cnCurrnt IsNot Nothing Then cnCurrnt.Close()
         End Try
 
         追加分金額更新()
@@ -1567,11 +1576,17 @@ Public Class frmMeisaiTanpyo
 
         If bgChg = True Then
 
+            ' 歩掛チェック
+            If Len(txtMitBugake.Text) <> 0 AndAlso IsNumeric(txtMitBugake.Text) = False Then
+                Beep()
+                txtMitBugake.Text = "0"
+            End If
+
             ' 小数点以下桁数設定
             txtMitBugake.Text = GetKingakuStringKeta(txtMitBugake.Text, 3)
 
             ' 見積歩掛設定
-            UpdateRomuMitBugake(igMeisaiID, CDec(txtMitBugake.Text))
+            UpdateRomuMitBugake(igMeisaiID, Nzd(txtMitBugake.Text))
 
             ' 金額関連関数
             frmgMitMeisai.金額更新後処理()
@@ -1600,11 +1615,17 @@ Public Class frmMeisaiTanpyo
 
         If bgChg = True Then
 
+            ' 歩掛チェック
+            If Len(txtGenBugake.Text) <> 0 AndAlso IsNumeric(txtGenBugake.Text) = False Then
+                Beep()
+                txtGenBugake.Text = "0"
+            End If
+
             ' 小数点以下桁数設定
             txtGenBugake.Text = GetKingakuStringKeta(txtGenBugake.Text, 3)
 
             ' 原価歩掛設定
-            UpdateRomuGenBugake(igMeisaiID, CDec(txtGenBugake.Text))
+            UpdateRomuGenBugake(igMeisaiID, Nzd(txtGenBugake.Text))
 
             ' 金額関連関数
             frmgMitMeisai.金額更新後処理()
