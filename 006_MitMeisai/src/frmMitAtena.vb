@@ -31,75 +31,77 @@ Public Class frmMitAtena
 
 
             Dim strCn As String = GetCnStringMitumori(bgServer)
-            Dim cn As SqlConnection = New SqlConnection(strCn)
+            Using cn As SqlConnection = New SqlConnection(strCn)
 
-            Dim cmd As New SqlCommand(SqlMas, cn)
-            If Len(skensaku) <> 0 Then
-                cmd.Parameters.AddWithValue("@Kensaku", "%" & skensaku & "%")
-            End If
-            cn.Open()
-            Dim dr As SqlDataReader = cmd.ExecuteReader()
-
-            Dim j As Integer = 0
-            Dim iCurPos As Integer = 0
-            Dim row1() As String
-            Dim row2() As String
-
-            While dr.Read()
-
-                ' Both row shapes differ only in the postal code and address fields; their order
-                ' must match the nine columns set in SetDv1.
-                If rbAdr1.Checked Then
-                    row1 = New String() {dr("id").ToString(), _
-                                          dr("kensaku").ToString(), _
-                                          dr("szOrderNo").ToString(), _
-                                            dr("name").ToString(), _
-                                            dr("Keisho").ToString(), _
-                                            dr("Yubin1").ToString(), _
-                                            dr("Adr1").ToString(), _
-                                            dr("Eigyosho").ToString(), _
-                                            dr("TantoName").ToString()}
-
-                    dv1.Rows.Add(row1)
-
-                Else
-
-                    row2 = New String() {dr("id").ToString(), _
-                    dr("kensaku").ToString(), _
-                    dr("szOrderNo").ToString(), _
-                    dr("name").ToString(), _
-                    dr("Keisho").ToString(), _
-                    dr("Yubin2").ToString(), _
-                    dr("Adr2").ToString(), _
-                    dr("Eigyosho").ToString(), _
-                    dr("TantoName").ToString()}
-
-                    dv1.Rows.Add(row2)
+                Dim cmd As New SqlCommand(SqlMas, cn)
+                If Len(skensaku) <> 0 Then
+                    cmd.Parameters.AddWithValue("@Kensaku", "%" & skensaku & "%")
                 End If
+                cn.Open()
+                Using dr As SqlDataReader = cmd.ExecuteReader()
 
-                ' iCurPos stays 0 when the id is not listed, so the first row becomes current.
-                If iDispID = dr("id") Then
-                    iCurPos = j
-                End If
+                    Dim j As Integer = 0
+                    Dim iCurPos As Integer = 0
+                    Dim row1() As String
+                    Dim row2() As String
 
-                j = j + 1
+                    While dr.Read()
 
-                ' The message appears once the 100th row is added, so exactly 100 matches also
-                ' show it.
-                If j >= 100 Then
-                    MsgBox("得意先が100件以上あります。最初の100件までしか表示されませんので、検索文字を入力して、対象を絞り込んで下さい。", vbInformation, "宛先の選択")
-                    Exit While
-                End If
-            End While
+                        ' Both row shapes differ only in the postal code and address fields; their order
+                        ' must match the nine columns set in SetDv1.
+                        If rbAdr1.Checked Then
+                            row1 = New String() {dr("id").ToString(), _
+                                                  dr("kensaku").ToString(), _
+                                                  dr("szOrderNo").ToString(), _
+                                                    dr("name").ToString(), _
+                                                    dr("Keisho").ToString(), _
+                                                    dr("Yubin1").ToString(), _
+                                                    dr("Adr1").ToString(), _
+                                                    dr("Eigyosho").ToString(), _
+                                                    dr("TantoName").ToString()}
 
-            dr.Close()
-            cn.Close()
+                            dv1.Rows.Add(row1)
 
-            If dv1.Rows.Count > 0 Then
-                ' The hidden ID column cannot be the current cell, so the visible Name column is
-                ' used.
-                dv1.CurrentCell = dv1.Rows(iCurPos).Cells("Name")
-            End If
+                        Else
+
+                            row2 = New String() {dr("id").ToString(), _
+                            dr("kensaku").ToString(), _
+                            dr("szOrderNo").ToString(), _
+                            dr("name").ToString(), _
+                            dr("Keisho").ToString(), _
+                            dr("Yubin2").ToString(), _
+                            dr("Adr2").ToString(), _
+                            dr("Eigyosho").ToString(), _
+                            dr("TantoName").ToString()}
+
+                            dv1.Rows.Add(row2)
+                        End If
+
+                        ' iCurPos stays 0 when the id is not listed, so the first row becomes current.
+                        If iDispID = dr("id") Then
+                            iCurPos = j
+                        End If
+
+                        j = j + 1
+
+                        ' The message appears once the 100th row is added, so exactly 100 matches also
+                        ' show it.
+                        If j >= 100 Then
+                            MsgBox("得意先が100件以上あります。最初の100件までしか表示されませんので、検索文字を入力して、対象を絞り込んで下さい。", vbInformation, "宛先の選択")
+                            Exit While
+                        End If
+                    End While
+
+                    dr.Close()
+                    cn.Close()
+
+                    If dv1.Rows.Count > 0 Then
+                        ' The hidden ID column cannot be the current cell, so the visible Name column is
+                        ' used.
+                        dv1.CurrentCell = dv1.Rows(iCurPos).Cells("Name")
+                    End If
+                End Using
+            End Using
         Catch ex As Exception
             ' Rows added before a failure stay in the grid.
             MsgBox("DispDv1() Error", vbInformation)
