@@ -188,15 +188,16 @@ Partial Public Class frmMitEnv
         iIndex1 = 0 '一ページ目
         iIndex2 = 0 '二ページ目
 
+        Dim mcn As SqlConnection = Nothing
+        Dim mdr As SqlDataReader = Nothing
+
         Try
 
             Dim szSQL As String = "SELECT * FROM t_Layout " _
                                     & "WHERE Category = @Category " _
                                     & "ORDER BY UpdateDate DESC"
 
-            Dim mcn As SqlConnection
             Dim mcm As SqlCommand
-            Dim mdr As SqlDataReader
 
             mcn = New SqlConnection(GetCnStringMitumori(bgServer))
             mcm = New SqlCommand(szSQL, mcn)
@@ -238,6 +239,9 @@ Partial Public Class frmMitEnv
             ' they had reached.
             MsgBox("DispLayoutParameter() error", MsgBoxStyle.Information)
 
+        Finally
+            If mdr IsNot Nothing Then mdr.Close()
+            If mcn IsNot Nothing Then mcn.Close()
         End Try
     End Sub
 #End Region
