@@ -471,52 +471,54 @@ Partial Public Class frmMitEnv
 
         With DvFntHyo
             .Rows.Clear()
-            ' Each record is a "[name]" line followed by exactly four lines in the fixed order
-            ' FntName, FntStyle, FntSize, FntAlign. Lines are read by position, so a line out of
-            ' order leaves that column empty. Lines outside a record are skipped. A record cut off
-            ' by end of file is dropped.
-            Do
-                T_szLine = T_dstream.ReadLine
-                If T_szLine Is Nothing Then
-                    Exit Do
-                End If
-                ' Each line is expected to hold at least one character; Substring(0, 1) on an
-                ' empty line throws.
-                If StrComp(T_szLine.Substring(0, 1), "[") = 0 Then
-                    ' Takes the text between the first and last character, so "[abc]" gives "abc";
-                    ' the last character is assumed to be "]".
-                    T_szelName = T_szLine.Substring(1, T_szLine.Length - 2)
+            Try
+                ' Each record is a "[name]" line followed by exactly four lines in the fixed order
+                ' FntName, FntStyle, FntSize, FntAlign. Lines are read by position, so a line out of
+                ' order leaves that column empty. Lines outside a record are skipped. A record cut off
+                ' by end of file is dropped.
+                Do
                     T_szLine = T_dstream.ReadLine
                     If T_szLine Is Nothing Then
                         Exit Do
                     End If
-                    T_szFntName = GetValFromLine(T_szLine, "FntName")
+                    ' Empty lines are skipped; any other line is checked for a leading "[".
+                    If T_szLine.Length > 0 AndAlso StrComp(T_szLine.Substring(0, 1), "[") = 0 Then
+                        ' Takes the text between the first and last character, so "[abc]" gives "abc";
+                        ' the last character is assumed to be "]".
+                        T_szelName = T_szLine.Substring(1, T_szLine.Length - 2)
+                        T_szLine = T_dstream.ReadLine
+                        If T_szLine Is Nothing Then
+                            Exit Do
+                        End If
+                        T_szFntName = GetValFromLine(T_szLine, "FntName")
 
-                    T_szLine = T_dstream.ReadLine
-                    If T_szLine Is Nothing Then
-                        Exit Do
+                        T_szLine = T_dstream.ReadLine
+                        If T_szLine Is Nothing Then
+                            Exit Do
+                        End If
+                        T_szFntStyle = GetValFromLine(T_szLine, "FntStyle")
+
+                        T_szLine = T_dstream.ReadLine
+                        If T_szLine Is Nothing Then
+                            Exit Do
+                        End If
+                        T_szFntSize = GetValFromLine(T_szLine, "FntSize")
+
+                        T_szLine = T_dstream.ReadLine
+                        If T_szLine Is Nothing Then
+                            Exit Do
+                        End If
+                        T_szFntAlign = GetValFromLine(T_szLine, "FntAlign")
+
+                        T_DataRowStr = {T_szelName, T_szFntName, T_szFntStyle, T_szFntSize, T_szFntAlign}
+                        .Rows.Add(T_DataRowStr)
+
                     End If
-                    T_szFntStyle = GetValFromLine(T_szLine, "FntStyle")
-
-                    T_szLine = T_dstream.ReadLine
-                    If T_szLine Is Nothing Then
-                        Exit Do
-                    End If
-                    T_szFntSize = GetValFromLine(T_szLine, "FntSize")
-
-                    T_szLine = T_dstream.ReadLine
-                    If T_szLine Is Nothing Then
-                        Exit Do
-                    End If
-                    T_szFntAlign = GetValFromLine(T_szLine, "FntAlign")
-
-                    T_DataRowStr = {T_szelName, T_szFntName, T_szFntStyle, T_szFntSize, T_szFntAlign}
-                    .Rows.Add(T_DataRowStr)
-
-                End If
-            Loop
-            '閉じる
-            T_dstream.Close()
+                Loop
+            Finally
+                '閉じる
+                T_dstream.Close()
+            End Try
             .ColumnHeadersDefaultCellStyle.Font = New Font("ＭＳ ゴシック", 7, FontStyle.Regular)
             For i = 0 To .Rows.Count - 1
                 ' The font is set on each row already loaded; rows added later keep the grid
@@ -627,40 +629,43 @@ Partial Public Class frmMitEnv
 
         With DvFntMei
             .Rows.Clear()
-            Do
-                T_szLine = T_dstream.ReadLine
-                If T_szLine Is Nothing Then
-                    Exit Do
-                End If
-                ' Same record layout as the cover font file, but with three value lines and no
-                ' FntAlign.
-                If StrComp(T_szLine.Substring(0, 1), "[") = 0 Then
-                    T_szelName = T_szLine.Substring(1, T_szLine.Length - 2)
+            Try
+                Do
                     T_szLine = T_dstream.ReadLine
                     If T_szLine Is Nothing Then
                         Exit Do
                     End If
-                    T_szFntName = GetValFromLine(T_szLine, "FntName")
+                    ' Same record layout as the cover font file, but with three value lines and no
+                    ' FntAlign.
+                    If T_szLine.Length > 0 AndAlso StrComp(T_szLine.Substring(0, 1), "[") = 0 Then
+                        T_szelName = T_szLine.Substring(1, T_szLine.Length - 2)
+                        T_szLine = T_dstream.ReadLine
+                        If T_szLine Is Nothing Then
+                            Exit Do
+                        End If
+                        T_szFntName = GetValFromLine(T_szLine, "FntName")
 
-                    T_szLine = T_dstream.ReadLine
-                    If T_szLine Is Nothing Then
-                        Exit Do
+                        T_szLine = T_dstream.ReadLine
+                        If T_szLine Is Nothing Then
+                            Exit Do
+                        End If
+                        T_szFntStyle = GetValFromLine(T_szLine, "FntStyle")
+
+                        T_szLine = T_dstream.ReadLine
+                        If T_szLine Is Nothing Then
+                            Exit Do
+                        End If
+                        T_szFntSize = GetValFromLine(T_szLine, "FntSize")
+
+                        T_DataRowStr = {T_szelName, T_szFntName, T_szFntStyle, T_szFntSize}
+                        .Rows.Add(T_DataRowStr)
+
                     End If
-                    T_szFntStyle = GetValFromLine(T_szLine, "FntStyle")
-
-                    T_szLine = T_dstream.ReadLine
-                    If T_szLine Is Nothing Then
-                        Exit Do
-                    End If
-                    T_szFntSize = GetValFromLine(T_szLine, "FntSize")
-
-                    T_DataRowStr = {T_szelName, T_szFntName, T_szFntStyle, T_szFntSize}
-                    .Rows.Add(T_DataRowStr)
-
-                End If
-            Loop
-            '閉じる
-            T_dstream.Close()
+                Loop
+            Finally
+                '閉じる
+                T_dstream.Close()
+            End Try
             .ColumnHeadersDefaultCellStyle.Font = New Font("ＭＳ ゴシック", 7, FontStyle.Regular)
             For i = 0 To .Rows.Count - 1
                 .Rows(i).DefaultCellStyle.Font = New Font("ＭＳ ゴシック", 7, FontStyle.Regular)
