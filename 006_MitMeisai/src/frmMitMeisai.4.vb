@@ -90,6 +90,7 @@ Partial Public Class frmMitMeisai
             UpdateRecord(szSql, True)
 
         Catch ex As Exception
+            MsgBox("UpdateRowAllRow()に失敗しました", MsgBoxStyle.Exclamation, Nothing)
         End Try
     End Sub
     Private Sub UpdateAllRowItemNo()
@@ -241,7 +242,7 @@ Partial Public Class frmMitMeisai
         szUnderTanka = GetDecimalString(dv1.Rows(iRowIndex + 1).Cells("Tanka").Value)
         szUnderKingaku = GetDecimalString(dv1.Rows(iRowIndex + 1).Cells("Kingaku").Value)
 
-        iRowCat = dv1.Rows(iRowIndex).Cells("RowCat").Value
+        iRowCat = IIf(dv1.Rows(iRowIndex).Cells("RowCat").Value Is System.DBNull.Value, 1, dv1.Rows(iRowIndex).Cells("RowCat").Value)
 
         Dim szSql As String
         szSql = "UPDATE tblMeisaiTmp SET LayNo1 = " & iLayNo1.ToString _
@@ -450,14 +451,16 @@ Partial Public Class frmMitMeisai
             Dim cmd As SqlCommand
             Dim cn As SqlConnection
             cn = New SqlConnection(GetCnStringMitumori(bgServer))
-            cmd = New SqlCommand(szSql, cn)
-            cmd.Parameters.AddWithValue("@MitKingaku", dNebiki)
-            cmd.Parameters.AddWithValue("@Arari", dKingaku)
-            cmd.Parameters.AddWithValue("@ArariRitu", dArariRitu)
-            cmd.Parameters.AddWithValue("@ID", iMeisaiID)
-            cn.Open()
-            cmd.ExecuteNonQuery()
-            cn.Close()
+            Using cn
+                cmd = New SqlCommand(szSql, cn)
+                cmd.Parameters.AddWithValue("@MitKingaku", dNebiki)
+                cmd.Parameters.AddWithValue("@Arari", dKingaku)
+                cmd.Parameters.AddWithValue("@ArariRitu", dArariRitu)
+                cmd.Parameters.AddWithValue("@ID", iMeisaiID)
+                cn.Open()
+                cmd.ExecuteNonQuery()
+                cn.Close()
+            End Using
 
         Catch ex As Exception
             MsgBox("UpdateNebikiKingaku()に失敗しました", MsgBoxStyle.Exclamation, Nothing)
