@@ -26,8 +26,9 @@ Partial Public Class frmMitMeisai
                 sySql = sySql & " AND LayNo" & iloopcount.ToString & " = " & igLayNo(iloopcount).ToString
             End If
         Next
+        Dim cn As SqlConnection = Nothing
         Try
-            Dim cn As New SqlConnection(GetCnStringMitumori(bgServer))
+            cn = New SqlConnection(GetCnStringMitumori(bgServer))
             Dim cm As SqlCommand
             Dim ydr As SqlDataReader
             cm = New SqlCommand(sySql, cn)
@@ -45,6 +46,8 @@ Partial Public Class frmMitMeisai
             ydr.Close()
             cn.Close()
         Catch oExcept As Exception
+        Finally
+            If cn IsNot Nothing Then cn.Close()
         End Try
     End Sub
 
@@ -100,8 +103,8 @@ Partial Public Class frmMitMeisai
     ''============================================================
     Private Sub DispTv1()
         Dim ytn As TreeNode
+        Dim ycn As SqlConnection = Nothing
         Try
-            Dim ycn As SqlConnection
             Dim ycm1 As SqlCommand
             Dim ydr1 As SqlDataReader
             Dim ySql As String
@@ -149,6 +152,8 @@ Partial Public Class frmMitMeisai
             End With
         Catch oExcept As Exception
 
+        Finally
+            If ycn IsNot Nothing Then ycn.Close()
         End Try
 
     End Sub
@@ -257,6 +262,7 @@ Partial Public Class frmMitMeisai
             dv1.Left = dvTanka.Left
             iRightPos = dvTanka.Left
             cmbBunrui.Visible = False
+            cmbBunruiSub.Visible = False
             cmbTanka.Visible = False
             dvTanka.Visible = False
             tv1.Visible = False
@@ -427,8 +433,8 @@ Partial Public Class frmMitMeisai
                 .AlternatingRowsDefaultCellStyle.BackColor = Color.FromArgb(250, 255, 250)
             End With
         Catch ex As SqlException
-            MsgBox("データの表示に失敗しました", MsgBoxStyle.OkOnly, MessageBoxIcon.Exclamation)
-            Threading.Thread.CurrentThread.Abort()
+            MsgBox("データの表示に失敗しました", MsgBoxStyle.OkOnly Or MsgBoxStyle.Exclamation)
+            Exit Sub
         End Try
 
     End Sub
@@ -464,8 +470,8 @@ Partial Public Class frmMitMeisai
                 .AlternatingRowsDefaultCellStyle.BackColor = Color.FromArgb(240, 255, 240)
             End With
         Catch ex As SqlException
-            MsgBox("データの表示に失敗しました", MsgBoxStyle.OkOnly, MessageBoxIcon.Exclamation)
-            Threading.Thread.CurrentThread.Abort()
+            MsgBox("データの表示に失敗しました", MsgBoxStyle.OkOnly Or MsgBoxStyle.Exclamation)
+            Exit Sub
         End Try
     End Sub
 
@@ -491,9 +497,13 @@ Partial Public Class frmMitMeisai
                 BindingSource1.DataSource = GetData(ySql, True)
                 .DataSource = BindingSource1
                 ' With bBindOnly the method returns here, inside Try. The column setup, the COL*
-                ' indexes, the row styles, the cursor reset and the timer re-enable below are all
-                ' skipped.
-                If bBindOnly = True Then Exit Sub
+                ' indexes and the row styles below are all skipped, but the cursor and timer are
+                ' restored first.
+                If bBindOnly = True Then
+                    If bSetTimer = True Then Timer1.Enabled = True
+                    Cursor = Cursors.Arrow
+                    Exit Sub
+                End If
                 .AutoSizeRowsMode = DataGridViewAutoSizeRowsMode.None
                 .BorderStyle = BorderStyle.Fixed3D
                 .SelectionMode = DataGridViewSelectionMode.CellSelect
@@ -569,8 +579,10 @@ Partial Public Class frmMitMeisai
                 COLBIKO = .Columns("Biko").Index
             End With
         Catch ex As SqlException
-            MsgBox("データの表示に失敗しました", MsgBoxStyle.OkOnly, MessageBoxIcon.Exclamation)
-            Threading.Thread.CurrentThread.Abort()
+            MsgBox("データの表示に失敗しました", MsgBoxStyle.OkOnly Or MsgBoxStyle.Exclamation)
+            If bSetTimer = True Then Timer1.Enabled = True
+            Cursor = Cursors.Arrow
+            Exit Sub
         End Try
         SetDv1MeishoKikaku()
         SetDvAlign()
