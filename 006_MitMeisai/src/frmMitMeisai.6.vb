@@ -326,7 +326,7 @@ Partial Public Class frmMitMeisai
 
                         If iNebikiKeta = 9 Then
                             'バグ126
-                            RowUriARari = CDec(.Rows(i).Cells(COLKINGAKU).Value)        '値引き(端数処理無し）を大項目荒利とする
+                            RowUriARari = GetKingaku(.Rows(i).Cells(COLKINGAKU).Value)        '値引き(端数処理無し）を大項目荒利とする
                         Else
                             .Rows(i).Cells(COLKINGAKU).Value = RowUriARari                     '端数処理後の値引き（見積金額）を金額への設定
                         End If
