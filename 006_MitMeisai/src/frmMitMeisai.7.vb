@@ -9,45 +9,46 @@ Partial Public Class frmMitMeisai
         strSQL = " SELECT ID, MitKingaku, GenKingaku FROM tblMeisaiTmp " & _
                  "WHERE MitID = @MitID AND RowCat = " & (1).ToString
         Dim iCount As Integer = 0
-        Dim cn As New SqlClient.SqlConnection(GetCnStringMitumori(True))
-        Dim cm_info_sub As New SqlClient.SqlCommand(strSQL, cn)
-        cm_info_sub.Parameters.AddWithValue("@MitID", iMitID)
-        Dim iRowCat As Integer = 1
-        Dim cMitKingaku, cGenKingaku, cArari, dArariRitu As Decimal
-        cMitKingaku = 0
-        cGenKingaku = 0
-        cArari = 0
-        dArariRitu = 0
-        cn.Open()
-        Dim dr1 As SqlClient.SqlDataReader
-        dr1 = cm_info_sub.ExecuteReader()
-        ' Rows whose MitKingaku or GenKingaku is null are skipped and keep their stored Arari.
-        ' With no matching rows nothing is updated.
-        Do While dr1.Read          '「削除」で仮登録テーブルtblMeisaiTmpに明細書データがない時
-            If TypeOf dr1.Item("MitKingaku") Is DBNull Then
-            Else
-                If TypeOf dr1.Item("GenKingaku") Is DBNull Then
-                    Continue Do
+        Using cn As New SqlClient.SqlConnection(GetCnStringMitumori(True))
+            Dim cm_info_sub As New SqlClient.SqlCommand(strSQL, cn)
+            cm_info_sub.Parameters.AddWithValue("@MitID", iMitID)
+            Dim iRowCat As Integer = 1
+            Dim cMitKingaku, cGenKingaku, cArari, dArariRitu As Decimal
+            cMitKingaku = 0
+            cGenKingaku = 0
+            cArari = 0
+            dArariRitu = 0
+            cn.Open()
+            Dim dr1 As SqlClient.SqlDataReader
+            dr1 = cm_info_sub.ExecuteReader()
+            ' Rows whose MitKingaku or GenKingaku is null are skipped and keep their stored Arari.
+            ' With no matching rows nothing is updated.
+            Do While dr1.Read          '「削除」で仮登録テーブルtblMeisaiTmpに明細書データがない時
+                If TypeOf dr1.Item("MitKingaku") Is DBNull Then
+                Else
+                    If TypeOf dr1.Item("GenKingaku") Is DBNull Then
+                        Continue Do
+                    End If
+                    cMitKingaku = CDec(dr1.Item("MitKingaku"))
+                    cGenKingaku = CDec(dr1.Item("GenKingaku"))
+                    cArari = GetSubDecimal(cMitKingaku, cGenKingaku)
+                    dArariRitu = GetArarirituDecimal(cArari, cMitKingaku)
+                    ' Each update opens its own connection because cn is still busy with the open
+                    ' reader.
+                    UpdateArariSameFormatItem(dr1.Item("ID"), cArari, dArariRitu)
                 End If
-                cMitKingaku = CDec(dr1.Item("MitKingaku"))
-                cGenKingaku = CDec(dr1.Item("GenKingaku"))
-                cArari = GetSubDecimal(cMitKingaku, cGenKingaku)
-                dArariRitu = GetArarirituDecimal(cArari, cMitKingaku)
-                ' Each update opens its own connection because cn is still busy with the open
-                ' reader.
-                UpdateArariSameFormatItem(dr1.Item("ID"), cArari, dArariRitu)
-            End If
-        Loop
-        dr1.Close()
-        cn.Close()
+            Loop
+            dr1.Close()
+            cn.Close()
+        End Using
     End Sub
 
     Private Sub UpdateArariSameFormatItem(ByVal iID As Integer, ByVal dArari As Decimal, ByVal dArariRitu As Decimal)
         Dim strSQL As String
         strSQL = "UPDATE tblMeisaiTmp SET Arari = @Arari, ArariRitu = @ArariRitu" & _
             " WHERE ID = @ID"
+        Dim cn_up As SqlClient.SqlConnection = Nothing
         Try
-            Dim cn_up As SqlClient.SqlConnection
             cn_up = New SqlClient.SqlConnection(GetCnStringMitumori(True))
             Dim cm_up As New SqlClient.SqlCommand(strSQL, cn_up)
             cm_up.Parameters.AddWithValue("@Arari", dArari)
@@ -59,6 +60,8 @@ Partial Public Class frmMitMeisai
         Catch ex As Exception
             ' A failed update only shows a message, and the loop carries on with the next row.
             MsgBox("UpdateArariSameFormatItem() Error", vbExclamation)
+        Finally
+            If cn_up IsNot Nothing Then cn_up.Close()
         End Try
     End Sub
     '☆★
@@ -210,8 +213,8 @@ Partial Public Class frmMitMeisai
                                         ", ArariRitu = @ArariRitu" & _
                                         " WHERE ID = @ID"
 
+        Dim cn_up As SqlClient.SqlConnection = Nothing
         Try
-            Dim cn_up As SqlClient.SqlConnection
             cn_up = New SqlClient.SqlConnection(GetCnStringMitumori(True))
             Dim cm_up As New SqlClient.SqlCommand(strSql, cn_up)
             cm_up.Parameters.AddWithValue("@RomuMitBugake", cMitBugake)
@@ -232,6 +235,8 @@ Partial Public Class frmMitMeisai
             ' If the save fails, the grid already shows the new figures while tblMeisaiTmp keeps
             ' the old ones.
             MsgBox("RomuCalcSetArari() Error", vbExclamation)
+        Finally
+            If cn_up IsNot Nothing Then cn_up.Close()
         End Try
     End Sub
 
@@ -249,7 +254,7 @@ Partial Public Class frmMitMeisai
         If IsNumeric(strKingaku) Then
             cKingaku = strKingaku
         End If
-        GetZappiKingakuRow = GetZappiKingaku(cKingaku, iZappiRate, igHasuDecimal)
+        GetZappiKingakuRow = GetZappiKingaku(cKingaku, iZappiRate, iHasuDecimal)
     End Function
 
     Private Function GetUpperRow(ByVal iRow As Integer) As Integer
