@@ -344,7 +344,7 @@ Partial Public Class frmMitMeisai
 
     Public Sub MeShow()
         Me.Show()
-        frmgMitHyo.Show()
+        If Not frmgMitHyo.IsDisposed Then frmgMitHyo.Show()
     End Sub
 
     Private Sub Process1_Exited(ByVal sender As Object, ByVal e As System.EventArgs) Handles Process1.Exited
@@ -373,21 +373,24 @@ Partial Public Class frmMitMeisai
         ' Both forms stay hidden while the program runs, and WaitForExit blocks this UI thread
         ' until the program ends.
         Me.MeHide()
+        Try
 
-        ' bgSuper picks which executable is started, and both get the same arguments.
-        If bgSuper = True Then
-            Process1.StartInfo.FileName = "MitumoriSuper.exe"
-        Else
-            Process1.StartInfo.FileName = "Mitumori.exe"
-        End If
+            ' bgSuper picks which executable is started, and both get the same arguments.
+            If bgSuper = True Then
+                Process1.StartInfo.FileName = "MitumoriSuper.exe"
+            Else
+                Process1.StartInfo.FileName = "Mitumori.exe"
+            End If
 
-        ' The arguments are mode, document code and estimate ID, for example "PRV MIT 123".
-        Process1.StartInfo.Arguments = "PRV " & szCat & " " & Trim(igMitID.ToString)
+            ' The arguments are mode, document code and estimate ID, for example "PRV MIT 123".
+            Process1.StartInfo.Arguments = "PRV " & szCat & " " & Trim(igMitID.ToString)
 
-        Process1.Start()
+            Process1.Start()
 
-        Process1.WaitForExit()
-        MeShow()
+            Process1.WaitForExit()
+        Finally
+            MeShow()
+        End Try
     End Sub
 
     ''' <summary>
@@ -473,12 +476,14 @@ Partial Public Class frmMitMeisai
         ' form and the font settings are moved to the new ID before the save writes them.
         UpdateEditFlag(iTmpMitID, False)
         UpdateMitMeisaiTmpMitID(iTmpMitID, igMitID)
-        Dim cm As New SqlCommand("UPDATE t_tMitumori SET ID = @NewID WHERE ID = @ID", New SqlConnection(GetCnStringMitumori(True)))
-        cm.Parameters.AddWithValue("@NewID", igMitID)
-        cm.Parameters.AddWithValue("@ID", iTmpMitID)
-        cm.Connection.Open()
-        cm.ExecuteNonQuery()
-        cm.Connection.Close()
+        Using cn As New SqlConnection(GetCnStringMitumori(True))
+            Dim cm As New SqlCommand("UPDATE t_tMitumori SET ID = @NewID WHERE ID = @ID", cn)
+            cm.Parameters.AddWithValue("@NewID", igMitID)
+            cm.Parameters.AddWithValue("@ID", iTmpMitID)
+            cm.Connection.Open()
+            cm.ExecuteNonQuery()
+            cm.Connection.Close()
+        End Using
         frmgMitHyo.igmMitID = igMitID
         CopyFontIniFile(iTmpMitID, igMitID)
         UpdateMitumoriData(True)
