@@ -71,9 +71,9 @@ Module ModDataBase
     ''' all gives False.
     ''' </summary>
     Public Function CanConnectSql(ByVal bServer As Boolean) As Boolean
-        Dim cnSql As SqlConnection
+        Dim cnSql As SqlConnection = Nothing
         Dim cmSql As SqlCommand
-        Dim drSql As SqlDataReader
+        Dim drSql As SqlDataReader = Nothing
 
         Try
             cnSql = New SqlConnection(GetCnStringMaster(bServer))
@@ -87,6 +87,9 @@ Module ModDataBase
 
         Catch ex As Exception
             CanConnectSql = False
+        Finally
+            If drSql IsNot Nothing Then drSql.Close()
+            If cnSql IsNot Nothing Then cnSql.Close()
         End Try
     End Function
 
