@@ -96,8 +96,8 @@ Module ModLanSuper
                                 ByVal iOyaMitMeisaiID As Integer) As Boolean
         Dim szSQLstr As String
         Dim sc As SqlCommand
-        Dim sdr As SqlDataReader
-        Dim sCn As SqlConnection
+        Dim sdr As SqlDataReader = Nothing
+        Dim sCn As SqlConnection = Nothing
 
         Try
             szSQLstr = "SELECT EditPcName FROM t_MitMeisai" & _
@@ -124,6 +124,9 @@ Module ModLanSuper
             sCn.Close()
         Catch ex As Exception
             IsEditMyPc = False : Exit Function
+        Finally
+            If sdr IsNot Nothing Then sdr.Close()
+            If sCn IsNot Nothing Then sCn.Close()
         End Try
         Exit Function
     End Function
