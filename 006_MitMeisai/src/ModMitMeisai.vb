@@ -114,16 +114,21 @@ Module ModMitMeisai
     ''' </summary>
     Private Function GetMeisaiTmpValue(ByVal iMeisaiID As Integer, ByVal szColumn As String) As Object
         Dim oValue As Object = Nothing
+        Dim cnn As SqlConnection = Nothing
+        Dim rd As SqlDataReader = Nothing
         Try
-            Dim cnn As New SqlConnection(GetCnStringMitumori(True))
+            cnn = New SqlConnection(GetCnStringMitumori(True))
             Dim cmd As New SqlCommand("SELECT " & szColumn & " FROM tblMeisaiTmp WHERE ID = @ID", cnn)
             cmd.Parameters.AddWithValue("@ID", iMeisaiID)
             cnn.Open()
-            Dim rd As SqlDataReader = cmd.ExecuteReader
+            rd = cmd.ExecuteReader
             If rd.Read Then oValue = rd(0)
             rd.Close()
             cnn.Close()
         Catch ex As Exception
+        Finally
+            If rd IsNot Nothing Then rd.Close()
+            If cnn IsNot Nothing Then cnn.Close()
         End Try
         Return oValue
     End Function
@@ -143,12 +148,14 @@ Module ModMitMeisai
     Public Sub GetBugake(ByVal iMeisaiID As Integer, ByRef cMit As Decimal, ByRef cGen As Decimal)
         cMit = 0
         cGen = 0
+        Dim cnn As SqlConnection = Nothing
+        Dim rd As SqlDataReader = Nothing
         Try
-            Dim cnn As New SqlConnection(GetCnStringMitumori(True))
+            cnn = New SqlConnection(GetCnStringMitumori(True))
             Dim cmd As New SqlCommand("SELECT RomuMitBugake, RomuGenBugake, MitNum, GenNum FROM tblMeisaiTmp WHERE ID = @ID", cnn)
             cmd.Parameters.AddWithValue("@ID", iMeisaiID)
             cnn.Open()
-            Dim rd As SqlDataReader = cmd.ExecuteReader
+            rd = cmd.ExecuteReader
             If rd.Read Then
                 cMit = GetKingaku(rd("RomuMitBugake")) * GetKingaku(rd("MitNum"))
                 cGen = GetKingaku(rd("RomuGenBugake")) * GetKingaku(rd("GenNum"))
@@ -156,12 +163,16 @@ Module ModMitMeisai
             rd.Close()
             cnn.Close()
         Catch ex As Exception
+        Finally
+            If rd IsNot Nothing Then rd.Close()
+            If cnn IsNot Nothing Then cnn.Close()
         End Try
     End Sub
 
     Private Sub ExecuteMitID(ByVal szSQL As String, ByVal bServer As Boolean, ByVal iMitID As Integer, Optional ByVal iNewMitID As Integer = 0)
+        Dim cnn As SqlConnection = Nothing
         Try
-            Dim cnn As New SqlConnection(GetCnStringMitumori(bServer))
+            cnn = New SqlConnection(GetCnStringMitumori(bServer))
             Dim cmd As New SqlCommand(szSQL, cnn)
             cmd.Parameters.AddWithValue("@MitID", iMitID)
             cmd.Parameters.AddWithValue("@NewMitID", iNewMitID)
@@ -170,6 +181,8 @@ Module ModMitMeisai
             cnn.Close()
         Catch ex As Exception
             MsgBox("明細テーブルの更新に失敗しました", MsgBoxStyle.Exclamation)
+        Finally
+            If cnn IsNot Nothing Then cnn.Close()
         End Try
     End Sub
 
@@ -208,8 +221,9 @@ Module ModMitMeisai
     End Function
 
     Private Sub ExecuteFont(ByVal szSQL As String, ByVal iMitID As Integer, ByVal szFont As String)
+        Dim cnn As SqlConnection = Nothing
         Try
-            Dim cnn As New SqlConnection(GetCnStringMitumori(True))
+            cnn = New SqlConnection(GetCnStringMitumori(True))
             Dim cmd As New SqlCommand(szSQL, cnn)
             cmd.Parameters.AddWithValue("@MitID", iMitID)
             cmd.Parameters.AddWithValue("@Font", szFont)
@@ -218,6 +232,8 @@ Module ModMitMeisai
             cnn.Close()
         Catch ex As Exception
             MsgBox("UpdateFontSetting() Error", MsgBoxStyle.Exclamation)
+        Finally
+            If cnn IsNot Nothing Then cnn.Close()
         End Try
     End Sub
 
@@ -261,6 +277,7 @@ Module ModMitMeisai
     Public Sub CopyTableFromMitMeisai(ByVal iMitID As Integer)
         Dim dt As DataTable
         Dim oValue As Dictionary(Of String, Object)
+        Dim cnn As SqlConnection = Nothing
         Try
             Dim cnSrc As New SqlConnection(GetCnStringMitumori(bgServer))
             Dim cmd As New SqlCommand("SELECT * FROM t_MitMeisai WHERE MitID = @MitID ORDER BY No", cnSrc)
@@ -269,7 +286,7 @@ Module ModMitMeisai
             dt = New DataTable
             da.Fill(dt)
 
-            Dim cnn As New SqlConnection(GetCnStringMitumori(True))
+            cnn = New SqlConnection(GetCnStringMitumori(True))
             cnn.Open()
             For Each dr As DataRow In dt.Rows
                 oValue = New Dictionary(Of String, Object)
@@ -290,6 +307,8 @@ Module ModMitMeisai
             cnn.Close()
         Catch ex As Exception
             MsgBox("見積明細の読み込みに失敗しました", MsgBoxStyle.Exclamation)
+        Finally
+            If cnn IsNot Nothing Then cnn.Close()
         End Try
     End Sub
 
@@ -306,8 +325,9 @@ Module ModMitMeisai
                                     ByVal iNumMeisai As Integer, ByVal bEstimate As Boolean)
         Dim iRowNo As Integer = 0
         Dim iLayNo(6) As Integer
+        Dim cnn As SqlConnection = Nothing
         Try
-            Dim cnn As New SqlConnection(GetCnStringMitumori(True))
+            cnn = New SqlConnection(GetCnStringMitumori(True))
             cnn.Open()
             For Each nd As TreeNode In frmLayer1.tv1.Nodes
                 If bTitleLayer Then
@@ -325,6 +345,8 @@ Module ModMitMeisai
         Catch ex As Exception
             MsgBox("見積明細の作成に失敗しました", MsgBoxStyle.Exclamation)
             Exit Sub
+        Finally
+            If cnn IsNot Nothing Then cnn.Close()
         End Try
         UpdateFontSetting(iMitID)
         DeleteMitMeisai(iMitID)
