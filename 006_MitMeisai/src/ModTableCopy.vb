@@ -14,7 +14,7 @@ Module ModTableCopy
     ''' </summary>
     Public Sub ClearCopyTable()
         Dim cm As SqlCommand
-        Dim cn As SqlConnection
+        Dim cn As SqlConnection = Nothing
         Dim strsql As String
 
         Try
@@ -28,6 +28,8 @@ Module ModTableCopy
             cn.Close()
         Catch ex As Exception
             MsgBox("明細コピーテーブルクリアに失敗しました", MsgBoxStyle.Exclamation)
+        Finally
+            If cn IsNot Nothing Then cn.Close()
         End Try
 
     End Sub
@@ -39,8 +41,8 @@ Module ModTableCopy
     Public Function GetCopyRowCount() As Integer
         Dim iCount As Integer
         Dim cm As SqlCommand
-        Dim cn As SqlConnection
-        Dim dr As SqlDataReader
+        Dim cn As SqlConnection = Nothing
+        Dim dr As SqlDataReader = Nothing
         Dim strsql As String
 
         Try
@@ -63,6 +65,9 @@ Module ModTableCopy
             Return iCount
         Catch ex As Exception
             Return 0
+        Finally
+            If dr IsNot Nothing Then dr.Close()
+            If cn IsNot Nothing Then cn.Close()
         End Try
     End Function
 
@@ -73,7 +78,7 @@ Module ModTableCopy
     ''' </summary>
     Public Sub CopyRowForCopyRowPreocess(ByVal iSrcID As Integer)
         Dim cm As SqlCommand
-        Dim cn As SqlConnection
+        Dim cn As SqlConnection = Nothing
         Dim strsql As String
 
         Try
@@ -95,6 +100,8 @@ Module ModTableCopy
             cn.Close()
         Catch ex As Exception
             MsgBox("明細コピーテーブルへのコピーに失敗しました", MsgBoxStyle.Exclamation)
+        Finally
+            If cn IsNot Nothing Then cn.Close()
         End Try
     End Sub
 
@@ -105,7 +112,7 @@ Module ModTableCopy
     ''' </summary>
     Public Sub CopyRowFromtblMeisaiCopy()
         Dim cm As SqlCommand
-        Dim cn As SqlConnection
+        Dim cn As SqlConnection = Nothing
         Dim strsql As String
 
         Try
@@ -127,6 +134,8 @@ Module ModTableCopy
             cn.Close()
         Catch ex As Exception
             MsgBox("明細コピーテーブルコピーに失敗しました", MsgBoxStyle.Exclamation)
+        Finally
+            If cn IsNot Nothing Then cn.Close()
         End Try
 
     End Sub
@@ -137,7 +146,7 @@ Module ModTableCopy
     ''' </summary>
     Public Sub UpdateTblMeisaiTmpMitID(ByVal iMitID As Integer)
         Dim cm As SqlCommand
-        Dim cn As SqlConnection
+        Dim cn As SqlConnection = Nothing
         Dim strsql As String
 
         Try
@@ -153,6 +162,8 @@ Module ModTableCopy
             cn.Close()
         Catch ex As Exception
             MsgBox("tblMeisaiTmp アップデートに失敗しました", MsgBoxStyle.Exclamation)
+        Finally
+            If cn IsNot Nothing Then cn.Close()
         End Try
     End Sub
 
@@ -179,25 +190,27 @@ Module ModTableCopy
         strsql = "SELECT * FROM tblMeisaiTmp WHERE ID = " & iSrcID.ToString
 
         cn = New SqlConnection(GetCnStringMitumori(True))
-        cm = New SqlCommand(strsql, cn)
+        Using cn
+            cm = New SqlCommand(strsql, cn)
 
-        cn.Open()
-        dr = cm.ExecuteReader()
-        If dr.Read = False Then
+            cn.Open()
+            dr = cm.ExecuteReader()
+            If dr.Read = False Then
+                dr.Close()
+                cn.Close()
+                Exit Sub
+            End If
+            iLayNo1 = dr("LayNo1")
+            iLayNo2 = dr("LayNo2")
+            iLayNo3 = dr("LayNo3")
+            iLayNo4 = dr("LayNo4")
+            iLayNo5 = dr("LayNo5")
+            iLayNo6 = dr("LayNo6")
+            iNoInLay = dr("NoInLay")
+            iLayNo = dr("LayNo")
             dr.Close()
             cn.Close()
-            Exit Sub
-        End If
-        iLayNo1 = dr("LayNo1")
-        iLayNo2 = dr("LayNo2")
-        iLayNo3 = dr("LayNo3")
-        iLayNo4 = dr("LayNo4")
-        iLayNo5 = dr("LayNo5")
-        iLayNo6 = dr("LayNo6")
-        iNoInLay = dr("NoInLay")
-        iLayNo = dr("LayNo")
-        dr.Close()
-        cn.Close()
+        End Using
 
         Try
 
@@ -218,6 +231,8 @@ Module ModTableCopy
             cn.Close()
         Catch ex As Exception
             MsgBox("tblMeisaiTmp アップデートに失敗しました", MsgBoxStyle.Exclamation)
+        Finally
+            If cn IsNot Nothing Then cn.Close()
         End Try
     End Sub
 
@@ -235,19 +250,21 @@ Module ModTableCopy
         strsql = "SELECT ID, RowCat FROM tblMeisaiCopy ORDER BY RowNo, RowCat"
 
         cn = New SqlConnection(GetCnStringMitumori(True))
-        cm = New SqlCommand(strsql, cn)
+        Using cn
+            cm = New SqlCommand(strsql, cn)
 
-        cn.Open()
-        dr = cm.ExecuteReader()
-        While dr.Read = True
-            ' Each row update opens its own connection, because this reader keeps the first
-            ' connection busy until it is closed.
-            Call UpdateTblMeisaiCopyRowNoRow(dr("ID"), iRowStart)
+            cn.Open()
+            dr = cm.ExecuteReader()
+            While dr.Read = True
+                ' Each row update opens its own connection, because this reader keeps the first
+                ' connection busy until it is closed.
+                Call UpdateTblMeisaiCopyRowNoRow(dr("ID"), iRowStart)
 
-            If dr("RowCat") = 2 Then iRowStart = iRowStart + 1
-        End While
-        dr.Close()
-        cn.Close()
+                If dr("RowCat") = 2 Then iRowStart = iRowStart + 1
+            End While
+            dr.Close()
+            cn.Close()
+        End Using
     End Sub
 
     ''' <summary>
@@ -255,7 +272,7 @@ Module ModTableCopy
     ''' </summary>
     Private Sub UpdateTblMeisaiCopyRowNoRow(ByVal iID As Integer, ByVal iRowNo As Integer)
         Dim cm As SqlCommand
-        Dim cn As SqlConnection
+        Dim cn As SqlConnection = Nothing
         Dim strsql As String
 
         Try
@@ -271,6 +288,8 @@ Module ModTableCopy
             cn.Close()
         Catch ex As Exception
             MsgBox("明細コピーテーブル更新に失敗しました", MsgBoxStyle.Exclamation)
+        Finally
+            If cn IsNot Nothing Then cn.Close()
         End Try
     End Sub
 
