@@ -38,6 +38,7 @@ Module ModMitumori
     ByVal dMensaki As Decimal, ByVal dTuboTanka As Decimal)
 
         Dim szSQL As String = ""
+        Dim cnn As SqlClient.SqlConnection = Nothing
         Try
             szSQL = "UPDATE t_tMitumori SET  Kingaku = " & dMitKingakuNuki.ToString & _
             ",  Tax = " & dTax.ToString & _
@@ -48,13 +49,15 @@ Module ModMitumori
             szSQL = szSQL & "Menseki = " & dMensaki.ToString & ", "
             szSQL = szSQL & "TuboTanka = " & dTuboTanka.ToString
             szSQL = szSQL & " WHERE ID = " & iMitID.ToString
-            Dim cnn As New SqlClient.SqlConnection(GetCnStringMitumori(True))
+            cnn = New SqlClient.SqlConnection(GetCnStringMitumori(True))
             Dim cmd As New SqlClient.SqlCommand(szSQL, cnn)
             cnn.Open()
             cmd.ExecuteNonQuery()
             cnn.Close()
         Catch ex As Exception
             MsgBox("全体合計更新Ex()に失敗しました", MsgBoxStyle.Exclamation)
+        Finally
+            If cnn IsNot Nothing Then cnn.Close()
         End Try
     End Sub
 
@@ -75,11 +78,13 @@ Module ModMitumori
         szSQL = szSQL & "FROM tblMeisaiTmp WHERE RowCat = " & (1).ToString & " AND MitID = " & iMitID.ToString & " "
         szSQL = szSQL & " ORDER BY RowNo"
 
+        Dim cnn As SqlClient.SqlConnection = Nothing
+        Dim rd As SqlClient.SqlDataReader = Nothing
         Try
-            Dim cnn As New SqlClient.SqlConnection(GetCnStringMitumori(True))
+            cnn = New SqlClient.SqlConnection(GetCnStringMitumori(True))
             Dim cmd As New SqlClient.SqlCommand(szSQL, cnn)
             cnn.Open()
-            Dim rd As SqlClient.SqlDataReader = cmd.ExecuteReader
+            rd = cmd.ExecuteReader
 
             ' The reader stays open while each row is inserted over its own connection. A failed
             ' row shows a message and the loop goes on with the next row.
@@ -90,6 +95,9 @@ Module ModMitumori
             cnn.Close()
         Catch ex As Exception
             MsgBox("CopyMitMeisaiData() Error", MsgBoxStyle.Exclamation)
+        Finally
+            If rd IsNot Nothing Then rd.Close()
+            If cnn IsNot Nothing Then cnn.Close()
         End Try
     End Sub
 
@@ -166,14 +174,17 @@ Module ModMitumori
             szSQL = "UPDATE t_Mitumori SET EditPcName = '" & GetHostName() & "' WHERE ID = " & iMitID.ToString
         End If
 
+        Dim cnn As SqlClient.SqlConnection = Nothing
         Try
-            Dim cnn As New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
+            cnn = New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
             Dim cmd As New SqlClient.SqlCommand(szSQL, cnn)
             cnn.Open()
             cmd.ExecuteNonQuery()
             cnn.Close()
         Catch ex As Exception
             MsgBox("UpdateEditFlag() Error", MsgBoxStyle.Exclamation)
+        Finally
+            If cnn IsNot Nothing Then cnn.Close()
         End Try
     End Sub
 
@@ -181,11 +192,13 @@ Module ModMitumori
         '監修画面で保存時にt_tMitumoriから見積書情報をt_Mitumoriにコピーする
         Dim szSQL As String = "SELECT * FROM t_tMitumori WHERE ID = " & iMitID.ToString
 
+        Dim cnn As SqlClient.SqlConnection = Nothing
+        Dim rd As SqlClient.SqlDataReader = Nothing
         Try
-            Dim cnn As New SqlClient.SqlConnection(GetCnStringMitumori(True))
+            cnn = New SqlClient.SqlConnection(GetCnStringMitumori(True))
             Dim cmd As New SqlClient.SqlCommand(szSQL, cnn)
             cnn.Open()
-            Dim rd As SqlClient.SqlDataReader = cmd.ExecuteReader
+            rd = cmd.ExecuteReader
             ' When the working copy has no row for this ID, the saved row is left unchanged and
             ' nothing is reported. Errors here are also silent.
             If rd.Read = True Then
@@ -195,11 +208,15 @@ Module ModMitumori
             cnn.Close()
         Catch ex As Exception
 
+        Finally
+            If rd IsNot Nothing Then rd.Close()
+            If cnn IsNot Nothing Then cnn.Close()
         End Try
     End Sub
 
     Private Sub UpdateRecordExHyoFromTmpBody(ByVal iMitID As Integer, ByVal bUpdateUpdateDate As Boolean, ByRef rd As SqlClient.SqlDataReader)
         Dim szSQL As String
+        Dim cnn As SqlClient.SqlConnection = Nothing
         Try
             szSQL = "UPDATE t_Mitumori SET FileInfo = '" & GetStrLenSql(rd("FileInfo"), 100) & "', "
             ' SheetNo takes the value of No only when No is numeric. For example, "1101" gives
@@ -227,7 +244,7 @@ Module ModMitumori
                 szSQL = szSQL & ", UpdateDate = " & GetDateTimeNull(Now)
             End If
             szSQL = szSQL & " WHERE ID = " & iMitID.ToString
-            Dim cnn As New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
+            cnn = New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
             Dim cmd As New SqlClient.SqlCommand(szSQL, cnn)
             cnn.Open()
             cmd.ExecuteNonQuery()
@@ -235,6 +252,8 @@ Module ModMitumori
 
         Catch ex As Exception
             MsgBox("UpdateRecordExHyoFromTmpBody() Error", MsgBoxStyle.Exclamation)
+        Finally
+            If cnn IsNot Nothing Then cnn.Close()
         End Try
     End Sub
 
@@ -242,11 +261,13 @@ Module ModMitumori
         Dim szSQL As String = ""
         Dim cMenseki As Decimal = 0
         szSQL = "SELECT Menseki FROM t_Mitumori WHERE ID = " & iMitID.ToString
+        Dim cnn As SqlClient.SqlConnection = Nothing
+        Dim rd As SqlClient.SqlDataReader = Nothing
         Try
-            Dim cnn As New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
+            cnn = New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
             Dim cmd As New SqlClient.SqlCommand(szSQL, cnn)
             cnn.Open()
-            Dim rd As SqlClient.SqlDataReader = cmd.ExecuteReader
+            rd = cmd.ExecuteReader
             If rd.Read = True Then
                 ' A missing row, a NULL area or any error all return 0.
                 cMenseki = IIf(TypeOf rd("Menseki") Is DBNull, 0, rd("Menseki"))
@@ -254,17 +275,21 @@ Module ModMitumori
             rd.Close()
             cnn.Close()
         Catch ex As Exception
+        Finally
+            If rd IsNot Nothing Then rd.Close()
+            If cnn IsNot Nothing Then cnn.Close()
         End Try
         GetMenseki = cMenseki
     End Function
 
     Private Sub GetCorpInf()
         '会社・部門情報を取得する関数
+        Dim cnn As SqlClient.SqlConnection = Nothing
+        Dim rs As SqlClient.SqlDataReader = Nothing
         Try
             Dim szSQL As String = "SELECT * FROM t_Corp WHERE ID = " & igCorpID.ToString
-            Dim cnn As New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
+            cnn = New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
             Dim cmd As New SqlClient.SqlCommand(szSQL, cnn)
-            Dim rs As SqlClient.SqlDataReader
 
             cnn.Open()
             rs = cmd.ExecuteReader
@@ -295,6 +320,9 @@ Module ModMitumori
             rs.Close()
             cnn.Close()
         Catch ex As Exception
+        Finally
+            If rs IsNot Nothing Then rs.Close()
+            If cnn IsNot Nothing Then cnn.Close()
         End Try
     End Sub
 
@@ -357,14 +385,17 @@ Module ModMitumori
     ''' </summary>
     Public Sub DeleteMitumoriTmp(ByVal iMitID As Integer)
         Dim szSQL = "DELETE FROM t_tMitumori WHERE ID = " & iMitID.ToString
+        Dim cnn As SqlClient.SqlConnection = Nothing
         Try
-            Dim cnn As New SqlClient.SqlConnection(GetCnStringMitumori(True))
+            cnn = New SqlClient.SqlConnection(GetCnStringMitumori(True))
             Dim cmd As New SqlClient.SqlCommand(szSQL, cnn)
             cnn.Open()
             cmd.ExecuteNonQuery()
             cnn.Close()
         Catch ex As Exception
             MsgBox("見積書レコード削除に失敗しました", MsgBoxStyle.Exclamation)
+        Finally
+            If cnn IsNot Nothing Then cnn.Close()
         End Try
     End Sub
 
@@ -560,6 +591,7 @@ Module ModMitumori
 
         Dim szSQL As String
         Dim szTable As String
+        Dim cnn As SqlClient.SqlConnection = Nothing
         Try
 
             ' bTmpFlag is a string parsed with CBool. "True" or "False" work, but a string CBool
@@ -655,7 +687,7 @@ Module ModMitumori
             End If
             szSQL = szSQL & ")"
 
-            Dim cnn As New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
+            cnn = New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
             Dim cmd As New SqlClient.SqlCommand(szSQL, cnn)
             cnn.Open()
             cmd.ExecuteNonQuery()
@@ -669,19 +701,22 @@ Module ModMitumori
 
         Catch ex As Exception
             MsgBox("見積書新規レコード作成に失敗しました", MsgBoxStyle.Exclamation)
+        Finally
+            If cnn IsNot Nothing Then cnn.Close()
         End Try
     End Sub
 
     Public Function IsLayerMitumori(ByVal iID As Integer) As Boolean
         '指定されたIDの見積書にレイヤーが含まれていればTrueを返す
 
+        Dim cnn As SqlClient.SqlConnection = Nothing
+        Dim rs As SqlClient.SqlDataReader = Nothing
         Try
             ' Category 2 rows are the ones counted as layers. Any row found returns True, and any
             ' error returns False.
             Dim szSQL As String = "SELECT Category FROM t_MitMeisai WHERE MitID = " & iID & " AND Category = " & 2
-            Dim cnn As New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
+            cnn = New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
             Dim cmd As New SqlClient.SqlCommand(szSQL, cnn)
-            Dim rs As SqlClient.SqlDataReader
 
             cnn.Open()
             rs = cmd.ExecuteReader
@@ -694,15 +729,19 @@ Module ModMitumori
             cnn.Close()
         Catch ex As Exception
             IsLayerMitumori = False
+        Finally
+            If rs IsNot Nothing Then rs.Close()
+            If cnn IsNot Nothing Then cnn.Close()
         End Try
     End Function
 
     Public Sub GetMitumoriTable(ByVal iMitID As Integer)
+        Dim cnn As SqlClient.SqlConnection = Nothing
+        Dim rs As SqlClient.SqlDataReader = Nothing
         Try
             Dim szSQL As String = "SELECT * FROM t_Mitumori WHERE ID = " & iMitID.ToString
-            Dim cnn As New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
+            cnn = New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
             Dim cmd As New SqlClient.SqlCommand(szSQL, cnn)
-            Dim rs As SqlClient.SqlDataReader
             cnn.Open()
             rs = cmd.ExecuteReader
             ' With no row the globals keep their previous values. A conversion error part-way
@@ -724,16 +763,20 @@ Module ModMitumori
             rs.Close()
             cnn.Close()
         Catch ex As Exception
+        Finally
+            If rs IsNot Nothing Then rs.Close()
+            If cnn IsNot Nothing Then cnn.Close()
         End Try
     End Sub
 
     Public Function GetMinLayer(ByVal iMitID As Integer) As Integer
         '見積書明細テーブルから最小のLayNoの値を求める
+        Dim cnn As SqlClient.SqlConnection = Nothing
+        Dim rs As SqlClient.SqlDataReader = Nothing
         Try
             Dim szSQL As String = "SELECT MIN(LayNo) AS MinLayNo FROM t_MitMeisai WHERE MitID = " & iMitID.ToString
-            Dim cnn As New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
+            cnn = New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
             Dim cmd As New SqlClient.SqlCommand(szSQL, cnn)
-            Dim rs As SqlClient.SqlDataReader
             cnn.Open()
             rs = cmd.ExecuteReader
             ' MIN over no rows gives NULL, so an estimate with no lines returns 0, the same value
@@ -751,16 +794,20 @@ Module ModMitumori
             cnn.Close()
         Catch ex As Exception
             GetMinLayer = 0
+        Finally
+            If rs IsNot Nothing Then rs.Close()
+            If cnn IsNot Nothing Then cnn.Close()
         End Try
     End Function
 
     Public Function GetHasuDecimal(ByVal iMitID As Integer) As Integer
         '見積書テーブルから端数処理の値を求める
+        Dim cnn As SqlClient.SqlConnection = Nothing
+        Dim rs As SqlClient.SqlDataReader = Nothing
         Try
             Dim szSQL As String = "SELECT HasuDecimal FROM t_Mitumori WHERE ID = " & iMitID.ToString
-            Dim cnn As New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
+            cnn = New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
             Dim cmd As New SqlClient.SqlCommand(szSQL, cnn)
-            Dim rs As SqlClient.SqlDataReader
             cnn.Open()
             rs = cmd.ExecuteReader
             ' 1 is returned for a missing row, a NULL value or any error.
@@ -777,6 +824,9 @@ Module ModMitumori
             cnn.Close()
         Catch ex As Exception
             GetHasuDecimal = 1
+        Finally
+            If rs IsNot Nothing Then rs.Close()
+            If cnn IsNot Nothing Then cnn.Close()
         End Try
     End Function
     Public Function GetTuboTanka(ByVal cMenseki As Decimal, _
