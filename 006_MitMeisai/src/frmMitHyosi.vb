@@ -115,9 +115,9 @@ Public Class frmMitHyosi
     Public Sub SetCmbAtena選択宛名から(ByVal iID As Integer)
 
         Dim szSel As String                     'SQLステートメント
-        Dim cn As System.Data.SqlClient.SqlConnection
+        Dim cn As System.Data.SqlClient.SqlConnection = Nothing
         Dim cm As System.Data.SqlClient.SqlCommand
-        Dim myReader As System.Data.SqlClient.SqlDataReader
+        Dim myReader As System.Data.SqlClient.SqlDataReader = Nothing
         Dim iIndex As Integer = 0
         Dim iSelIndex As Integer = 0
 
@@ -156,6 +156,9 @@ Public Class frmMitHyosi
             ' If this first query fails, the combo keeps only the placeholder and no selection is
             ' made.
             Exit Sub
+        Finally
+            If myReader IsNot Nothing Then myReader.Close()
+            If cn IsNot Nothing Then cn.Close()
         End Try
 
         szSel = "SELECT ID, Name FROM t_MasOrder ORDER BY szOrderNo"  'ソート順設定
@@ -184,6 +187,9 @@ Public Class frmMitHyosi
         Catch ex As Exception
             MsgBox("SetCmbAtena選択宛名から() Error" & ex.Message.ToString, vbInformation)
             Exit Sub
+        Finally
+            If myReader IsNot Nothing Then myReader.Close()
+            If cn IsNot Nothing Then cn.Close()
         End Try
 
         ' Setting SelectedIndex after initialisation raises SelectedIndexChanged, which reloads
@@ -197,9 +203,9 @@ Public Class frmMitHyosi
     Private Function IsExistAtena(ByVal iID As Integer) As Boolean
 
         Dim szSel As String                     'SQLステートメント
-        Dim cn As System.Data.SqlClient.SqlConnection
+        Dim cn As System.Data.SqlClient.SqlConnection = Nothing
         Dim cm As System.Data.SqlClient.SqlCommand
-        Dim myReader As System.Data.SqlClient.SqlDataReader
+        Dim myReader As System.Data.SqlClient.SqlDataReader = Nothing
         Dim iInsertChk As Integer = 0
 
         szSel = "SELECT ID FROM t_MasOrder WHERE ID = " & iID.ToString
@@ -219,6 +225,9 @@ Public Class frmMitHyosi
             cn.Close()
         Catch ex As Exception
             MsgBox("IsExistAtena() Error" & ex.Message.ToString, vbInformation)
+        Finally
+            If myReader IsNot Nothing Then myReader.Close()
+            If cn IsNot Nothing Then cn.Close()
         End Try
     End Function
 
@@ -229,9 +238,9 @@ Public Class frmMitHyosi
     Public Sub SetCmbAtena先頭から(ByVal iDispID As Integer)
 
         Dim szSel As String                 'SQLステートメント
-        Dim cn As System.Data.SqlClient.SqlConnection
+        Dim cn As System.Data.SqlClient.SqlConnection = Nothing
         Dim cm As System.Data.SqlClient.SqlCommand
-        Dim myReader As System.Data.SqlClient.SqlDataReader
+        Dim myReader As System.Data.SqlClient.SqlDataReader = Nothing
         Dim iIndex As Integer = 0
         Dim iDispIndex As Integer = 0
 
@@ -274,6 +283,9 @@ Public Class frmMitHyosi
             cmbAtena.SelectedIndex = iDispIndex '宛名の表示位置決定
         Catch ex As Exception
             MsgBox("SetCmbAtena() Error" & ex.Message.ToString, vbInformation)
+        Finally
+            If myReader IsNot Nothing Then myReader.Close()
+            If cn IsNot Nothing Then cn.Close()
         End Try
     End Sub
 
@@ -283,9 +295,9 @@ Public Class frmMitHyosi
     Private Function GetNumAtena() As Integer
 
         Dim szSel As String                     'SQLステートメント
-        Dim cn As System.Data.SqlClient.SqlConnection
+        Dim cn As System.Data.SqlClient.SqlConnection = Nothing
         Dim cm As System.Data.SqlClient.SqlCommand
-        Dim myReader As System.Data.SqlClient.SqlDataReader
+        Dim myReader As System.Data.SqlClient.SqlDataReader = Nothing
         Dim iInsertChk As Integer = 0
         Dim iAtenaNum As Integer = 0
 
@@ -306,6 +318,9 @@ Public Class frmMitHyosi
             cn.Close()
         Catch ex As Exception
             MsgBox("GetNumAtena() Error" & ex.Message.ToString, vbInformation)
+        Finally
+            If myReader IsNot Nothing Then myReader.Close()
+            If cn IsNot Nothing Then cn.Close()
         End Try
 
         Return iAtenaNum
@@ -318,9 +333,9 @@ Public Class frmMitHyosi
     Private Sub SetCmbEigyo()
 
         Dim szSel As String                     'SQLステートメント
-        Dim cn As System.Data.SqlClient.SqlConnection
+        Dim cn As System.Data.SqlClient.SqlConnection = Nothing
         Dim cm As System.Data.SqlClient.SqlCommand
-        Dim myReader As System.Data.SqlClient.SqlDataReader
+        Dim myReader As System.Data.SqlClient.SqlDataReader = Nothing
 
         'レコード取得
         szSel = "SELECT * FROM t_MasEigyosho ORDER BY No"
@@ -340,6 +355,9 @@ Public Class frmMitHyosi
             cn.Close()
         Catch ex As Exception
             MsgBox("SetCmbEigyo() Error", vbInformation)
+        Finally
+            If myReader IsNot Nothing Then myReader.Close()
+            If cn IsNot Nothing Then cn.Close()
         End Try
     End Sub
 
@@ -349,9 +367,9 @@ Public Class frmMitHyosi
     ''' </summary>
     Private Sub SetCmbTanto()
         Dim szSel As String                     'SQLステートメント
-        Dim cn As System.Data.SqlClient.SqlConnection
+        Dim cn As System.Data.SqlClient.SqlConnection = Nothing
         Dim cm As System.Data.SqlClient.SqlCommand
-        Dim myReader As System.Data.SqlClient.SqlDataReader
+        Dim myReader As System.Data.SqlClient.SqlDataReader = Nothing
 
         'レコード取得
         szSel = "SELECT * FROM t_MasEmploy ORDER BY No"
@@ -372,6 +390,9 @@ Public Class frmMitHyosi
             cn.Close()
         Catch ex As Exception
             MsgBox("SetCmbEigyo() Error", vbInformation)
+        Finally
+            If myReader IsNot Nothing Then myReader.Close()
+            If cn IsNot Nothing Then cn.Close()
         End Try
     End Sub
 
@@ -448,9 +469,9 @@ Public Class frmMitHyosi
     Private Sub DispHyosiData(ByVal iMitID As Integer)
         Dim szSel As String
         szSel = "SELECT * FROM t_tMitumori WHERE ID=" & iMitID
-        Dim cn As System.Data.SqlClient.SqlConnection
+        Dim cn As System.Data.SqlClient.SqlConnection = Nothing
         Dim cm As System.Data.SqlClient.SqlCommand
-        Dim myReader As System.Data.SqlClient.SqlDataReader
+        Dim myReader As System.Data.SqlClient.SqlDataReader = Nothing
         Try
             ' Always reads through GetCnStringMitumori(True), whatever bgServer is.
             cn = New System.Data.SqlClient.SqlConnection(GetCnStringMitumori(True))
@@ -585,6 +606,9 @@ Public Class frmMitHyosi
             cn.Close()
         Catch ex As Exception
             MsgBox("DispHyosiData() Error", vbInformation)
+        Finally
+            If myReader IsNot Nothing Then myReader.Close()
+            If cn IsNot Nothing Then cn.Close()
         End Try
     End Sub
 
@@ -625,9 +649,10 @@ Public Class frmMitHyosi
                   ByVal bUpdateUpdateDate As Boolean)
 
         Dim szSql As String
+        Dim cn As System.Data.SqlClient.SqlConnection = Nothing
 
         Try
-            Dim cn As System.Data.SqlClient.SqlConnection = _
+            cn = _
               New System.Data.SqlClient.SqlConnection(GetCnStringMitumori(bServer))
             Dim cm As System.Data.SqlClient.SqlCommand = _
               New System.Data.SqlClient.SqlCommand()
@@ -830,6 +855,8 @@ Public Class frmMitHyosi
             cn.Close()
         Catch ex As System.Exception
             MsgBox("UpdateRecordExHyo() Error", vbExclamation)
+        Finally
+            If cn IsNot Nothing Then cn.Close()
         End Try
     End Sub
 
@@ -1156,9 +1183,9 @@ Public Class frmMitHyosi
         szSel = ""
         szSel = "SELECT * FROM t_MasOrder WHERE ID = " & iOrderID.ToString
 
-        Dim cn As System.Data.SqlClient.SqlConnection
+        Dim cn As System.Data.SqlClient.SqlConnection = Nothing
         Dim cm As System.Data.SqlClient.SqlCommand
-        Dim myReader As System.Data.SqlClient.SqlDataReader
+        Dim myReader As System.Data.SqlClient.SqlDataReader = Nothing
         Dim iInsertChk As Integer = 0
 
         '該当宛名IDのレコード取得
@@ -1195,6 +1222,9 @@ Public Class frmMitHyosi
             cn.Close()
         Catch ex As Exception
             MsgBox("SetAtenaFromID() Error", vbInformation)
+        Finally
+            If myReader IsNot Nothing Then myReader.Close()
+            If cn IsNot Nothing Then cn.Close()
         End Try
 
     End Sub
