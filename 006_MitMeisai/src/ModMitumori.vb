@@ -690,12 +690,14 @@ Module ModMitumori
             cnn = New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
             Dim cmd As New SqlClient.SqlCommand(szSQL, cnn)
             cnn.Open()
-            cmd.ExecuteNonQuery()
             If CBool(bTmpFlag) = False Then
-                ' The new ID is read on the same connection, right after the insert and before
-                ' Close, so it belongs to this row. Only the t_Mitumori path does this; the
-                ' t_tMitumori path inserts igMitID explicitly and leaves it unchanged.
-                igMitID = GetCurrentID("t_Mitumori", cnn)
+                ' The insert and the identity lookup run in one batch, so SCOPE_IDENTITY reports
+                ' the ID of this row. Only the t_Mitumori path does this; the t_tMitumori path
+                ' inserts igMitID explicitly and leaves it unchanged.
+                cmd.CommandText = szSQL & "; SELECT CAST(SCOPE_IDENTITY() AS int)"
+                igMitID = CInt(cmd.ExecuteScalar())
+            Else
+                cmd.ExecuteNonQuery()
             End If
             cnn.Close()
 
