@@ -327,7 +327,7 @@ Module ModMitumori
     End Sub
 
     Public Sub MakeMitumoriData(ByVal iNumMeisai As Integer)
-        Dim szTitle As String = frmLayer1.tv1.TopNode.Text
+        Dim szTitle As String = frmLayer1.tv1.Nodes(0).Text
 
         Dim szMitNo As String = "1101"
         Dim szAtena As String = "顧客１１１１"
