@@ -100,6 +100,11 @@ Public Class EstimateTests
             Assert.Equal({"Mitumori.exe PRN MIT 1", "Mitumori.exe PRV ARA 1"}, Printed(szLog))
             Assert.Equal("倉庫改修工事", Editor.Table("SELECT Kenmei FROM t_Mitumori WHERE ID = 1").Rows(0)(0))
             Assert.True(ed.Form.Visible)
+            ' With the cover form closed, the editor comes back after a preview too.
+            ed.Form.表紙部ToolStripMenuItem.PerformClick()
+            ed.Form.粗利粗利率AToolStripMenuItem.PerformClick()
+            Assert.Equal(3, Printed(szLog).Length)
+            Assert.True(ed.Form.Visible)
         End Using
     End Sub
 

@@ -1,3 +1,5 @@
+Imports System.IO
+Imports System.Text
 Imports Xunit
 Imports MitMeisai
 
@@ -7,10 +9,16 @@ Public Class SettingsTests
     <Fact>
     Public Sub NumberingAndTaxSettingsActOnTheGridAndAreSaved()
         Using ed As New Editor()
+            ' The font files may hold empty lines between their records.
+            Dim sjis As Encoding = Encoding.GetEncoding("Shift_JIS")
+            For Each szFile As String In {ModFont.GetFntHyoIniFname(1), ModFont.GetFntMeiIniFname(1)}
+                File.WriteAllText(szFile, File.ReadAllText(szFile, sjis).Replace(vbLf & "[", vbLf & vbLf & "["), sjis)
+            Next
             Dim env As New frmMitEnv
             env.ResetAll(ed.Form)
             env.Show()
             Editor.Pump(Function() CBool(GetType(frmMitEnv).GetField("bgmInitEnd", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(env)))
+            Assert.Equal({4, 7}, {env.DvFntHyo.Rows.Count, env.DvFntMei.Rows.Count})
             env.DvNo.Rows(0).Cells("Format").Value = "Ａ．"
             env.DvNo.Rows(1).Cells("Format").Value = "（１）"
             env.btnRenum.PerformClick()
@@ -57,6 +65,10 @@ Public Class SettingsTests
             t.btnRomuSetTanka.PerformClick()
             Assert.Equal("23,000", t.txtRomuTanka0.Text)
             ' 次 moves to the next row.
+            ' A cleared man-hour box counts as 0.
+            t.txtMitBugake.Text = ""
+            GetType(frmMeisaiTanpyo).GetMethod("txtMitBugake_Leave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(t, {t, EventArgs.Empty})
+            Assert.Equal(0D, CDec(Editor.Table("SELECT RomuMitBugake FROM tblMeisaiTmp WHERE ID = " & iID).Rows(0)(0)))
             t.btnNext.PerformClick()
             Assert.Equal(CInt(ed.Form.dv1.Rows(8).Cells("ID").Value), CInt(GetType(frmMeisaiTanpyo).GetField("igMeisaiID", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(t)))
             t.Close()

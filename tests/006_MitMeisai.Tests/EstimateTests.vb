@@ -50,6 +50,10 @@ Public Class EstimateTests
             .Nodes(0).Nodes.Add("内装")
             .Nodes(0).Nodes(0).Nodes.Add("床")
             .Nodes(0).Nodes.Add("塗装")
+            ' Scrolled so that the root is out of sight.
+            .ExpandAll()
+            .Height = 40
+            .TopNode = .Nodes(0).Nodes(1)
         End With
 
         ModMitumori.MakeMitumoriData(2)
