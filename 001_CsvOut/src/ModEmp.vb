@@ -16,14 +16,10 @@ Module ModEmp
         'csv出力情報取得
         ReadEmpCsvOutIniFile()
 
-        'ファイル名
-        Dim szCsvFname As String
+        'csv出力
         ' szgCsvFname is set by the ini read just above. If the ini file is missing, it keeps
         ' whatever value it had before.
-        szCsvFname = szgCsvFname
-
-        'csv出力
-        ReadCsvOutEmp(szCsvFname)
+        ReadCsvOutEmp(szgCsvFname)
     End Sub
 
     '-------------------------------------------------------------------------------
@@ -44,13 +40,13 @@ Module ModEmp
         ''SQL設定
         szSql = "SELECT * FROM t_MasEmploy ORDER BY No"
 
-        Dim fsRead As StreamWriter = Nothing
+        Dim sw As StreamWriter = Nothing
         Dim cn As SqlConnection = Nothing
         Dim sdr As SqlDataReader = Nothing
 
         Try
             ' 文字コードをUTF-8にしてCSVファイルを書き込み用にオープン
-            fsRead = New StreamWriter(szCsvFname, True, System.Text.Encoding.UTF8)
+            sw = New StreamWriter(szCsvFname, True, System.Text.Encoding.UTF8)
             Dim cm As SqlCommand
             Dim No As Integer
 
@@ -84,7 +80,7 @@ Module ModEmp
                 rec = """" & No.ToString & """,""" & szName & """,""" & szTel & """,""" & szFax & """,""" & szEmail & """,""" & szBiko & """"
                 ' Every field is quoted. For example, row 1 with name "A" and nothing else gives
                 ' "1","A","","","","".
-                fsRead.WriteLine(rec)
+                sw.WriteLine(rec)
 
                 No = No + 1
             Loop
@@ -96,7 +92,7 @@ Module ModEmp
             ' Any failure in opening, querying or writing ends the export here with a single
             ' message.
             MsgBox("ReadCsvOutEmp() Error", MsgBoxStyle.Information)
-            If fsRead IsNot Nothing Then fsRead.Close()
+            If sw IsNot Nothing Then sw.Close()
             Exit Sub
         Finally
             If sdr IsNot Nothing Then sdr.Close()
@@ -104,7 +100,7 @@ Module ModEmp
         End Try
 
         'ファイル閉じる
-        fsRead.Close()
+        sw.Close()
     End Sub
 
     '-------------------------------------------------------------------------------
