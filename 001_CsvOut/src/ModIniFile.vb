@@ -37,7 +37,6 @@ Module ModIniFile
     '    String型※iniファイルが存在しない場合、空文字列を返す
     '-------------------------------------------------------------------------------
     Public Function getCategoryFromIniFile() As String
-        Dim szRet As String
 
         ''--------------------------------------
         ''パラメーター情報取得
@@ -80,8 +79,7 @@ Module ModIniFile
             szParamValue = "MIT"
         End If
 
-        szRet = szParamValue
-        Return szRet
+        Return szParamValue
 
     End Function
 
@@ -130,17 +128,14 @@ Module ModIniFile
     '　機能：文字列をShift_JISのバイト列に変換し、16進文字列で返す
     '　機能説明：
     '-------------------------------------------------------------------------------
-    Public Function ConvertUTF8FromSjis(ByVal szSjis As String) As String
-        ' The output is hyphen-separated hex of the Shift_JIS bytes, so "AB" gives "41-42". No
-        ' UTF-8 text is produced.
+    Public Function ConvertSjisToHex(ByVal szSjis As String) As String
+        ' The output is hyphen-separated hex of the Shift_JIS bytes, so "AB" gives "41-42".
         Dim sjisEnc As Encoding = Encoding.GetEncoding("Shift_JIS")
 
         ' 文字列をShift_JISのバイト配列に落とし込み
         Dim bytesSjisData As Byte() = sjisEnc.GetBytes(szSjis)
         ' バイト配列を16進文字列に変換
-        Dim szUtf8Data As String = BitConverter.ToString(bytesSjisData)
-
-        Return szUtf8Data
+        Return BitConverter.ToString(bytesSjisData)
     End Function
 
   End Module

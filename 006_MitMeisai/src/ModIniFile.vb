@@ -108,11 +108,10 @@ Module ModIniFile
 
     End Sub
 
-    Private Function ConvertUTF8FromSjis(ByVal szSjis As String) As String
+    Private Function ConvertSjisToHex(ByVal szSjis As String) As String
         Dim sjis As Encoding = Encoding.GetEncoding("Shift_JIS")
-        Dim utf8Byte As Byte() = sjis.GetBytes(szSjis)
-        Dim utf8String As String = BitConverter.ToString(utf8Byte)
-        Return utf8String
+        Dim sjisByte As Byte() = sjis.GetBytes(szSjis)
+        Return BitConverter.ToString(sjisByte)
     End Function
 
     ''' <summary>
