@@ -20,7 +20,7 @@ Module ModDotNet45Version
                 dVersion = CDbl(strVersion)
             End If
 
-            If (dVersion >= CDbl(4.6)) Then
+            If (dVersion >= 4.6) Then
                 Return True
 
             Else

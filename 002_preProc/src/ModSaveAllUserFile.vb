@@ -7,21 +7,20 @@ Module ModSaveAllUserFile
     '==================
     Public Sub SaveAllUserFile()
         Dim szFname As String
-        Dim wTrue As String
+        Dim szAllUser As String
 
         ' iniファイル名
         szFname = GetAllUserFname()
 
         ' オール
-        wTrue = "False"
+        szAllUser = "False"
         If bgAllUser = True Then
-            wTrue = "True"
+            szAllUser = "True"
         End If
-        Call WritePrivateProfileString("Env", "All User", wTrue, szFname)
+        Call WritePrivateProfileString("Env", "All User", szAllUser, szFname)
 
         ' SID
-        Dim wSID As String = getSID()
-        Call WritePrivateProfileString("Env", "SID", wSID, szFname)
+        Call WritePrivateProfileString("Env", "SID", getSID(), szFname)
 
         '2020.10.16 DotNet4.6インストールの状況を在処
         If chekcInstallDotNet46() Then
