@@ -11,7 +11,7 @@ Module ModXml
         doc.XmlResolver = Nothing
 
         If Len(szUrl) = 0 Then
-            Return "1.000"
+            Return DEFVERSION
         End If
 
         szfilename = szUrl & "Update.xml"
@@ -27,7 +27,7 @@ Module ModXml
             If IsNumeric(szGetVer) Then
                 GetUpdateFileVersionNum = szGetVer
             Else
-                GetUpdateFileVersionNum = "1.000"
+                GetUpdateFileVersionNum = DEFVERSION
             End If
 
             szGetVer = CType(elem.FirstChild, XmlElement).GetAttribute("num")
@@ -42,7 +42,7 @@ Module ModXml
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "GetUpdateFileVersion() error")
-            Return "1.000"
+            Return DEFVERSION
         End Try
 
     End Function

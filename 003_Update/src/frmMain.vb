@@ -77,15 +77,12 @@ Public Class frmMain
             If bgCancel = True Then Exit Sub
 
             Call ModFile.SaveUpdateFile(szProductType)
-            Dim eventX As Diagnostics.Process
-            Dim TempVar As Object = szFolder + GetMsiFilename(szProductType) + ".msi"
-            eventX = Diagnostics.Process.Start(TempVar)
+            Diagnostics.Process.Start(szFolder + GetMsiFilename(szProductType) + ".msi")
         End If
     End Sub
 
     Private Sub MsiExe(ByVal szUrl As String, ByVal szProductType As String)
-        Dim eventX As Diagnostics.Process
-        eventX = Diagnostics.Process.Start(szUrl + GetMsiFilename(szProductType) + ".msi")
+        Diagnostics.Process.Start(szUrl + GetMsiFilename(szProductType) + ".msi")
 
     End Sub
     '
