@@ -3,14 +3,13 @@ Imports System.Net
 Module ModDownloadFile
     Public Function DownloadFile(ByVal szUrl As String, ByVal szFname As String) As Boolean
         '   ver3.7.4
-        System.Net.ServicePointManager.SecurityProtocol = CType((System.Net.SecurityProtocolType.Tls Or System.Net.SecurityProtocolType.Tls11 Or System.Net.SecurityProtocolType.Tls12), System.Net.SecurityProtocolType)
+        System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls Or System.Net.SecurityProtocolType.Tls11 Or System.Net.SecurityProtocolType.Tls12
 
         Dim wc As New WebClient()
-        Dim szTemp As String = szUrl
 
         Try
             ' ダウンロード実行
-            wc.DownloadFile(szTemp, szFname)
+            wc.DownloadFile(szUrl, szFname)
 
             Return (True)
 
