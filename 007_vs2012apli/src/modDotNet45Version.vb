@@ -20,13 +20,11 @@ Module ModDotNet45Version
         End If
         'あらぬところへ鉄砲を撃つわけにはいかないで、Version文字列の2桁までを取り出す
         Dim splitVersion() As String
-        Dim changedVersion As String
 
         splitVersion = szVersion.Split(".")
         ' Only major and minor are compared, e.g. "4.6.01055" becomes "4.6" and then 4.6.
-        changedVersion = splitVersion(0) & "." & splitVersion(1)
         '文字列から、4.6以降か未満かを判断可能な数に変換する
-        szVersion = changedVersion
+        szVersion = splitVersion(0) & "." & splitVersion(1)
         dblVersion = 0.0#
         ' A non-numeric pair leaves 0, which reports False.
         If IsNumeric(szVersion) = True Then
