@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 Imports MitMeisai
 
-' 3. the cover form and its recipient, 4. 新規保存, 5. preview and print.
+' The cover form and its recipient, 新規保存, preview and print.
 Public Class EstimateTests
 
     <Fact>

@@ -1,6 +1,6 @@
 Imports Xunit
 
-' 1. Row commands of the editor's menus, on estimate 1: 建築工事 (内装 10,000, 塗装 6,000, an empty
+' Row commands of the editor's menus, on estimate 1: 建築工事 (内装 10,000, 塗装 6,000, an empty
 ' row), its total, the tax rows (10 %, cut).
 Public Class RowCommandTests
 

@@ -3,7 +3,7 @@ Imports System.Text
 Imports Xunit
 Imports MitMeisai
 
-' 6. 設定 (frmMitEnv) and 7. 単票 (frmMeisaiTanpyo) acting on the open estimate.
+' 設定 (frmMitEnv) and 単票 (frmMeisaiTanpyo) acting on the open estimate.
 Public Class SettingsTests
 
     <Fact>

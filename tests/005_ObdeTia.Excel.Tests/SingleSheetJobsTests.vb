@@ -1,8 +1,8 @@
 Imports Xunit
 
-' Jobs 10 to 20 of 実行 (Sheet = CPDEngMeibo ... 委任状): each fills a template the test makes
+' The single-sheet jobs of 実行 (Sheet = CPDEngMeibo ... 委任状): each fills a template the test makes
 ' from tempSjis.txt and the ini's values, through the routine 実行 dispatches to.
-Public Class WorkbookJobs10to20Tests
+Public Class SingleSheetJobsTests
 
     ' "r0c0","v0" ... "r{n-1}c0","v{n-1}" followed by the given pairs.
     Private Shared Function Rows(szPrefix As String, iCount As Integer, ParamArray pairs() As String) As String()
