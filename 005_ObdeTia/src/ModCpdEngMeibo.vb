@@ -121,10 +121,10 @@ Module ModCpdEngMeibo
                 dt0 = getItemData(szTmpFolder, "date")
                 kktext = dt0.ToString("ggy年M月d日", culDate)
                 sheet.cells(3, "F") = ""
-                ' Text format and right alignment (-4152) are set before writing, so the era date
+                ' Text format and right alignment are set before writing, so the era date
                 ' stays a string.
                 sheet.Range("E3").NumberFormatLocal = "@"
-                sheet.Range("E3").HorizontalAlignment = -4152
+                sheet.Range("E3").HorizontalAlignment = xlRight
                 sheet.cells(3, "E") = kktext
 
                 iRow0 = 8
@@ -149,7 +149,7 @@ Module ModCpdEngMeibo
                     szValue = "r" & iRowData & "c2"
                     szValue = getItemData(szTmpFolder, szValue)
                     sheet.Cells(iRow0, "D") = szValue
-                    sheet.Range("D" & iRow0).HorizontalAlignment = -4131
+                    sheet.Range("D" & iRow0).HorizontalAlignment = xlLeft
 
 
                     '氏名

@@ -114,10 +114,9 @@ Module ModEngMeiboFuhyo
                 xlSheet.Range("M5:M6").MergeCells = True
                 xlSheet.Range("O5:O6").MergeCells = True
                 xlSheet.Range("Q5:Q6").MergeCells = True
-                ' -4108 is Excel's xlCenter.
-                xlSheet.Range("M5").HorizontalAlignment = (-4108)
-                xlSheet.Range("O5").HorizontalAlignment = (-4108)
-                xlSheet.Range("Q5").HorizontalAlignment = (-4108)
+                xlSheet.Range("M5").HorizontalAlignment = xlCenter
+                xlSheet.Range("O5").HorizontalAlignment = xlCenter
+                xlSheet.Range("Q5").HorizontalAlignment = xlCenter
                 '*******************************
                 '   頁番号
                 '*******************************
@@ -187,7 +186,7 @@ Module ModEngMeiboFuhyo
                     szData = getItemData(szStfFname, szData)
                     If szData.Length > 0 Then
                         xlSheet.Cells(iRowCur, "AA") = szData
-                        xlSheet.Range("AA" & iRowCur).HorizontalAlignment = (-4108)
+                        xlSheet.Range("AA" & iRowCur).HorizontalAlignment = xlCenter
                     End If
 
                     iRowCnt = iRowCnt + 1

@@ -465,9 +465,8 @@ Module ModEtc
                 End If
                 szR = ModExcel.GetSzCol(szCol, iszCol)
                 .cells(iRow, szR).Value = szOut
-                ' -4142 is Excel's "no underline" style. It clears any underline the template cell
-                ' had.
-                .cells(iRow, szR).Font.Underline = -4142
+                ' This clears any underline the template cell had.
+                .cells(iRow, szR).Font.Underline = xlUnderlineStyleNone
                 .Cells(iRow, szR).font.size = 11
                 Select Case i
                     Case 0, 3, 6
@@ -498,10 +497,10 @@ Module ModEtc
 		' text with no mark.
 		If bgPrintImage Then
 			With sheet
-				' AddShape type 9 is the Office oval, 20 by 10 points, placed at the cell's
+				' The oval is 20 by 10 points, placed at the cell's
 				' top-left corner. A fill transparency of 1 keeps the printed era text visible
 				' under the ring.
-				circle = .Shapes.AddShape(9, x1, y1, CIRCLE_SIZE_X, CIRCLE_SIZE_Y)
+				circle = .Shapes.AddShape(msoShapeOval, x1, y1, CIRCLE_SIZE_X, CIRCLE_SIZE_Y)
 				circle.Line.ForeColor.RGB = RGB(0, 0, 0)
 				circle.Fill.Transparency = 1
 				' The name uses the next counter value. The counter is advanced only when a shape
@@ -529,7 +528,7 @@ Module ModEtc
                 End If
                 az = ModExcel.GetSzCol(szCol, (i - 1) * iColStep) & Trim(CStr(iRow1))
                 .Range(az).Value = szOut
-                .Range(az).Font.Underline = -4142
+                .Range(az).Font.Underline = xlUnderlineStyleNone
                 .Range(az).Font.size = 11
             Next i
             ' Characters past iColNum go to the same columns on iRow2. With iRow2 = 0 they are
@@ -543,7 +542,7 @@ Module ModEtc
                     End If
                     az = ModExcel.GetSzCol(szCol, (i - 1) * iColStep) & Trim(CStr(iRow2))
                     .Range(az).Value = szOut
-                    .Range(az).Font.Underline = -4142
+                    .Range(az).Font.Underline = xlUnderlineStyleNone
                     .Range(az).Font.size = 11
                 Next i
             End If

@@ -21,10 +21,10 @@ Module ModEtcH27
 
         szgSheetNameOrg = "様式第二十五号の十一・別紙三"   'シートの指定
         Select Case igSeibikyoku
-            Case 1
+            Case SEIBIKYOKU_KKS
                 '北海道地方
                 szgSheetNameOrg = "別紙三"   'シートの指定
-            Case 2  '***東北地方 2020/11/24 -->
+            Case SEIBIKYOKU_CHIHO  '***東北地方 2020/11/24 -->
                 Select Case szgTodo
                     Case "関東地方"
                         szgSheetNameOrg = "様式第二十五号の十一・別紙三"   'シートの指定
@@ -40,7 +40,7 @@ Module ModEtcH27
             ' Prefectures handed to their own routine return from there, and nothing below runs
             ' for them. Those that only set a sheet name fall through to the shared writing below.
             ' An unlisted one keeps the default sheet name set above.
-            Case 3  '***関東地方 2021/04/06 -->
+            Case SEIBIKYOKU_TODO  '***関東地方 2021/04/06 -->
                 Select Case szgTodo
                     Case "北海道"
                         Call ModEtcR0501Hokkaido.FenvovexEtcExOutR0501Hokkaido(objExcel, bVisible)
@@ -624,9 +624,8 @@ Module ModEtcH27
 
 
             wsSheet.Cells(iRow, "BQ") = getJyakunenResult(szTmp)
-            ' -4142 is Excel's "none" constant, so this clears any underline the template has on
-            ' the cell.
-            wsSheet.Range("BQ" & iRow).Font.Underline = -4142  '下線設定
+            ' This clears any underline the template has on the cell.
+            wsSheet.Range("BQ" & iRow).Font.Underline = xlUnderlineStyleNone  '下線設定
             wsSheet.Cells(iRow, "BQ").font.size = 11
 
             '技術職員数　平均
@@ -656,7 +655,7 @@ Module ModEtcH27
             ' given and does not convert it to a number.
             wsSheet.Range("CX" & iRow).NumberFormatLocal = "@" 'テキストにする
             wsSheet.Cells(iRow, "CX") = szTmp
-            wsSheet.Range("CX" & iRow).Font.Underline = -4142  '下線設定
+            wsSheet.Range("CX" & iRow).Font.Underline = xlUnderlineStyleNone  '下線設定
 
             '★EE98
             '技術職員数　B
@@ -672,7 +671,7 @@ Module ModEtcH27
 
             wsSheet.Range("EE" & iRow).NumberFormatLocal = "@" 'テキストにする
             wsSheet.Cells(iRow, "EE") = szTmp
-            wsSheet.Range("EE" & iRow).Font.Underline = -4142  '下線設定
+            wsSheet.Range("EE" & iRow).Font.Underline = xlUnderlineStyleNone  '下線設定
 
             '★HA98
             '高卒Ｂ3Aの5%）平均(4位以下)B.B./A(直近3期の各期）（小数点以下第2位、小数点以下第2位四捨五入）
@@ -690,7 +689,7 @@ Module ModEtcH27
 
             wsSheet.Range("FL" & iRow).NumberFormatLocal = "@" 'テキストにする
             wsSheet.Cells(iRow, "FL") = szTmp
-            wsSheet.Range("FL" & iRow).Font.Underline = -4142  '下線設定
+            wsSheet.Range("FL" & iRow).Font.Underline = xlUnderlineStyleNone  '下線設定
 
             '★BQ271
             iRow = 96 + iAddRow
@@ -703,7 +702,7 @@ Module ModEtcH27
             szTmp = getItemData(szSjisPath, szKoumoku)
 
             wsSheet.Cells(iRow, "BQ") = getJyakunenResult(szTmp)
-            wsSheet.Range("BQ" & iRow).Font.Underline = -4142  '下線設定
+            wsSheet.Range("BQ" & iRow).Font.Underline = xlUnderlineStyleNone  '下線設定
             wsSheet.Cells(iRow, "BQ").font.size = 11
 
             '★BI271
@@ -720,7 +719,7 @@ Module ModEtcH27
 
             wsSheet.Range("EE" & iRow).NumberFormatLocal = "@" 'テキストにする
             wsSheet.Cells(iRow, "EE") = szTmp
-            wsSheet.Range("EE" & iRow).Font.Underline = -4142  '下線設定
+            wsSheet.Range("EE" & iRow).Font.Underline = xlUnderlineStyleNone  '下線設定
 
             '★HA271
             '高卒Ｂ3Aの5%）平均(4位以下)B.B./A(直近3期の各期）（小数点以下第2位、小数点以下第2位四捨五入）
@@ -738,7 +737,7 @@ Module ModEtcH27
 
             wsSheet.Range("FL" & iRow).NumberFormatLocal = "@" 'テキストにする
             wsSheet.Cells(iRow, "FL") = szTmp
-            wsSheet.Range("FL" & iRow).Font.Underline = -4142  '下線設定
+            wsSheet.Range("FL" & iRow).Font.Underline = xlUnderlineStyleNone  '下線設定
 
             '★B337
             Select Case szgTodo
@@ -958,7 +957,7 @@ Module ModEtcH27
 
                 szTmpCol = GetSzCol(szCol, iAddCol)
                 .cells(iRow, szTmpCol).Value = szTmp
-                .cells(iRow, szTmpCol).Font.Underline = -4142  '下線設定
+                .cells(iRow, szTmpCol).Font.Underline = xlUnderlineStyleNone  '下線設定
                 .Cells(iRow, szTmpCol).font.size = 11
 
                 Select Case i
@@ -1001,7 +1000,7 @@ Module ModEtcH27
 
                 szTmpCol = GetSzCol(szCol, iAddCol)
                 .cells(iRow, szTmpCol).Value = szTmp
-                .cells(iRow, szTmpCol).Font.Underline = -4142  '下線設定
+                .cells(iRow, szTmpCol).Font.Underline = xlUnderlineStyleNone  '下線設定
                 .Cells(iRow, szTmpCol).font.size = 11
 
                 ' The gap depends on how many digits remain, so the wide step falls before the

@@ -432,9 +432,8 @@ Module ModEtcH27Hokkaido
 
             szData = getItemData(szDatFile, szItem)
             objSheet.Cells(iRow, "BR") = getJyakunenResult(szData)
-            ' -4142 is Excel's "no underline" style. It clears any underline the template cell
-            ' carries.
-            objSheet.Range("BR" & iRow).Font.Underline = -4142
+            ' This clears any underline the template cell carries.
+            objSheet.Range("BR" & iRow).Font.Underline = xlUnderlineStyleNone
             With objSheet.Cells(iRow, "BR").font
                 .size = 11
             End With
@@ -453,7 +452,7 @@ Module ModEtcH27Hokkaido
             ' as given (for example "42.0") instead of converting it to a number.
             objSheet.Range("CZ" & iRow).NumberFormatLocal = "@"
             objSheet.Cells(iRow, "CZ") = szData
-            objSheet.Range("CZ" & iRow).Font.Underline = -4142
+            objSheet.Range("CZ" & iRow).Font.Underline = xlUnderlineStyleNone
 
             If bgKani = True Then
                 szItem = "P4_技術職員数B"
@@ -466,7 +465,7 @@ Module ModEtcH27Hokkaido
             End If
             objSheet.Range("DZ" & iRow).NumberFormatLocal = "@"
             objSheet.Cells(iRow, "DZ") = szData
-            objSheet.Range("DZ" & iRow).Font.Underline = -4142
+            objSheet.Range("DZ" & iRow).Font.Underline = xlUnderlineStyleNone
 
             If bgKani = True Then
                 szItem = "P4_JYAKUNENBA"
@@ -484,7 +483,7 @@ Module ModEtcH27Hokkaido
             End If
             objSheet.Range("EZ" & iRow).NumberFormatLocal = "@"
             objSheet.Cells(iRow, "EZ") = szData
-            objSheet.Range("EZ" & iRow).Font.Underline = -4142
+            objSheet.Range("EZ" & iRow).Font.Underline = xlUnderlineStyleNone
             '新規若年　H25-2
             iRow = 95 + iKeihi
             If bgKani = True Then
@@ -494,7 +493,7 @@ Module ModEtcH27Hokkaido
             End If
             szData = getItemData(szDatFile, szItem)
             objSheet.Cells(iRow, "BR") = getJyakunenResult(szData)
-            objSheet.Range("BR" & iRow).Font.Underline = -4142
+            objSheet.Range("BR" & iRow).Font.Underline = xlUnderlineStyleNone
             With objSheet.Cells(iRow, "BR").font
                 .size = 11
             End With
@@ -510,7 +509,7 @@ Module ModEtcH27Hokkaido
             End If
             objSheet.Range("DZ" & iRow).NumberFormatLocal = "@"
             objSheet.cells(iRow, "DZ") = szData
-            objSheet.Range("DZ" & iRow).Font.Underline = -4142
+            objSheet.Range("DZ" & iRow).Font.Underline = xlUnderlineStyleNone
 
             If bgKani = True Then
                 szItem = "P4_JYAKUNENCA"
@@ -528,7 +527,7 @@ Module ModEtcH27Hokkaido
             End If
             objSheet.Range("EZ" & iRow).NumberFormatLocal = "@"
             objSheet.Cells(iRow, "EZ") = szData
-            objSheet.Range("EZ" & iRow).Font.Underline = -4142
+            objSheet.Range("EZ" & iRow).Font.Underline = xlUnderlineStyleNone
 
             ' When bVisible is False, Excel stays hidden and nothing is activated.
             If bVisible = True Then
@@ -572,7 +571,7 @@ Module ModEtcH27Hokkaido
                 szCol2 = GetSzCol(szCol, iCommaCount)
 
                 .cells(iRow, szCol2).Value = szChar
-                .cells(iRow, szCol2).Font.Underline = -4142
+                .cells(iRow, szCol2).Font.Underline = xlUnderlineStyleNone
                 .Cells(iRow, szCol2).font.size = 11
 
                 ' Positions 0, 3 and 6 are the digits just before each thousands break of a

@@ -489,9 +489,8 @@ Module ModEtcH28Aomori
             End If
             szCellData = ModExcel.getItemData(szFullPath, szItemName)
             objSheet.Cells(lngRow, "BS") = ModEtc.getJyakunenResult(szCellData)
-            ' -4142 is the Excel constant for no underline; it clears any underline the template
-            ' cell carries.
-            objSheet.Range("BS" & lngRow).Font.Underline = -4142
+            ' This clears any underline the template cell carries.
+            objSheet.Range("BS" & lngRow).Font.Underline = xlUnderlineStyleNone
             objSheet.Cells(lngRow, "BS").font.size = 11
 
             ' iSougaku receives item A and is the denominator for both ratios below; iNinzuA
@@ -513,7 +512,7 @@ Module ModEtcH28Aomori
             ' "(人)" suffix for every prefecture.
             objSheet.Range("CZ" & lngRow).NumberFormatLocal = "@"
             objSheet.Cells(lngRow, "CZ") = szCellData & "　(人)"
-            objSheet.Range("CZ" & lngRow).Font.Underline = -4142
+            objSheet.Range("CZ" & lngRow).Font.Underline = xlUnderlineStyleNone
 
             If bgKani Then
                 szItemName = "P4_技術職員数B"
@@ -530,11 +529,11 @@ Module ModEtcH28Aomori
                 Case "和歌山県"
                     objSheet.Range("DY" & lngRow).NumberFormatLocal = "@"
                     objSheet.Cells(lngRow, "DY") = szCellData
-                    objSheet.Range("DY" & lngRow).Font.Underline = -4142
+                    objSheet.Range("DY" & lngRow).Font.Underline = xlUnderlineStyleNone
                 Case Else
                     objSheet.Range("EG" & lngRow).NumberFormatLocal = "@"
                     objSheet.Cells(lngRow, "EG") = szCellData & "　(人)"
-                    objSheet.Range("EG" & lngRow).Font.Underline = -4142
+                    objSheet.Range("EG" & lngRow).Font.Underline = xlUnderlineStyleNone
             End Select
 
             If bgKani Then
@@ -555,11 +554,11 @@ Module ModEtcH28Aomori
                 Case "和歌山県"
                     objSheet.Range("FB" & lngRow).NumberFormatLocal = "@"
                     objSheet.Cells(lngRow, "FB") = szCellData
-                    objSheet.Range("FB" & lngRow).Font.Underline = -4142
+                    objSheet.Range("FB" & lngRow).Font.Underline = xlUnderlineStyleNone
                 Case Else
                     objSheet.Range("FN" & lngRow).NumberFormatLocal = "@"
                     objSheet.Cells(lngRow, "FN") = szCellData & "　(％)"
-                    objSheet.Range("FN" & lngRow).Font.Underline = -4142
+                    objSheet.Range("FN" & lngRow).Font.Underline = xlUnderlineStyleNone
             End Select
 
             '新規若年技術職員育成
@@ -571,7 +570,7 @@ Module ModEtcH28Aomori
             End If
             szCellData = ModExcel.getItemData(szFullPath, szItemName)
             objSheet.Cells(lngRow, "BS") = ModEtc.getJyakunenResult(szCellData)
-            objSheet.Range("BS" & lngRow).Font.Underline = -4142
+            objSheet.Range("BS" & lngRow).Font.Underline = xlUnderlineStyleNone
             objSheet.Cells(lngRow, "BS").font.size = 11
 
             If bgKani Then
@@ -589,11 +588,11 @@ Module ModEtcH28Aomori
                 Case "和歌山県"
                     objSheet.Range("DY" & lngRow).NumberFormatLocal = "@"
                     objSheet.Cells(lngRow, "DY") = szCellData
-                    objSheet.Range("DY" & lngRow).Font.Underline = -4142
+                    objSheet.Range("DY" & lngRow).Font.Underline = xlUnderlineStyleNone
                 Case Else
                     objSheet.Range("EG" & lngRow).NumberFormatLocal = "@"
                     objSheet.Cells(lngRow, "EG") = szCellData & "　(人)"
-                    objSheet.Range("EG" & lngRow).Font.Underline = -4142
+                    objSheet.Range("EG" & lngRow).Font.Underline = xlUnderlineStyleNone
             End Select
 
             If bgKani Then
@@ -612,11 +611,11 @@ Module ModEtcH28Aomori
                 Case "和歌山県"
                     objSheet.Range("FB" & lngRow).NumberFormatLocal = "@"
                     objSheet.Cells(lngRow, "FB") = szCellData
-                    objSheet.Range("FB" & lngRow).Font.Underline = -4142
+                    objSheet.Range("FB" & lngRow).Font.Underline = xlUnderlineStyleNone
                 Case Else
                     objSheet.Range("FN" & lngRow).NumberFormatLocal = "@"
                     objSheet.Cells(lngRow, "FN") = szCellData & "　(％)"
-                    objSheet.Range("FN" & lngRow).Font.Underline = -4142
+                    objSheet.Range("FN" & lngRow).Font.Underline = xlUnderlineStyleNone
             End Select
 
 
@@ -658,7 +657,7 @@ Module ModEtcH28Aomori
             End If
             szColNew = ModExcel.GetSzCol(szCol, iOffset)
             objSheet.cells(iRow, szColNew).Value = szMoji
-            objSheet.cells(iRow, szColNew).Font.Underline = -4142
+            objSheet.cells(iRow, szColNew).Font.Underline = xlUnderlineStyleNone
             objSheet.Cells(iRow, szColNew).font.size = 11
             ' Column offsets from szCol run 0,5,9,13,18,22,26,31,35,39. The wider steps after the
             ' 1st, 4th and 7th characters split the ten digits as 1-3-3-3 from the left.

@@ -504,8 +504,7 @@ Module ModEtcH28Tochigi
             szData = ModExcel.getItemData(TmpFileName, szItemName)
 
             objSheet.Cells(iRow, "BP").value = ModEtc.getJyakunenResult(szData)
-            ' -4142 is Excel's xlUnderlineStyleNone.
-            objSheet.Range("BP" & iRow).Font.Underline = -4142     ' 下線を消す
+            objSheet.Range("BP" & iRow).Font.Underline = xlUnderlineStyleNone     ' 下線を消す
             '■2019/12/18 下に入力フォームが配置された時、サイズを合わせるため追加
             objSheet.Cells(iRow, "BP").font.size = 11
 
@@ -532,7 +531,7 @@ Module ModEtcH28Tochigi
             objSheet.Range("CW" & iRow).NumberFormatLocal = "@" '文字列をセット
             objSheet.Cells(iRow, "CW").value = szData
 
-            objSheet.Range("CW" & iRow).Font.Underline = -4142     ' 下線を消す
+            objSheet.Range("CW" & iRow).Font.Underline = xlUnderlineStyleNone     ' 下線を消す
 
             '技術職員数B
             If ModMain.bgKani = True Then
@@ -552,7 +551,7 @@ Module ModEtcH28Tochigi
                     objSheet.Range("ED" & iRow).NumberFormatLocal = "@" '文字列をセット
                     objSheet.Cells(iRow, "ED").value = szData
 
-                    objSheet.Range("ED" & iRow).Font.Underline = -4142     ' 下線を消す
+                    objSheet.Range("ED" & iRow).Font.Underline = xlUnderlineStyleNone     ' 下線を消す
             End Select
 
             '技術者数Bの技術職員に対する割合
@@ -577,7 +576,7 @@ Module ModEtcH28Tochigi
                     objSheet.Range("FK" & iRow).NumberFormatLocal = "@" '文字列をセット
                     objSheet.Cells(iRow, "FK").value = szData
 
-                    objSheet.Range("FK" & iRow).Font.Underline = -4142     ' 下線を消す
+                    objSheet.Range("FK" & iRow).Font.Underline = xlUnderlineStyleNone     ' 下線を消す
             End Select
 
             '新規の技術職員
@@ -592,7 +591,7 @@ Module ModEtcH28Tochigi
             szData = ModExcel.getItemData(TmpFileName, szItemName)
 
             objSheet.Cells(iRow, "BP").value = ModEtc.getJyakunenResult(szData)
-            objSheet.Range("BP" & iRow).Font.Underline = -4142     ' 下線を消す
+            objSheet.Range("BP" & iRow).Font.Underline = xlUnderlineStyleNone     ' 下線を消す
             objSheet.Cells(iRow, "BP").font.size = 11
 
             ' 技術職員数C
@@ -614,7 +613,7 @@ Module ModEtcH28Tochigi
                 Case Else
                     objSheet.Range("ED" & iRow).NumberFormatLocal = "@" '文字列をセット
                     objSheet.Cells(iRow, "ED").value = szData
-                    objSheet.Range("ED" & iRow).Font.Underline = -4142     ' 下線を消す
+                    objSheet.Range("ED" & iRow).Font.Underline = xlUnderlineStyleNone     ' 下線を消す
             End Select
 
             If ModMain.bgKani = True Then
@@ -636,7 +635,7 @@ Module ModEtcH28Tochigi
                 Case Else
                     objSheet.Range("FK" & iRow).NumberFormatLocal = "@" '文字列をセット
                     objSheet.Cells(iRow, "FK").value = szData
-                    objSheet.Range("FK" & iRow).Font.Underline = -4142     ' 下線を消す
+                    objSheet.Range("FK" & iRow).Font.Underline = xlUnderlineStyleNone     ' 下線を消す
             End Select
 
             ' The sheet is activated and Excel shown only after every cell has been written.
@@ -677,7 +676,7 @@ Module ModEtcH28Tochigi
                 wColNo = ModExcel.GetSzCol(szCol, j)
 
                 .cells(iRow, wColNo).Value = wOneMoji
-                .cells(iRow, wColNo).Font.Underline = -4142     ' 下線を消す
+                .cells(iRow, wColNo).Font.Underline = xlUnderlineStyleNone     ' 下線を消す
                 .Cells(iRow, wColNo).font.size = 11
 
                 ' Writes one character per cell. The column step is 5 after characters 0, 3 and 6

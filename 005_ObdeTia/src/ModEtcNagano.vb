@@ -375,7 +375,7 @@ Module ModEtcNagano
                 End If
                 szData = getItemData(szIniFile, szItemName)
                 .Cells(lRow, "BR") = getJyakunenResult(szData)
-                .Range("BR" & lRow).Font.Underline = -4142    ' 下線なし
+                .Range("BR" & lRow).Font.Underline = xlUnderlineStyleNone    ' 下線なし
                 .Cells(lRow, "BR").font.size = 11
                 Dim iJyakunenA As Integer
                 Dim iJyakunenB As Integer
@@ -398,7 +398,7 @@ Module ModEtcNagano
                 ' string as given and does not reinterpret it as a number or date.
                 .Range("CZ" & lRow).NumberFormatLocal = "@"
                 .Cells(lRow, "CZ") = szData
-                .Range("CZ" & lRow).Font.Underline = -4142    ' 下線なし
+                .Range("CZ" & lRow).Font.Underline = xlUnderlineStyleNone    ' 下線なし
                 If bgKani = True Then
                     szItemName = "P4_技術職員数B"
                 Else
@@ -410,7 +410,7 @@ Module ModEtcNagano
                 End If
                 .Range("DZ" & lRow).NumberFormatLocal = "@"
                 .Cells(lRow, "DZ") = szData
-                .Range("DZ" & lRow).Font.Underline = -4142    ' 下線なし
+                .Range("DZ" & lRow).Font.Underline = xlUnderlineStyleNone    ' 下線なし
                 If bgKani = True Then
                     szItemName = "P4_JYAKUNENBA"
                 Else
@@ -427,7 +427,7 @@ Module ModEtcNagano
                 End If
                 .Range("EZ" & lRow).NumberFormatLocal = "@"
                 .Cells(lRow, "EZ") = szData
-                .Range("EZ" & lRow).Font.Underline = -4142    ' 下線なし
+                .Range("EZ" & lRow).Font.Underline = xlUnderlineStyleNone    ' 下線なし
                 ' 新規に若年技術職員を育成
                 lRow = 95 + iCol
                 If bgKani = True Then
@@ -437,7 +437,7 @@ Module ModEtcNagano
                 End If
                 szData = getItemData(szIniFile, szItemName)
                 .Cells(lRow, "BR") = getJyakunenResult(szData)
-                .Range("BR" & lRow).Font.Underline = -4142    ' 下線なし
+                .Range("BR" & lRow).Font.Underline = xlUnderlineStyleNone    ' 下線なし
                 .Cells(lRow, "BR").font.size = 11
                 If bgKani = True Then
                     szItemName = "P4_技術職員数C"
@@ -450,7 +450,7 @@ Module ModEtcNagano
                 End If
                 .Range("DZ" & lRow).NumberFormatLocal = "@"
                 .Cells(lRow, "DZ") = szData
-                .Range("DZ" & lRow).Font.Underline = -4142    ' 下線なし
+                .Range("DZ" & lRow).Font.Underline = xlUnderlineStyleNone    ' 下線なし
                 If bgKani = True Then
                     szItemName = "P4_JYAKUNENCA"
                 Else
@@ -465,7 +465,7 @@ Module ModEtcNagano
                 End If
                 .Range("EZ" & lRow).NumberFormatLocal = "@"
                 .Cells(lRow, "EZ") = szData
-                .Range("EZ" & lRow).Font.Underline = -4142    ' 下線なし
+                .Range("EZ" & lRow).Font.Underline = xlUnderlineStyleNone    ' 下線なし
                 ' ************** データ印字 ***************
             End With
             '-------------
@@ -509,7 +509,7 @@ Module ModEtcNagano
                 End If
                 szColumn = GetSzCol(szCol, iWork)
                 .cells(iRow, szColumn).Value = szString
-                .cells(iRow, szColumn).Font.Underline = -4142    ' 下線なし
+                .cells(iRow, szColumn).Font.Underline = xlUnderlineStyleNone    ' 下線なし
                 .Cells(iRow, szColumn).font.size = 11
                 Select Case iStrCount
                     Case 0, 3, 6

@@ -15,9 +15,9 @@ Module ModEtcR0501Fukuoka
         ' opened.
         szgSheetNameOrg = "様式第二十五号の十一・別紙三"
         Select Case igSeibikyoku
-            Case 1
+            Case SEIBIKYOKU_KKS
                 szgSheetNameOrg = "別紙三"
-            Case 2
+            Case SEIBIKYOKU_CHIHO
                 Select Case szgTodo
                     Case "関東地方"
                         szgSheetNameOrg = "様式第二十五号の十一・別紙三"
@@ -30,7 +30,7 @@ Module ModEtcR0501Fukuoka
                     Case "九州地方"
                         szgSheetNameOrg = "別紙3"
                 End Select
-            Case 3
+            Case SEIBIKYOKU_TODO
                 Select Case szgTodo
                     Case "北海道" ' ｻﾝﾌﾟﾙあり
                         FenvovexEtcExOutH27Hokkaido(objExcel, bVisible)
@@ -215,9 +215,8 @@ Module ModEtcR0501Fukuoka
             End If
             szdata = getItemData(szTegata, szItemName)
             sheet.Cells(iRow, "CJ") = getJyakunenResult(szdata)
-            ' -4142 is Excel's xlUnderlineStyleNone. The written value shows without underline,
-            ' whatever the cell's format.
-            sheet.Range("CJ" & iRow).Font.Underline = -4142
+            ' The written value shows without underline, whatever the cell's format.
+            sheet.Range("CJ" & iRow).Font.Underline = xlUnderlineStyleNone
             '--------------------
             sheet.Cells(iRow, "CJ").font.size = 11
             'A 
@@ -237,7 +236,7 @@ Module ModEtcR0501Fukuoka
             ' text instead of converting it on assignment.
             sheet.Range("DR" & iRow).NumberFormatLocal = "@"
             sheet.Cells(iRow, "DR") = szdata
-            sheet.Range("DR" & iRow).Font.Underline = -4142
+            sheet.Range("DR" & iRow).Font.Underline = xlUnderlineStyleNone
             'B
             If bgKani = True Then
                 szItemName = "P4_技術職員数B"
@@ -251,7 +250,7 @@ Module ModEtcR0501Fukuoka
 
             sheet.Range("EY" & iRow).NumberFormatLocal = "@"
             sheet.Cells(iRow, "EY") = szdata
-            sheet.Range("EY" & iRow).Font.Underline = -4142
+            sheet.Range("EY" & iRow).Font.Underline = xlUnderlineStyleNone
             If bgKani = True Then
                 szItemName = "P4_JYAKUNENBA"
             Else
@@ -267,7 +266,7 @@ Module ModEtcR0501Fukuoka
             End If
             sheet.Range("GF" & iRow).NumberFormatLocal = "@"
             sheet.Cells(iRow, "GF") = szdata
-            sheet.Range("GF" & iRow).Font.Underline = -4142
+            sheet.Range("GF" & iRow).Font.Underline = xlUnderlineStyleNone
             ' 若年技術職員の存在(新規若年技術職員育成)
             iRow = 38 + kani
             If bgKani = True Then
@@ -278,7 +277,7 @@ Module ModEtcR0501Fukuoka
             szdata = getItemData(szTegata, szItemName)
             sheet.Cells(iRow, "CJ") = getJyakunenResult(szdata)
             '---------------------
-            sheet.Range("CJ" & iRow).Font.Underline = -4142
+            sheet.Range("CJ" & iRow).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(iRow, "CJ").font.size = 11
             'B2021080907301
             If bgKani = True Then
@@ -293,7 +292,7 @@ Module ModEtcR0501Fukuoka
 
             sheet.Range("EY" & iRow).NumberFormatLocal = "@"
             sheet.Cells(iRow, "EY") = szdata
-            sheet.Range("EY" & iRow).Font.Underline = -4142
+            sheet.Range("EY" & iRow).Font.Underline = xlUnderlineStyleNone
             If bgKani = True Then
                 szItemName = "P4_JYAKUNENCA"
             Else
@@ -307,7 +306,7 @@ Module ModEtcR0501Fukuoka
             End If
             sheet.Range("GF" & iRow).NumberFormatLocal = "@"
             sheet.Cells(iRow, "GF") = szdata
-            sheet.Range("GF" & iRow).Font.Underline = -4142
+            sheet.Range("GF" & iRow).Font.Underline = xlUnderlineStyleNone
 
             ' From here on row numbers are the same for every sheet, including 静岡県.
             kani = 0
@@ -359,7 +358,7 @@ Module ModEtcR0501Fukuoka
             End If
             sheet.Cells(iRow, "CJ") = szdata
             '--------------------
-            sheet.Range("CJ" & iRow).Font.Underline = -4142
+            sheet.Range("CJ" & iRow).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(iRow, "CJ").font.size = 11
 
             iRow = 50 + kani
@@ -374,7 +373,7 @@ Module ModEtcR0501Fukuoka
             sheet.Cells(iRow, "CJ") = szdata
 
             '----------------------------------------
-            sheet.Range("CJ" & iRow).Font.Underline = -4142
+            sheet.Range("CJ" & iRow).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(iRow, "CJ").font.size = 11
 
             iRow = 53 + kani
@@ -386,7 +385,7 @@ Module ModEtcR0501Fukuoka
             End If
             sheet.Cells(iRow, "CJ") = szdata
 
-            sheet.Range("CJ" & iRow).Font.Underline = -4142
+            sheet.Range("CJ" & iRow).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(iRow, "CJ").font.size = 11
 
             iRow = 56 + kani
@@ -398,7 +397,7 @@ Module ModEtcR0501Fukuoka
             End If
             sheet.Cells(iRow, "CJ") = szdata
 
-            sheet.Range("CJ" & iRow).Font.Underline = -4142
+            sheet.Range("CJ" & iRow).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(iRow, "CJ").font.size = 11
 
             iRow = 62 + kani
@@ -803,7 +802,7 @@ Module ModEtcR0501Fukuoka
                 ' kurai is the offset handed to GetSzCol for this digit's cell.
                 szSetCol = GetSzCol(szCol, kurai)
                 .cells(iRow, szSetCol).Value = szDan
-                .cells(iRow, szSetCol).Font.Underline = -4142
+                .cells(iRow, szSetCol).Font.Underline = xlUnderlineStyleNone
                 .Cells(iRow, szSetCol).font.size = 11
 
                 Select Case j
@@ -842,7 +841,7 @@ Module ModEtcR0501Fukuoka
                 End If
                 szSetCol = GetSzCol(szCol, kurai)
                 .cells(iRow, szSetCol).Value = szDan
-                .cells(iRow, szSetCol).Font.Underline = -4142
+                .cells(iRow, szSetCol).Font.Underline = xlUnderlineStyleNone
                 .Cells(iRow, szSetCol).font.size = 11
 
                 Select Case iNum - (j + 1)

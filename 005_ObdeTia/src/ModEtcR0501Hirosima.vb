@@ -19,9 +19,9 @@ Module ModEtcR0501Hirosima
         ' Seibikyoku 1 uses one sheet for all. 2 picks the sheet by region and 3 by prefecture.
         szgSheetNameOrg = "様式第二十五号の十一・別紙三"
         Select Case igSeibikyoku
-            Case 1
+            Case SEIBIKYOKU_KKS
                 szgSheetNameOrg = "別紙三"
-            Case 2
+            Case SEIBIKYOKU_CHIHO
                 Select Case szgTodo
                     Case "関東地方"
                         szgSheetNameOrg = "様式第二十五号の十一・別紙三"
@@ -34,7 +34,7 @@ Module ModEtcR0501Hirosima
                     Case "九州地方"
                         szgSheetNameOrg = "別紙3"
                 End Select
-            Case 3
+            Case SEIBIKYOKU_TODO
                 Select Case szgTodo
                     Case "北海道"
                         szgSheetNameOrg = "その他審査項目（社会性）"

@@ -105,8 +105,8 @@ Module ModEtcR0501Hokkaido
             End If
             szItemData = ModExcel.getItemData(data, szItemName)
             objSheet.Cells(iIndex0, "BQ") = ModEtc.getJyakunenResult(szItemData)
-            ' -4142 is Excel's "no underline" value. It clears any underline on the template cell.
-            objSheet.Range("BQ" & iIndex0).Font.Underline = -4142
+            ' This clears any underline on the template cell.
+            objSheet.Range("BQ" & iIndex0).Font.Underline = xlUnderlineStyleNone
             objSheet.Cells(iIndex0, "BQ").font.size = 11
 
             Dim iBA1 As Integer = 0
@@ -127,7 +127,7 @@ Module ModEtcR0501Hokkaido
             ' given rather than converting it.
             objSheet.Range("CX" & iIndex0).NumberFormatLocal = "@"
             objSheet.Cells(iIndex0, "CX") = szItemData
-            objSheet.Range("CX" & iIndex0).Font.Underline = -4142
+            objSheet.Range("CX" & iIndex0).Font.Underline = xlUnderlineStyleNone
 
             If ModMain.bgKani = True Then
                 szItemName = "P4_技術職員数B"
@@ -140,7 +140,7 @@ Module ModEtcR0501Hokkaido
             End If
             objSheet.Range("EE" & iIndex0).NumberFormatLocal = "@"
             objSheet.Cells(iIndex0, "EE") = szItemData
-            objSheet.Range("EE" & iIndex0).Font.Underline = -4142
+            objSheet.Range("EE" & iIndex0).Font.Underline = xlUnderlineStyleNone
 
             If ModMain.bgKani = True Then
                 szItemName = "P4_JYAKUNENBA"
@@ -160,7 +160,7 @@ Module ModEtcR0501Hokkaido
             End If
             objSheet.Range("FL" & iIndex0).NumberFormatLocal = "@"
             objSheet.Cells(iIndex0, "FL") = szItemData
-            objSheet.Range("FL" & iIndex0).Font.Underline = -4142
+            objSheet.Range("FL" & iIndex0).Font.Underline = xlUnderlineStyleNone
 
             iIndex0 = 34 + iOffsetRow
             If ModMain.bgKani = True Then
@@ -170,7 +170,7 @@ Module ModEtcR0501Hokkaido
             End If
             szItemData = ModExcel.getItemData(data, szItemName)
             objSheet.Cells(iIndex0, "BQ") = ModEtc.getJyakunenResult(szItemData)
-            objSheet.Range("BQ" & iIndex0).Font.Underline = -4142
+            objSheet.Range("BQ" & iIndex0).Font.Underline = xlUnderlineStyleNone
             objSheet.Cells(iIndex0, "BQ").font.size = 11
 
             If ModMain.bgKani = True Then
@@ -184,7 +184,7 @@ Module ModEtcR0501Hokkaido
             End If
             objSheet.Range("EE" & iIndex0).NumberFormatLocal = "@"
             objSheet.Cells(iIndex0, "EE") = szItemData
-            objSheet.Range("EE" & iIndex0).Font.Underline = -4142
+            objSheet.Range("EE" & iIndex0).Font.Underline = xlUnderlineStyleNone
 
             If ModMain.bgKani = True Then
                 szItemName = "P4_JYAKUNENCA"
@@ -200,7 +200,7 @@ Module ModEtcR0501Hokkaido
             End If
             objSheet.Range("FL" & iIndex0).NumberFormatLocal = "@"
             objSheet.Cells(iIndex0, "FL") = szItemData
-            objSheet.Range("FL" & iIndex0).Font.Underline = -4142
+            objSheet.Range("FL" & iIndex0).Font.Underline = xlUnderlineStyleNone
 
             '-------------------------------------------------------------------------
             'ＣＰＤ
@@ -248,7 +248,7 @@ Module ModEtcR0501Hokkaido
                 szItemData = szItemData.Substring(0, 1)
             End If
             objSheet.Cells(iIndex0, "BQ") = szItemData
-            objSheet.Range("BQ" & iIndex0).Font.Underline = -4142
+            objSheet.Range("BQ" & iIndex0).Font.Underline = xlUnderlineStyleNone
             objSheet.Cells(iIndex0, "BQ").font.size = 11
 
             iIndex0 = 48 + iOffsetRow
@@ -258,7 +258,7 @@ Module ModEtcR0501Hokkaido
                 szItemData = szItemData.Substring(0, 1)
             End If
             objSheet.Cells(iIndex0, "BQ") = szItemData
-            objSheet.Range("BQ" & iIndex0).Font.Underline = -4142
+            objSheet.Range("BQ" & iIndex0).Font.Underline = xlUnderlineStyleNone
             objSheet.Cells(iIndex0, "BQ").font.size = 11
 
             iIndex0 = 51 + iOffsetRow
@@ -268,7 +268,7 @@ Module ModEtcR0501Hokkaido
                 szItemData = szItemData.Substring(0, 1)
             End If
             objSheet.Cells(iIndex0, "BQ") = szItemData
-            objSheet.Range("BQ" & iIndex0).Font.Underline = -4142
+            objSheet.Range("BQ" & iIndex0).Font.Underline = xlUnderlineStyleNone
             objSheet.Cells(iIndex0, "BQ").font.size = 11
 
             iIndex0 = 54 + iOffsetRow
@@ -278,7 +278,7 @@ Module ModEtcR0501Hokkaido
                 szItemData = szItemData.Substring(0, 1)
             End If
             objSheet.Cells(iIndex0, "BQ") = szItemData
-            objSheet.Range("BQ" & iIndex0).Font.Underline = -4142
+            objSheet.Range("BQ" & iIndex0).Font.Underline = xlUnderlineStyleNone
             objSheet.Cells(iIndex0, "BQ").font.size = 11
 
             iIndex0 = 60 + iOffsetRow
@@ -663,7 +663,7 @@ Module ModEtcR0501Hokkaido
                 End If
                 szSetCol = ModExcel.GetSzCol(szCol, idx)
                 .cells(iRow, szSetCol).Value = szChar
-                .cells(iRow, szSetCol).Font.Underline = -4142
+                .cells(iRow, szSetCol).Font.Underline = xlUnderlineStyleNone
                 .Cells(iRow, szSetCol).font.size = 11
                 ' Extra column after the 1st, 4th and 7th of the 10 characters, so digits group as
                 ' 1 / 3 / 3 / 3, as in 1 234 567 890.
@@ -702,7 +702,7 @@ Module ModEtcR0501Hokkaido
                 End If
                 szSetCol = ModExcel.GetSzCol(szCol, idx)
                 .cells(iRow, szSetCol).Value = szChar
-                .cells(iRow, szSetCol).Font.Underline = -4142
+                .cells(iRow, szSetCol).Font.Underline = xlUnderlineStyleNone
                 .Cells(iRow, szSetCol).font.size = 11
                 ' Counts the digits still to come after this one. When 3, 6 or 9 remain, the next
                 ' cell is 5 columns on instead of 4, leaving a gap between thousands groups.

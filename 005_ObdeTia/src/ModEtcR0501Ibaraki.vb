@@ -24,9 +24,9 @@ Module ModEtcR0501Ibaraki
         ' If the selector is not 1, 2 or 3, the current sheet name is kept.
         szgSheetNameOrg = "様式第二十五号の十一・別紙三"
         Select Case igSeibikyoku
-            Case 1
+            Case SEIBIKYOKU_KKS
                 szgSheetNameOrg = "別紙三"
-            Case 2
+            Case SEIBIKYOKU_CHIHO
                 Select Case szgTodo
 
                     Case "関東地方"
@@ -44,7 +44,7 @@ Module ModEtcR0501Ibaraki
                     Case "九州地方"
                         szgSheetNameOrg = "別紙3"
                 End Select
-            Case 3
+            Case SEIBIKYOKU_TODO
                 Select Case szgTodo
                     Case "北海道"
                         ' These prefectures use their own layouts. The work is handed off and this
@@ -255,9 +255,8 @@ Module ModEtcR0501Ibaraki
             End If
             szItemData = getItemData(szTempSjisPathfile, szhoge)
             oSheet.Cells(ihoge, "BQ") = getJyakunenResult(szItemData)
-            ' -4142 is Excel's constant for no underline. It clears any underline the template
-            ' puts on these cells.
-            oSheet.Range("BQ" & ihoge).Font.Underline = -4142
+            ' This clears any underline the template puts on these cells.
+            oSheet.Range("BQ" & ihoge).Font.Underline = xlUnderlineStyleNone
             oSheet.Cells(ihoge, "BQ").font.size = 11
 
             Dim digit1 As Integer = 0
@@ -276,7 +275,7 @@ Module ModEtcR0501Ibaraki
             ' Text format keeps Excel from turning the written string into a number or date.
             oSheet.Range("CV" & ihoge).NumberFormatLocal = "@"
             oSheet.Cells(ihoge, "CV") = szItemData
-            oSheet.Range("CV" & ihoge).Font.Underline = -4142
+            oSheet.Range("CV" & ihoge).Font.Underline = xlUnderlineStyleNone
 
             If bgKani Then
                 szhoge = "P4_技術職員数B"
@@ -287,7 +286,7 @@ Module ModEtcR0501Ibaraki
             If IsNumeric(szItemData) Then digit2 = CInt(szItemData)
             oSheet.Range("EC" & ihoge).NumberFormatLocal = "@"
             oSheet.Cells(ihoge, "EC") = szItemData
-            oSheet.Range("EC" & ihoge).Font.Underline = -4142
+            oSheet.Range("EC" & ihoge).Font.Underline = xlUnderlineStyleNone
 
             If bgKani Then
                 szhoge = "P4_JYAKUNENBA"
@@ -305,7 +304,7 @@ Module ModEtcR0501Ibaraki
             End If
             oSheet.Range("FJ" & ihoge).NumberFormatLocal = "@"
             oSheet.Cells(ihoge, "FJ") = szItemData
-            oSheet.Range("FJ" & ihoge).Font.Underline = -4142
+            oSheet.Range("FJ" & ihoge).Font.Underline = xlUnderlineStyleNone
 
             '（4）新規若年技術職員の育成
             ihoge = 34 + iAhoge
@@ -316,7 +315,7 @@ Module ModEtcR0501Ibaraki
             End If
             szItemData = getItemData(szTempSjisPathfile, szhoge)
             oSheet.Cells(ihoge, "BQ") = getJyakunenResult(szItemData)
-            oSheet.Range("BQ" & ihoge).Font.Underline = -4142
+            oSheet.Range("BQ" & ihoge).Font.Underline = xlUnderlineStyleNone
             oSheet.Cells(ihoge, "BQ").font.size = 11
 
             If bgKani Then
@@ -328,7 +327,7 @@ Module ModEtcR0501Ibaraki
             If IsNumeric(szItemData) Then digit3 = CInt(szItemData)
             oSheet.Range("EC" & ihoge).NumberFormatLocal = "@"
             oSheet.Cells(ihoge, "EC") = szItemData
-            oSheet.Range("EC" & ihoge).Font.Underline = -4142
+            oSheet.Range("EC" & ihoge).Font.Underline = xlUnderlineStyleNone
 
             If bgKani Then
                 szhoge = "P4_JYAKUNENCA"
@@ -344,7 +343,7 @@ Module ModEtcR0501Ibaraki
             End If
             oSheet.Range("FJ" & ihoge).NumberFormatLocal = "@"
             oSheet.Cells(ihoge, "FJ") = szItemData
-            oSheet.Range("FJ" & ihoge).Font.Underline = -4142
+            oSheet.Range("FJ" & ihoge).Font.Underline = xlUnderlineStyleNone
 
             ' CPD and skill figures are written only for these three prefectures, each at its own
             ' rows and columns. On every other sheet these rows are left as they are.
@@ -468,7 +467,7 @@ Module ModEtcR0501Ibaraki
             ' Only the first character of the value is written.
             If szItemData.Length > 1 Then szItemData = szItemData.Substring(0, 1)
             oSheet.Cells(ihoge, "BQ") = szItemData
-            oSheet.Range("BQ" & ihoge).Font.Underline = -4142
+            oSheet.Range("BQ" & ihoge).Font.Underline = xlUnderlineStyleNone
             oSheet.Cells(ihoge, "BQ").font.size = 11
 
             ihoge = 48 + iAhoge
@@ -476,7 +475,7 @@ Module ModEtcR0501Ibaraki
             szItemData = getItemData(szTempSjisPathfile, szhoge)
             If szItemData.Length > 1 Then szItemData = szItemData.Substring(0, 1)
             oSheet.Cells(ihoge, "BQ") = szItemData
-            oSheet.Range("BQ" & ihoge).Font.Underline = -4142
+            oSheet.Range("BQ" & ihoge).Font.Underline = xlUnderlineStyleNone
             oSheet.Cells(ihoge, "BQ").font.size = 11
 
             ihoge = 51 + iAhoge
@@ -484,7 +483,7 @@ Module ModEtcR0501Ibaraki
             szItemData = getItemData(szTempSjisPathfile, szhoge)
             If szItemData.Length > 1 Then szItemData = szItemData.Substring(0, 1)
             oSheet.Cells(ihoge, "BQ") = szItemData
-            oSheet.Range("BQ" & ihoge).Font.Underline = -4142
+            oSheet.Range("BQ" & ihoge).Font.Underline = xlUnderlineStyleNone
             oSheet.Cells(ihoge, "BQ").font.size = 11
 
             ihoge = 54 + iAhoge
@@ -492,7 +491,7 @@ Module ModEtcR0501Ibaraki
             szItemData = getItemData(szTempSjisPathfile, szhoge)
             If szItemData.Length > 1 Then szItemData = szItemData.Substring(0, 1)
             oSheet.Cells(ihoge, "BQ") = szItemData
-            oSheet.Range("BQ" & ihoge).Font.Underline = -4142
+            oSheet.Range("BQ" & ihoge).Font.Underline = xlUnderlineStyleNone
             oSheet.Cells(ihoge, "BQ").font.size = 11
 
             ihoge = 60 + iAhoge
@@ -855,7 +854,7 @@ Module ModEtcR0501Ibaraki
                 End If
                 szColNow = GetSzCol(szCol, iCol)
                 .cells(iRow, szColNow).Value = szOne
-                .cells(iRow, szColNow).Font.Underline = -4142
+                .cells(iRow, szColNow).Font.Underline = xlUnderlineStyleNone
                 With .Cells(iRow, szColNow)
                     .font.size = 11
                 End With
@@ -893,7 +892,7 @@ Module ModEtcR0501Ibaraki
                 End If
                 szColNow = GetSzCol(szCol, iCol)
                 .cells(iRow, szColNow).Value = szOne
-                .cells(iRow, szColNow).Font.Underline = -4142
+                .cells(iRow, szColNow).Font.Underline = xlUnderlineStyleNone
                 With .Cells(iRow, szColNow)
                     .font.size = 11
                 End With

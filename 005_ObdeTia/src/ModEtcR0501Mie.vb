@@ -114,9 +114,8 @@ Module ModEtcR0501Mie
             End If
             szItem = ModExcel.getItemData(szTmpFile, szKey)
             objSheet.Cells(iRow, "CS") = ModEtc.getJyakunenResult(szItem)
-            ' -4142 is Excel's constant for no underline; it clears any underline the template
-            ' cell carries.
-            objSheet.Range("CS" & iRow).Font.Underline = -4142
+            ' This clears any underline the template cell carries.
+            objSheet.Range("CS" & iRow).Font.Underline = xlUnderlineStyleNone
 
             Dim iJyakunenNumA As Integer = 0
             Dim iJyakunenNumB As Integer = 0
@@ -139,7 +138,7 @@ Module ModEtcR0501Mie
             ' typed instead of converting it to a number.
             objSheet.Range("DY" & iRow).NumberFormatLocal = "@"
             objSheet.Cells(iRow, "DY") = szItem
-            objSheet.Range("DY" & iRow).Font.Underline = -4142
+            objSheet.Range("DY" & iRow).Font.Underline = xlUnderlineStyleNone
 
             '技術職員数(B)
             If bgKani Then
@@ -153,7 +152,7 @@ Module ModEtcR0501Mie
             End If
             objSheet.Range("FF" & iRow).NumberFormatLocal = "@"
             objSheet.Cells(iRow, "FF") = szItem
-            objSheet.Range("FF" & iRow).Font.Underline = -4142
+            objSheet.Range("FF" & iRow).Font.Underline = xlUnderlineStyleNone
 
             '若年技術職員の割合(B/A)
             If bgKani Then
@@ -175,7 +174,7 @@ Module ModEtcR0501Mie
 
             objSheet.Range("GM" & iRow).NumberFormatLocal = "@"
             objSheet.Cells(iRow, "GM") = szItem
-            objSheet.Range("GM" & iRow).Font.Underline = -4142
+            objSheet.Range("GM" & iRow).Font.Underline = xlUnderlineStyleNone
 
             '新規且つ若年技術員を育成する
             iRow = 32 + iRowPlus
@@ -186,7 +185,7 @@ Module ModEtcR0501Mie
             End If
             szItem = ModExcel.getItemData(szTmpFile, szKey)
             objSheet.Cells(iRow, "CS") = ModEtc.getJyakunenResult(szItem)
-            objSheet.Range("CS" & iRow).Font.Underline = -4142
+            objSheet.Range("CS" & iRow).Font.Underline = xlUnderlineStyleNone
 
             '技術職員数等（C）
             iRow = 33 + iRowPlus
@@ -202,7 +201,7 @@ Module ModEtcR0501Mie
             End If
             objSheet.Range("FF" & iRow).NumberFormatLocal = "@"
             objSheet.Cells(iRow, "FF") = szItem
-            objSheet.Range("FF" & iRow).Font.Underline = -4142
+            objSheet.Range("FF" & iRow).Font.Underline = xlUnderlineStyleNone
 
             '新規若年技術職員の割合(C/A)
             If bgKani Then
@@ -218,7 +217,7 @@ Module ModEtcR0501Mie
 
             objSheet.Range("GM" & iRow).NumberFormatLocal = "@"
             objSheet.Cells(iRow, "GM") = szItem
-            objSheet.Range("GM" & iRow).Font.Underline = -4142
+            objSheet.Range("GM" & iRow).Font.Underline = xlUnderlineStyleNone
 
             'CPD
             Select Case szgTodo
@@ -275,7 +274,7 @@ Module ModEtcR0501Mie
             szItem = ModExcel.getItemData(szTmpFile, szKey)
             If szItem.Length > 1 Then szItem = szItem.Substring(0, 1)
             objSheet.Cells(iRow, "CS") = szItem
-            objSheet.Range("CS" & iRow).Font.Underline = -4142
+            objSheet.Range("CS" & iRow).Font.Underline = xlUnderlineStyleNone
 
 
             '次世代育成支援対策推進法に基づく認定
@@ -284,7 +283,7 @@ Module ModEtcR0501Mie
             szItem = ModExcel.getItemData(szTmpFile, szKey)
             If szItem.Length > 1 Then szItem = szItem.Substring(0, 1)
             objSheet.Cells(iRow, "CS") = szItem
-            objSheet.Range("CS" & iRow).Font.Underline = -4142
+            objSheet.Range("CS" & iRow).Font.Underline = xlUnderlineStyleNone
 
 
             '青少年の雇用の促進等に関する法律
@@ -293,7 +292,7 @@ Module ModEtcR0501Mie
             szItem = ModExcel.getItemData(szTmpFile, szKey)
             If szItem.Length > 1 Then szItem = szItem.Substring(0, 1)
             objSheet.Cells(iRow, "CS") = szItem
-            objSheet.Range("CS" & iRow).Font.Underline = -4142
+            objSheet.Range("CS" & iRow).Font.Underline = xlUnderlineStyleNone
 
 
             '建設キャリアアップシステム
@@ -302,7 +301,7 @@ Module ModEtcR0501Mie
             szItem = ModExcel.getItemData(szTmpFile, szKey)
             If szItem.Length > 1 Then szItem = szItem.Substring(0, 1)
             objSheet.Cells(iRow, "CS") = szItem
-            objSheet.Range("CS" & iRow).Font.Underline = -4142
+            objSheet.Range("CS" & iRow).Font.Underline = xlUnderlineStyleNone
 
             '営業年数
             iRow = 57 + iRowPlus
@@ -693,7 +692,7 @@ Module ModEtcR0501Mie
                 End If
                 szSetCol = GetSzCol(szCol, iColPlus)
                 .cells(iRow, szSetCol).Value = szOneStr
-                .cells(iRow, szSetCol).Font.Underline = -4142
+                .cells(iRow, szSetCol).Font.Underline = xlUnderlineStyleNone
                 .Cells(iRow, szSetCol).font.size = 11
 
                 Select Case i
@@ -731,7 +730,7 @@ Module ModEtcR0501Mie
                 szSetCol = GetSzCol(szCol, iColPlus)
                 .cells(iRow, szSetCol).Value = szOneStr
 
-                .cells(iRow, szSetCol).Font.Underline = -4142
+                .cells(iRow, szSetCol).Font.Underline = xlUnderlineStyleNone
                 .Cells(iRow, szSetCol).font.size = 11
 
                 Select Case iNum - (i + 1)
@@ -764,7 +763,7 @@ Module ModEtcR0501Mie
                 szSetCol = GetSzCol(szCol, iColPlus)
                 .cells(iRow, szSetCol).Value = szOneStr
 
-                .cells(iRow, szSetCol).Font.Underline = -4142
+                .cells(iRow, szSetCol).Font.Underline = xlUnderlineStyleNone
                 .Cells(iRow, szSetCol).font.size = 11
 
                 Select Case iNum - (i + 1)

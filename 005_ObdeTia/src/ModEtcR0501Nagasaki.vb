@@ -20,9 +20,9 @@ Module ModEtcR0501nagasaki
     Public Sub FenvovexEtcExOutR0501Nagasaki(ByRef objExcel As Object, ByVal bVisible As Boolean)
 
         szgSheetNameOrg = "様式第二十五号の十一・別紙三"
-        If igSeibikyoku = 1 Then
+        If igSeibikyoku = SEIBIKYOKU_KKS Then
             szgSheetNameOrg = "別紙三"
-        ElseIf igSeibikyoku = 2 Then
+        ElseIf igSeibikyoku = SEIBIKYOKU_CHIHO Then
             '東京は書き方が異なる。
             Select Case szgTodo
                 Case "関東地方"
@@ -36,7 +36,7 @@ Module ModEtcR0501nagasaki
                 Case "九州地方"
                     szgSheetNameOrg = "別紙3"
             End Select
-        ElseIf igSeibikyoku = 3 Then
+        ElseIf igSeibikyoku = SEIBIKYOKU_TODO Then
             Select Case szgTodo
                 '国土交通省
                 'H27横断
@@ -234,9 +234,8 @@ Module ModEtcR0501nagasaki
 
             szItemData = ModExcel.getItemData(szFilePath, szKey)
             sheet.Cells(gyo, "BQ") = getJyakunenResult(szItemData)
-            ' -4142 is Excel's xlUnderlineStyleNone, which clears any underline the template cell
-            ' carries.
-            sheet.Range("BQ" & CStr(gyo)).Font.Underline = -4142
+            ' This clears any underline the template cell carries.
+            sheet.Range("BQ" & CStr(gyo)).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(gyo, "BQ").font.size = 11
 
             Dim Kei1 As Integer = 0
@@ -260,7 +259,7 @@ Module ModEtcR0501nagasaki
             ' as given (for example "28.5" or a blank) instead of converting it to a number.
             sheet.Range("CX" & CStr(gyo)).NumberFormatLocal = "@"
             sheet.Cells(gyo, "CX") = szItemData
-            sheet.Range("CX" & CStr(gyo)).Font.Underline = -4142
+            sheet.Range("CX" & CStr(gyo)).Font.Underline = xlUnderlineStyleNone
 
 
             If bgKani Then
@@ -276,7 +275,7 @@ Module ModEtcR0501nagasaki
 
             sheet.Range("EE" & CStr(gyo)).NumberFormatLocal = "@"
             sheet.Cells(gyo, "EE") = szItemData
-            sheet.Range("EE" & CStr(gyo)).Font.Underline = -4142
+            sheet.Range("EE" & CStr(gyo)).Font.Underline = xlUnderlineStyleNone
 
             If bgKani Then
                 szKey = "P4_JYAKUNENBA"
@@ -295,7 +294,7 @@ Module ModEtcR0501nagasaki
 
             sheet.Range("FL" & CStr(gyo)).NumberFormatLocal = "@"
             sheet.Cells(gyo, "FL") = szItemData
-            sheet.Range("FL" & CStr(gyo)).Font.Underline = -4142
+            sheet.Range("FL" & CStr(gyo)).Font.Underline = xlUnderlineStyleNone
 
 
             gyo = 34 + iDisp  '新規若年技術職員育成
@@ -307,7 +306,7 @@ Module ModEtcR0501nagasaki
 
             szItemData = ModExcel.getItemData(szFilePath, szKey)
             sheet.Cells(gyo, "BQ") = getJyakunenResult(szItemData)
-            sheet.Range("BQ" & CStr(gyo)).Font.Underline = -4142
+            sheet.Range("BQ" & CStr(gyo)).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(gyo, "BQ").font.size = 11
 
             If bgKani Then
@@ -323,7 +322,7 @@ Module ModEtcR0501nagasaki
 
             sheet.Range("EE" & CStr(gyo)).NumberFormatLocal = "@"
             sheet.Cells(gyo, "EE") = szItemData
-            sheet.Range("EE" & CStr(gyo)).Font.Underline = -4142
+            sheet.Range("EE" & CStr(gyo)).Font.Underline = xlUnderlineStyleNone
 
             If bgKani Then
                 szKey = "P4_JYAKUNENCA"
@@ -342,7 +341,7 @@ Module ModEtcR0501nagasaki
             '少数点以下 文字印字
             sheet.Range("FL" & CStr(gyo)).NumberFormatLocal = "@"
             sheet.Cells(gyo, "FL") = szItemData
-            sheet.Range("FL" & CStr(gyo)).Font.Underline = -4142
+            sheet.Range("FL" & CStr(gyo)).Font.Underline = xlUnderlineStyleNone
 
 
             ' Only these prefectures get CPD figures, and each has its own rows and columns.
@@ -484,7 +483,7 @@ Module ModEtcR0501nagasaki
                 szItemData = szItemData.Substring(0, 1)
             End If
             sheet.Cells(gyo, "BQ") = szItemData
-            sheet.Range("BQ" & CStr(gyo)).Font.Underline = -4142
+            sheet.Range("BQ" & CStr(gyo)).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(gyo, "BQ").font.size = 11
 
             gyo = 48 + iDisp
@@ -495,7 +494,7 @@ Module ModEtcR0501nagasaki
                 szItemData = szItemData.Substring(0, 1)
             End If
             sheet.Cells(gyo, "BQ") = szItemData
-            sheet.Range("BQ" & CStr(gyo)).Font.Underline = -4142
+            sheet.Range("BQ" & CStr(gyo)).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(gyo, "BQ").font.size = 11
 
             gyo = 51 + iDisp
@@ -506,7 +505,7 @@ Module ModEtcR0501nagasaki
                 szItemData = szItemData.Substring(0, 1)
             End If
             sheet.Cells(gyo, "BQ") = szItemData
-            sheet.Range("BQ" & CStr(gyo)).Font.Underline = -4142
+            sheet.Range("BQ" & CStr(gyo)).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(gyo, "BQ").font.size = 11
 
 
@@ -518,7 +517,7 @@ Module ModEtcR0501nagasaki
                 szItemData = szItemData.Substring(0, 1)
             End If
             sheet.Cells(gyo, "BQ") = szItemData
-            sheet.Range("BQ" & CStr(gyo)).Font.Underline = -4142
+            sheet.Range("BQ" & CStr(gyo)).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(gyo, "BQ").font.size = 11
 
 
@@ -936,7 +935,7 @@ Module ModEtcR0501nagasaki
                 szWk = GetSzCol(szCol, iWk)
 
                 .cells(iRow, szWk).Value = szOneData
-                .cells(iRow, szWk).Font.Underline = -4142
+                .cells(iRow, szWk).Font.Underline = xlUnderlineStyleNone
                 .Cells(iRow, szWk).font.size = 11
 
                 ' Each character takes 4 columns, plus one extra after positions 0, 3 and 6. The
@@ -977,7 +976,7 @@ Module ModEtcR0501nagasaki
                 szWk = GetSzCol(szCol, iWk)
 
                 .cells(iRow, szWk).Value = szOneData
-                .cells(iRow, szWk).Font.Underline = -4142
+                .cells(iRow, szWk).Font.Underline = xlUnderlineStyleNone
                 .Cells(iRow, szWk).font.size = 11
 
                 ' The gap depends on how many characters are still to come: one extra column is

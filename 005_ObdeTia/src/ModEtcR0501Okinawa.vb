@@ -243,9 +243,8 @@ Module ModEtcR0501Okinawa
             End If
             szItemVal = getItemData(csvPath, _itemName)
             sheet.Cells(iPosY, "BQ") = getJyakunenResult(szItemVal)
-            ' -4142 is Excel's xlUnderlineStyleNone, so any underline from the template is
-            ' removed.
-            sheet.Range("BQ" & iPosY).Font.Underline = -4142
+            ' Any underline from the template is removed.
+            sheet.Range("BQ" & iPosY).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(iPosY, "BQ").font.size = 11
 
 
@@ -266,7 +265,7 @@ Module ModEtcR0501Okinawa
             ' is instead of converting it to a number.
             sheet.Range("CX" & iPosY).NumberFormatLocal = "@"
             sheet.Cells(iPosY, "CX") = szItemVal
-            sheet.Range("CX" & iPosY).Font.Underline = -4142
+            sheet.Range("CX" & iPosY).Font.Underline = xlUnderlineStyleNone
 
             If bgKani Then
                 _itemName = "P4_技術職員数B"
@@ -279,7 +278,7 @@ Module ModEtcR0501Okinawa
             End If
             sheet.Range("EE" & iPosY).NumberFormatLocal = "@"
             sheet.Cells(iPosY, "EE") = szItemVal
-            sheet.Range("EE" & iPosY).Font.Underline = -4142
+            sheet.Range("EE" & iPosY).Font.Underline = xlUnderlineStyleNone
 
             If bgKani Then
                 _itemName = "P4_JYAKUNENBA"
@@ -297,7 +296,7 @@ Module ModEtcR0501Okinawa
             End If
             sheet.Range("FL" & iPosY).NumberFormatLocal = "@"
             sheet.Cells(iPosY, "FL") = szItemVal
-            sheet.Range("FL" & iPosY).Font.Underline = -4142
+            sheet.Range("FL" & iPosY).Font.Underline = xlUnderlineStyleNone
 
             ' 新規若年技術職員の継続的育成
             iPosY = 30 + adder
@@ -308,7 +307,7 @@ Module ModEtcR0501Okinawa
             End If
             szItemVal = getItemData(csvPath, _itemName)
             sheet.Cells(iPosY, "BQ") = getJyakunenResult(szItemVal)
-            sheet.Range("BQ" & iPosY).Font.Underline = -4142
+            sheet.Range("BQ" & iPosY).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(iPosY, "BQ").font.size = 11
 
             If bgKani Then
@@ -322,7 +321,7 @@ Module ModEtcR0501Okinawa
             End If
             sheet.Range("EE" & iPosY).NumberFormatLocal = "@"
             sheet.Cells(iPosY, "EE") = szItemVal
-            sheet.Range("EE" & iPosY).Font.Underline = -4142
+            sheet.Range("EE" & iPosY).Font.Underline = xlUnderlineStyleNone
 
             If bgKani Then
                 _itemName = "P4_JYAKUNENCA"
@@ -337,7 +336,7 @@ Module ModEtcR0501Okinawa
             End If
             sheet.Range("FL" & iPosY).NumberFormatLocal = "@"
             sheet.Cells(iPosY, "FL") = szItemVal
-            sheet.Range("FL" & iPosY).Font.Underline = -4142
+            sheet.Range("FL" & iPosY).Font.Underline = xlUnderlineStyleNone
 
             ' 監理技術者資格者証交付者
             adder = 0
@@ -389,7 +388,7 @@ Module ModEtcR0501Okinawa
                 szItemVal = szItemVal.Substring(0, 1)
             End If
             sheet.Cells(iPosY, "BQ") = szItemVal
-            sheet.Range("BQ" & iPosY).Font.Underline = -4142
+            sheet.Range("BQ" & iPosY).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(iPosY, "BQ").font.size = 11
 
 
@@ -401,7 +400,7 @@ Module ModEtcR0501Okinawa
                 szItemVal = szItemVal.Substring(0, 1)
             End If
             sheet.Cells(iPosY, "BQ") = szItemVal
-            sheet.Range("BQ" & iPosY).Font.Underline = -4142
+            sheet.Range("BQ" & iPosY).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(iPosY, "BQ").font.size = 11
 
 
@@ -413,7 +412,7 @@ Module ModEtcR0501Okinawa
                 szItemVal = szItemVal.Substring(0, 1)
             End If
             sheet.Cells(iPosY, "BQ") = szItemVal
-            sheet.Range("BQ" & iPosY).Font.Underline = -4142
+            sheet.Range("BQ" & iPosY).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(iPosY, "BQ").font.size = 11
 
 
@@ -425,7 +424,7 @@ Module ModEtcR0501Okinawa
                 szItemVal = szItemVal.Substring(0, 1)
             End If
             sheet.Cells(iPosY, "BQ") = szItemVal
-            sheet.Range("BQ" & iPosY).Font.Underline = -4142
+            sheet.Range("BQ" & iPosY).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(iPosY, "BQ").font.size = 11
 
 
@@ -856,7 +855,7 @@ Module ModEtcR0501Okinawa
                 End If
                 szTargetColLetter = GetSzCol(szCol, cntTargetCol)  '書き込み対象行のアルファベットを取得する
                 .cells(iRow, szTargetColLetter).Value = szItemLetter
-                .cells(iRow, szTargetColLetter).Font.Underline = -4142
+                .cells(iRow, szTargetColLetter).Font.Underline = xlUnderlineStyleNone
                 .Cells(iRow, szTargetColLetter).font.size = 11
                 Select Case cnt
                     Case 0, 3, 6
@@ -899,7 +898,7 @@ Module ModEtcR0501Okinawa
                 End If
                 szTargetColLetter = GetSzCol(szCol, cntTargetCol)  '書き込み対象行のアルファベットを取得する
                 .cells(iRow, szTargetColLetter).Value = szItemLetter
-                .cells(iRow, szTargetColLetter).Font.Underline = -4142
+                .cells(iRow, szTargetColLetter).Font.Underline = xlUnderlineStyleNone
                 .Cells(iRow, szTargetColLetter).font.size = 11
                 Select Case (iNum - (cnt + 1))
                     Case 3, 6, 9

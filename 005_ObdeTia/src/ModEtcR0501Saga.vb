@@ -108,8 +108,8 @@ Module ModEtcR0501Saga
                 End If
                 szItem = ModExcel.getItemData(szFilePath, szKey)
                 .Cells(iRow, "BP") = ModEtc.getJyakunenResult(szItem)
-                ' -4142 is Excel's "no underline" style, applied after each value is written.
-                .Range("BP" & iRow).Font.Underline = -4142
+                ' The underline is cleared after each value is written.
+                .Range("BP" & iRow).Font.Underline = xlUnderlineStyleNone
                 Dim iJyakunenA As Integer = 0
                 Dim iJyakunenB As Integer = 0
                 Dim iJyakunenC As Integer = 0
@@ -124,7 +124,7 @@ Module ModEtcR0501Saga
                 ' string as given and does not convert it to a number.
                 .Range("CW" & iRow).NumberFormatLocal = "@"
                 .Cells(iRow, "CW") = szItem
-                .Range("CW" & iRow).Font.Underline = -4142
+                .Range("CW" & iRow).Font.Underline = xlUnderlineStyleNone
                 If ModMain.bgKani Then
                     szKey = "P4_技術職員数B"
                 Else
@@ -134,7 +134,7 @@ Module ModEtcR0501Saga
                 If IsNumeric(szItem) Then iJyakunenB = CInt(szItem)
                 .Range("ED" & iRow).NumberFormatLocal = "@"
                 .Cells(iRow, "ED") = szItem
-                .Range("ED" & iRow).Font.Underline = -4142
+                .Range("ED" & iRow).Font.Underline = xlUnderlineStyleNone
                 If ModMain.bgKani Then
                     szKey = "P4_JYAKUNENBA"
                 Else
@@ -152,7 +152,7 @@ Module ModEtcR0501Saga
                 End If
                 .Range("FK" & iRow).NumberFormatLocal = "@"
                 .Cells(iRow, "FK") = szItem
-                .Range("FK" & iRow).Font.Underline = -4142
+                .Range("FK" & iRow).Font.Underline = xlUnderlineStyleNone
                 iRow = 33 + igVisual
                 '新規若年技術職員育成
                 If ModMain.bgKani Then
@@ -162,7 +162,7 @@ Module ModEtcR0501Saga
                 End If
                 szItem = ModExcel.getItemData(szFilePath, szKey)
                 .Cells(iRow, "BP") = ModEtc.getJyakunenResult(szItem)
-                .Range("BP" & iRow).Font.Underline = -4142
+                .Range("BP" & iRow).Font.Underline = xlUnderlineStyleNone
                 If ModMain.bgKani Then
                     szKey = "P4_技術職員数C"
                 Else
@@ -172,7 +172,7 @@ Module ModEtcR0501Saga
                 If IsNumeric(szItem) Then iJyakunenC = CInt(szItem)
                 .Range("ED" & iRow).NumberFormatLocal = "@"
                 .Cells(iRow, "ED") = szItem
-                .Range("ED" & iRow).Font.Underline = -4142
+                .Range("ED" & iRow).Font.Underline = xlUnderlineStyleNone
                 If ModMain.bgKani Then
                     szKey = "P4_JYAKUNENCA"
                 Else
@@ -187,7 +187,7 @@ Module ModEtcR0501Saga
                 End If
                 .Range("FK" & iRow).NumberFormatLocal = "@"
                 .Cells(iRow, "FK") = szItem
-                .Range("FK" & iRow).Font.Underline = -4142
+                .Range("FK" & iRow).Font.Underline = xlUnderlineStyleNone
 
                 'ＣＰＤ単位取得数・技能レベル向上者数
                 Dim bAkita As Boolean
@@ -239,7 +239,7 @@ Module ModEtcR0501Saga
                     szItem = szItem.Substring(0, 1)
                 End If
                 .Cells(iRow, "BP") = szItem
-                .Range("BP" & iRow).Font.Underline = -4142
+                .Range("BP" & iRow).Font.Underline = xlUnderlineStyleNone
                 '次世代育成支援
                 iRow = 45 + igVisual
                 szKey = "jisedai"
@@ -248,7 +248,7 @@ Module ModEtcR0501Saga
                     szItem = szItem.Substring(0, 1)
                 End If
                 .Cells(iRow, "BP") = szItem
-                .Range("BP" & iRow).Font.Underline = -4142
+                .Range("BP" & iRow).Font.Underline = xlUnderlineStyleNone
 
                 '青少年雇用促進
                 iRow = 48 + igVisual
@@ -258,7 +258,7 @@ Module ModEtcR0501Saga
                     szItem = szItem.Substring(0, 1)
                 End If
                 .Cells(iRow, "BP") = szItem
-                .Range("BP" & iRow).Font.Underline = -4142
+                .Range("BP" & iRow).Font.Underline = xlUnderlineStyleNone
 
                 '建設キャリアアップシステム
                 iRow = 51 + igVisual
@@ -268,7 +268,7 @@ Module ModEtcR0501Saga
                     szItem = szItem.Substring(0, 1)
                 End If
                 .Cells(iRow, "BP") = szItem
-                .Range("BP" & iRow).Font.Underline = -4142
+                .Range("BP" & iRow).Font.Underline = xlUnderlineStyleNone
 
                 iRow = 56 + igVisual
                 '建設業の営業年数
@@ -651,7 +651,7 @@ Module ModEtcR0501Saga
                 End If
                 szCol2 = ModExcel.GetSzCol(szCol, iCol)
                 .cells(iRow, szCol2).Value = szWk
-                .cells(iRow, szCol2).Font.Underline = -4142
+                .cells(iRow, szCol2).Font.Underline = xlUnderlineStyleNone
                 .Cells(iRow, szCol2).font.size = 11
                 ' A 10-character amount has 9, 6 and 3 characters left after index 0, 3 and 6.
                 ' Those steps are 5 columns wide to form the thousands gaps.
@@ -688,7 +688,7 @@ Module ModEtcR0501Saga
                 End If
                 szCol2 = ModExcel.GetSzCol(szCol, iCol)
                 .cells(iRow, szCol2).Value = szWk
-                .cells(iRow, szCol2).Font.Underline = -4142
+                .cells(iRow, szCol2).Font.Underline = xlUnderlineStyleNone
                 .Cells(iRow, szCol2).font.size = 11
                 ' Counts the characters still to come after this one. When 3, 6 or 9 remain, the
                 ' next cell is 5 columns away instead of 4, leaving a wider gap at each thousands

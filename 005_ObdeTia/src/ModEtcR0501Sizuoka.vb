@@ -149,9 +149,8 @@ Module ModEtcR0501Sizuoka
             End If
             szStr1 = ModExcel.getItemData(szFilePath, szItem)
             objSheet.Cells(irow, "BQ") = getJyakunenResult(szStr1)
-            ' -4142 is Excel's "no underline" value. It clears any underline the template cell
-            ' carries.
-            objSheet.Range("BQ" & irow).Font.Underline = -4142
+            ' This clears any underline the template cell carries.
+            objSheet.Range("BQ" & irow).Font.Underline = xlUnderlineStyleNone
 
             objSheet.Cells(irow, "BQ").font.size = 11
 
@@ -177,7 +176,7 @@ Module ModEtcR0501Sizuoka
             objSheet.Range("CW" & irow).NumberFormatLocal = "@"
             ' The raw string from the file is written, not the parsed count.
             objSheet.Cells(irow, "CW") = szStr1
-            objSheet.Range("CW" & irow).Font.Underline = -4142
+            objSheet.Range("CW" & irow).Font.Underline = xlUnderlineStyleNone
 
             '"　このうち資格者がいる数を具体的に記入してください"
             If bgKani Then
@@ -191,7 +190,7 @@ Module ModEtcR0501Sizuoka
             End If
             objSheet.Range("EE" & irow).NumberFormatLocal = "@"
             objSheet.Cells(irow, "EE") = szStr1
-            objSheet.Range("EE" & irow).Font.Underline = -4142
+            objSheet.Range("EE" & irow).Font.Underline = xlUnderlineStyleNone
 
 
             ' 上が空白なら計算した数をセット
@@ -212,7 +211,7 @@ Module ModEtcR0501Sizuoka
             End If
             objSheet.Range("FL" & irow).NumberFormatLocal = "@"
             objSheet.Cells(irow, "FL") = szStr1
-            objSheet.Range("FL" & irow).Font.Underline = -4142
+            objSheet.Range("FL" & irow).Font.Underline = xlUnderlineStyleNone
 
             '行を一行にした　2014-05-31
 
@@ -227,7 +226,7 @@ Module ModEtcR0501Sizuoka
             End If
             szStr1 = ModExcel.getItemData(szFilePath, szItem)
             objSheet.Cells(irow, "BQ") = getJyakunenResult(szStr1)
-            objSheet.Range("BQ" & irow).Font.Underline = -4142
+            objSheet.Range("BQ" & irow).Font.Underline = xlUnderlineStyleNone
             objSheet.Cells(irow, "BQ").font.size = 11
 
             '技術職員数 -- ここから
@@ -244,7 +243,7 @@ Module ModEtcR0501Sizuoka
             End If
             objSheet.Range("EE" & irow).NumberFormatLocal = "@"
             objSheet.Cells(irow, "EE") = szStr1
-            objSheet.Range("EE" & irow).Font.Underline = -4142
+            objSheet.Range("EE" & irow).Font.Underline = xlUnderlineStyleNone
 
 
             ' 上が空白なら計算した数をセット
@@ -261,14 +260,14 @@ Module ModEtcR0501Sizuoka
                 szStr1 = Math.Floor(iJyakunenC / iJyakunenA * 1000) / 10
                 szStr1 = dispNumKeta(szStr1, 1)
             End If
-            ' Merges this row with the next one and centers the result (-4108 is Excel's center
-            ' alignment). The value is then written into the top-left cell of the merge.
+            ' Merges this row with the next one and centers the result. The value is then written
+            ' into the top-left cell of the merge.
             objSheet.Range("FL" & irow & ":GK" & irow + 1).MergeCells = True
-            objSheet.Cells(irow, "FL").HorizontalAlignment = -4108
+            objSheet.Cells(irow, "FL").HorizontalAlignment = xlCenter
 
             objSheet.Range("FL" & irow).NumberFormatLocal = "@"
             objSheet.Cells(irow, "FL") = szStr1
-            objSheet.Range("FL" & irow).Font.Underline = -4142
+            objSheet.Range("FL" & irow).Font.Underline = xlUnderlineStyleNone
 
             '1.CPD認定状況
             iURow = 0
@@ -324,7 +323,7 @@ Module ModEtcR0501Sizuoka
                 szStr1 = szStr1.Substring(0, 1)
             End If
             objSheet.Cells(irow, "BQ") = szStr1
-            objSheet.Range("BQ" & irow).Font.Underline = -4142
+            objSheet.Range("BQ" & irow).Font.Underline = xlUnderlineStyleNone
             objSheet.Cells(irow, "BQ").font.size = 11
 
             'CPD次世代 - 工事担当者
@@ -336,7 +335,7 @@ Module ModEtcR0501Sizuoka
                 szStr1 = szStr1.Substring(0, 1)
             End If
             objSheet.Cells(irow, "BQ") = szStr1
-            objSheet.Range("BQ" & irow).Font.Underline = -4142
+            objSheet.Range("BQ" & irow).Font.Underline = xlUnderlineStyleNone
             objSheet.Cells(irow, "BQ").font.size = 11
 
             'CPD青少年 - 工事担当者
@@ -348,7 +347,7 @@ Module ModEtcR0501Sizuoka
                 szStr1 = szStr1.Substring(0, 1)
             End If
             objSheet.Cells(irow, "BQ") = szStr1
-            objSheet.Range("BQ" & irow).Font.Underline = -4142
+            objSheet.Range("BQ" & irow).Font.Underline = xlUnderlineStyleNone
             objSheet.Cells(irow, "BQ").font.size = 11
 
             'CPD CCUS - 工事担当者
@@ -360,7 +359,7 @@ Module ModEtcR0501Sizuoka
                 szStr1 = szStr1.Substring(0, 1)
             End If
             objSheet.Cells(irow, "BQ") = szStr1
-            objSheet.Range("BQ" & irow).Font.Underline = -4142
+            objSheet.Range("BQ" & irow).Font.Underline = xlUnderlineStyleNone
             objSheet.Cells(irow, "BQ").font.size = 11
 
             '営業年数
@@ -769,7 +768,7 @@ Module ModEtcR0501Sizuoka
             szCol1 = GetSzCol(szCol, iNumGetu)
 
             sheet.cells(iRow, szCol1).Value = szStr1
-            sheet.cells(iRow, szCol1).Font.Underline = -4142
+            sheet.cells(iRow, szCol1).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(iRow, szCol1).font.size = 11
 
             ' The wider step comes after the 1st, 4th and 7th characters, leaving 9, 6 and 3
@@ -814,7 +813,7 @@ Module ModEtcR0501Sizuoka
 
             szCol1 = GetSzCol(szCol, iNumGetu)
             sheet.cells(iRow, szCol1).Value = szStr1
-            sheet.cells(iRow, szCol1).Font.Underline = -4142
+            sheet.cells(iRow, szCol1).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(iRow, szCol1).font.size = 11
 
             ' The counter counts the digits still to come after this one. When that count is 3, 6

@@ -132,8 +132,7 @@ Module ModEtcR0501Wakayama
             End If
             sItem = ModExcel.getItemData(tmpFolder, szItemName)
             objSheet.Cells(lRow, "BO") = ModEtc.getJyakunenResult(sItem)
-            ' -4142 is Excel's xlUnderlineStyleNone, so the cell shows no underline.
-            objSheet.Range("BO" & lRow).Font.Underline = -4142
+            objSheet.Range("BO" & lRow).Font.Underline = xlUnderlineStyleNone
             objSheet.Cells(lRow, "BO").font.size = 11
             Dim iJyakunen As Integer = 0
             Dim iTyuuken As Integer = 0
@@ -153,7 +152,7 @@ Module ModEtcR0501Wakayama
             ' converting it to a number.
             objSheet.Range("CT" & lRow).NumberFormatLocal = "@"
             objSheet.Cells(lRow, "CT") = sItem
-            objSheet.Range("CT" & lRow).Font.Underline = -4142
+            objSheet.Range("CT" & lRow).Font.Underline = xlUnderlineStyleNone
             If bgKani = True Then
                 szItemName = "P4_技術職員数B"
             Else
@@ -165,7 +164,7 @@ Module ModEtcR0501Wakayama
             End If
             objSheet.Range("EA" & lRow).NumberFormatLocal = "@"
             objSheet.Cells(lRow, "EA") = sItem
-            objSheet.Range("EA" & lRow).Font.Underline = -4142
+            objSheet.Range("EA" & lRow).Font.Underline = xlUnderlineStyleNone
             If (bgKani = True) Then
                 szItemName = "P4_JYAKUNENBA"
             Else
@@ -181,7 +180,7 @@ Module ModEtcR0501Wakayama
             End If
             objSheet.Range("FH" & lRow).NumberFormatLocal = "@"
             objSheet.Cells(lRow, "FH") = sItem
-            objSheet.Range("FH" & lRow).Font.Underline = -4142
+            objSheet.Range("FH" & lRow).Font.Underline = xlUnderlineStyleNone
 
             '新規若年技術職員の育成
             lRow = 32 + iKubun
@@ -192,7 +191,7 @@ Module ModEtcR0501Wakayama
             End If
             sItem = ModExcel.getItemData(tmpFolder, szItemName)
             objSheet.Cells(lRow, "BO") = ModEtc.getJyakunenResult(sItem)
-            objSheet.Range("BO" & lRow).Font.Underline = -4142
+            objSheet.Range("BO" & lRow).Font.Underline = xlUnderlineStyleNone
             objSheet.Cells(lRow, "BO").font.size = 11
             If bgKani = True Then
                 szItemName = "P4_技術職員数C"
@@ -205,7 +204,7 @@ Module ModEtcR0501Wakayama
             End If
             objSheet.Range("EA" & lRow).NumberFormatLocal = "@"
             objSheet.Cells(lRow, "EA") = sItem
-            objSheet.Range("EA" & lRow).Font.Underline = -4142
+            objSheet.Range("EA" & lRow).Font.Underline = xlUnderlineStyleNone
             If (bgKani = True) Then
                 szItemName = "P4_JYAKUNENCA"
             Else
@@ -220,7 +219,7 @@ Module ModEtcR0501Wakayama
             End If
             objSheet.Range("FH" & lRow).NumberFormatLocal = "@"
             objSheet.Cells(lRow, "FH") = sItem
-            objSheet.Range("FH" & lRow).Font.Underline = -4142
+            objSheet.Range("FH" & lRow).Font.Underline = xlUnderlineStyleNone
 
             iKubun = 0
             'CPD対象事業者名(単位)
@@ -271,7 +270,7 @@ Module ModEtcR0501Wakayama
             ' Only the first character of the item goes into the cell.
             If (sItem.Length > 1) Then sItem = sItem.Substring(0, 1)
             objSheet.Cells(lRow, "BO") = sItem
-            objSheet.Range("BO" & lRow).Font.Underline = -4142
+            objSheet.Range("BO" & lRow).Font.Underline = xlUnderlineStyleNone
             objSheet.Cells(lRow, "BO").font.size = 11
 
             '次世代育成支援推進法に基づく認定基準
@@ -280,7 +279,7 @@ Module ModEtcR0501Wakayama
             sItem = ModExcel.getItemData(tmpFolder, szItemName)
             If (sItem.Length > 1) Then sItem = sItem.Substring(0, 1)
             objSheet.Cells(lRow, "BO") = sItem
-            objSheet.Range("BO" & lRow).Font.Underline = -4142
+            objSheet.Range("BO" & lRow).Font.Underline = xlUnderlineStyleNone
             objSheet.Cells(lRow, "BO").font.size = 11
 
             '青少年の雇用の促進等に関する法律に基づく認定基準
@@ -289,7 +288,7 @@ Module ModEtcR0501Wakayama
             sItem = ModExcel.getItemData(tmpFolder, szItemName)
             If (sItem.Length > 1) Then sItem = sItem.Substring(0, 1)
             objSheet.Cells(lRow, "BO") = sItem
-            objSheet.Range("BO" & lRow).Font.Underline = -4142
+            objSheet.Range("BO" & lRow).Font.Underline = xlUnderlineStyleNone
             objSheet.Cells(lRow, "BO").font.size = 11
 
             '若者の採用・育成に積極的で若者雇用を支援する建設企業
@@ -298,7 +297,7 @@ Module ModEtcR0501Wakayama
             sItem = ModExcel.getItemData(tmpFolder, szItemName)
             If (sItem.Length > 1) Then sItem = sItem.Substring(0, 1)
             objSheet.Cells(lRow, "BO") = sItem
-            objSheet.Range("BO" & lRow).Font.Underline = -4142
+            objSheet.Range("BO" & lRow).Font.Underline = xlUnderlineStyleNone
             objSheet.Cells(lRow, "BO").font.size = 11
 
             '営業年数
@@ -679,7 +678,7 @@ Module ModEtcR0501Wakayama
                 '1文字セット
                 sRef = GetSzCol(szCol, iCol)
                 .cells(iRow, sRef).Value = str1
-                .cells(iRow, sRef).Font.Underline = -4142
+                .cells(iRow, sRef).Font.Underline = xlUnderlineStyleNone
                 .Cells(iRow, sRef).font.size = 11
 
                 ' After characters 0, 3 and 6 the column advances 5 instead of 4, so a
@@ -720,7 +719,7 @@ Module ModEtcR0501Wakayama
                 '1文字セット
                 sRef = GetSzCol(szCol, iCol)
                 .cells(iRow, sRef).Value = str1
-                .cells(iRow, sRef).Font.Underline = -4142
+                .cells(iRow, sRef).Font.Underline = xlUnderlineStyleNone
                 .Cells(iRow, sRef).font.size = 11
 
                 ' The step depends on how many characters remain, so the wider gap always falls

@@ -9,9 +9,9 @@ Module ModEtcR0501Yamaguchi
         ' delegate return here, before the temp file is checked.
         szgSheetNameOrg = "様式第二十五号の十一・別紙三"
         Select Case igSeibikyoku
-            Case 1
+            Case SEIBIKYOKU_KKS
                 szgSheetNameOrg = "別紙三"
-            Case 2
+            Case SEIBIKYOKU_CHIHO
                 Select Case szgTodo
                     Case "関東地方"
                         szgSheetNameOrg = "様式第二十五号の十一・別紙三"
@@ -24,7 +24,7 @@ Module ModEtcR0501Yamaguchi
                     Case "九州地方"
                         szgSheetNameOrg = "別紙3"
                 End Select
-            Case 3
+            Case SEIBIKYOKU_TODO
                 Select Case szgTodo
                     Case "北海道"
                         FenvovexEtcExOutH27Hokkaido(objExcel, bVisible)
@@ -177,8 +177,7 @@ Module ModEtcR0501Yamaguchi
             If bgKani Then szItem = "P4_若年技術職員継続的育成" Else szItem = "jyakunenkeizoku"
             szWareki = getItemData(tempTxt, szItem)
             sheet.Cells(iRow, "BS") = getJyakunenResult(szWareki)
-            ' -4142 is Excel's xlUnderlineStyleNone and removes any underline on the cell.
-            sheet.Range("BS" & iRow).Font.Underline = -4142
+            sheet.Range("BS" & iRow).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(iRow, "BS").font.size = 11
 
             Dim iSekisan As Integer = 0
@@ -193,14 +192,14 @@ Module ModEtcR0501Yamaguchi
             ' converting it to a number.
             sheet.Range("CZ" & iRow).NumberFormatLocal = "@"
             sheet.Cells(iRow, "CZ") = szWareki
-            sheet.Range("CZ" & iRow).Font.Underline = -4142
+            sheet.Range("CZ" & iRow).Font.Underline = xlUnderlineStyleNone
 
             If bgKani Then szItem = "P4_技術職員数B" Else szItem = "jyakunenB"
             szWareki = getItemData(tempTxt, szItem)
             If IsNumeric(szWareki) Then kisai = CInt(szWareki)
             sheet.Range("EG" & iRow).NumberFormatLocal = "@"
             sheet.Cells(iRow, "EG") = szWareki
-            sheet.Range("EG" & iRow).Font.Underline = -4142
+            sheet.Range("EG" & iRow).Font.Underline = xlUnderlineStyleNone
 
             If bgKani Then szItem = "P4_JYAKUNENBA" Else szItem = "jyakunenBA"
             szWareki = getItemData(tempTxt, szItem)
@@ -213,13 +212,13 @@ Module ModEtcR0501Yamaguchi
             End If
             sheet.Range("FN" & iRow).NumberFormatLocal = "@"
             sheet.Cells(iRow, "FN") = szWareki
-            sheet.Range("FN" & iRow).Font.Underline = -4142
+            sheet.Range("FN" & iRow).Font.Underline = xlUnderlineStyleNone
 
             iRow = 34 + j
             If bgKani Then szItem = "P4_新規若年技術職員育成" Else szItem = "jyakunensinki"
             szWareki = getItemData(tempTxt, szItem)
             sheet.Cells(iRow, "BS") = getJyakunenResult(szWareki)
-            sheet.Range("BS" & iRow).Font.Underline = -4142
+            sheet.Range("BS" & iRow).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(iRow, "BS").font.size = 11
 
             If bgKani Then szItem = "P4_技術職員数C" Else szItem = "jyakunenC"
@@ -227,7 +226,7 @@ Module ModEtcR0501Yamaguchi
             If IsNumeric(szWareki) Then kisai2 = CInt(szWareki)
             sheet.Range("EG" & iRow).NumberFormatLocal = "@"
             sheet.Cells(iRow, "EG") = szWareki
-            sheet.Range("EG" & iRow).Font.Underline = -4142
+            sheet.Range("EG" & iRow).Font.Underline = xlUnderlineStyleNone
 
             If bgKani Then szItem = "P4_JYAKUNENCA" Else szItem = "jyakunenCA"
             szWareki = getItemData(tempTxt, szItem)
@@ -239,7 +238,7 @@ Module ModEtcR0501Yamaguchi
             End If
             sheet.Range("FN" & iRow).NumberFormatLocal = "@"
             sheet.Cells(iRow, "FN") = szWareki
-            sheet.Range("FN" & iRow).Font.Underline = -4142
+            sheet.Range("FN" & iRow).Font.Underline = xlUnderlineStyleNone
 
             ' Resetting j makes rows 37 onward the same for every prefecture, including the one
             ' that was shifted.
@@ -286,7 +285,7 @@ Module ModEtcR0501Yamaguchi
             ' Only the first character of the value is written to the cell.
             If szWareki.Length > 1 Then szWareki = szWareki.Substring(0, 1)
             sheet.Cells(iRow, "BS") = szWareki
-            sheet.Range("BS" & iRow).Font.Underline = -4142
+            sheet.Range("BS" & iRow).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(iRow, "BS").font.size = 11
 
             iRow = 46 + j
@@ -296,7 +295,7 @@ Module ModEtcR0501Yamaguchi
             szWareki = getItemData(tempTxt, szItem)
             If szWareki.Length > 1 Then szWareki = szWareki.Substring(0, 1)
             sheet.Cells(iRow, "BS") = szWareki
-            sheet.Range("BS" & iRow).Font.Underline = -4142
+            sheet.Range("BS" & iRow).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(iRow, "BS").font.size = 11
 
             iRow = 49 + j
@@ -304,7 +303,7 @@ Module ModEtcR0501Yamaguchi
             szWareki = getItemData(tempTxt, szItem)
             If szWareki.Length > 1 Then szWareki = szWareki.Substring(0, 1)
             sheet.Cells(iRow, "BS") = szWareki
-            sheet.Range("BS" & iRow).Font.Underline = -4142
+            sheet.Range("BS" & iRow).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(iRow, "BS").font.size = 11
 
             iRow = 52 + j
@@ -312,7 +311,7 @@ Module ModEtcR0501Yamaguchi
             szWareki = getItemData(tempTxt, szItem)
             If szWareki.Length > 1 Then szWareki = szWareki.Substring(0, 1)
             sheet.Cells(iRow, "BS") = szWareki
-            sheet.Range("BS" & iRow).Font.Underline = -4142
+            sheet.Range("BS" & iRow).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(iRow, "BS").font.size = 11
 
             iRow = 58 + j
@@ -614,7 +613,7 @@ Module ModEtcR0501Yamaguchi
                 End If
                 sc = GetSzCol(szCol, iCntCol)
                 .cells(iRow, sc).Value = c
-                .cells(iRow, sc).Font.Underline = -4142
+                .cells(iRow, sc).Font.Underline = xlUnderlineStyleNone
                 .Cells(iRow, sc).font.size = 11
                 ' This matches SetStrColNum with iNum 10: the digits at i = 0, 3 and 6 have 9, 6
                 ' and 3 digits after them, giving offsets 0, 5, 9, 13, 18, 22, 26, 31, 35, 39.
@@ -645,7 +644,7 @@ Module ModEtcR0501Yamaguchi
                 End If
                 sc = GetSzCol(szCol, iCntCol)
                 .cells(iRow, sc).Value = c
-                .cells(iRow, sc).Font.Underline = -4142
+                .cells(iRow, sc).Font.Underline = xlUnderlineStyleNone
                 .Cells(iRow, sc).font.size = 11
                 ' Columns advance by 4 per digit and by 5 after a digit with 3, 6 or 9 digits
                 ' still to its right, leaving a gap at each thousands boundary. For iNum 8 the

@@ -386,9 +386,8 @@ Module ModEtcSaga
                 End If
                 szgInputData = ModExcel.getItemData(szTemp, szItem)
                 objSheet.Cells(iRow, "BP") = getJyakunenResult(szgInputData)
-                ' The value -4142 is Excel's constant for no underline, so any underline from the
-                ' template is removed.
-                objSheet.Range("BP" & iRow).Font.Underline = -4142
+                ' Any underline from the template is removed.
+                objSheet.Range("BP" & iRow).Font.Underline = xlUnderlineStyleNone
                 objSheet.Cells(iRow, "BP").font.size = 11
                 'Version.10.53 直近年度
                 Dim iJyakunenA As Integer = 0
@@ -411,7 +410,7 @@ Module ModEtcSaga
                 ' the string exactly as read instead of turning it into a number.
                 objSheet.Range("CW" & iRow).NumberFormatLocal = "@"
                 objSheet.Cells(iRow, "CW") = szgInputData
-                objSheet.Range("CW" & iRow).Font.Underline = -4142
+                objSheet.Range("CW" & iRow).Font.Underline = xlUnderlineStyleNone
 
                 If bgKani Then
                     szItem = "P4_技術職員数B"
@@ -424,7 +423,7 @@ Module ModEtcSaga
                 End If
                 objSheet.Range("ED" & iRow).NumberFormatLocal = "@"
                 objSheet.Cells(iRow, "ED") = szgInputData
-                objSheet.Range("ED" & iRow).Font.Underline = -4142
+                objSheet.Range("ED" & iRow).Font.Underline = xlUnderlineStyleNone
 
                 If bgKani Then
                     szItem = "P4_JYAKUNENBA"
@@ -443,7 +442,7 @@ Module ModEtcSaga
 
                 objSheet.Range("FK" & iRow).NumberFormatLocal = "@"
                 objSheet.Cells(iRow, "FK") = szgInputData
-                objSheet.Range("FK" & iRow).Font.Underline = -4142
+                objSheet.Range("FK" & iRow).Font.Underline = xlUnderlineStyleNone
                 'End Version.10.53 直近年度
                 '9.(17)新規若年技術職員の育成及び確保　先々年度
                 iRow = 96 + iColAdd
@@ -455,7 +454,7 @@ Module ModEtcSaga
 
                 szgInputData = ModExcel.getItemData(szTemp, szItem)
                 objSheet.Cells(iRow, "BP") = getJyakunenResult(szgInputData)
-                objSheet.Range("BP" & iRow).Font.Underline = -4142
+                objSheet.Range("BP" & iRow).Font.Underline = xlUnderlineStyleNone
                 objSheet.Cells(iRow, "BP").font.size = 11
                 'Version.10.53 先々年度
                 If bgKani Then
@@ -469,7 +468,7 @@ Module ModEtcSaga
                 End If
                 objSheet.Range("ED" & iRow).NumberFormatLocal = "@"
                 objSheet.Cells(iRow, "ED") = szgInputData
-                objSheet.Range("ED" & iRow).Font.Underline = -4142
+                objSheet.Range("ED" & iRow).Font.Underline = xlUnderlineStyleNone
 
                 If bgKani Then
                     szItem = "P4_JYAKUNENCA"
@@ -486,7 +485,7 @@ Module ModEtcSaga
 
                 objSheet.Range("FK" & iRow).NumberFormatLocal = "@"
                 objSheet.Cells(iRow, "FK") = szgInputData
-                objSheet.Range("FK" & iRow).Font.Underline = -4142
+                objSheet.Range("FK" & iRow).Font.Underline = xlUnderlineStyleNone
                 'End Version.10.53 先々年度
 
                 iColAdd = 0
@@ -635,7 +634,7 @@ Module ModEtcSaga
                     End If
                     szOutCol = GetSzCol(szCol, iColAdd)
                     .cells(iRow, szOutCol).Value = szChar
-                    .cells(iRow, szOutCol).Font.Underline = -4142
+                    .cells(iRow, szOutCol).Font.Underline = xlUnderlineStyleNone
                     .Cells(iRow, szOutCol).font.size = 11
                     '桁の区切りでは次の列を広めに取る
                     Select Case i
@@ -680,7 +679,7 @@ Module ModEtcSaga
                     End If
                     szOutCol = GetSzCol(szCol, iColAdd)
                     .cells(iRow, szOutCol).Value = szChar
-                    .cells(iRow, szOutCol).Font.Underline = -4142
+                    .cells(iRow, szOutCol).Font.Underline = xlUnderlineStyleNone
                     .Cells(iRow, szOutCol).font.size = 11
                     '桁の区切りでは次の列を広めに取る
                     Select Case iNum - (i + 1)

@@ -136,9 +136,8 @@ Module ModGinouMeibo
                     '和暦で出力されるよう設定
                     .cells(3, "H") = ""
                     ' The text format "@" keeps Excel from reparsing the era string as a date.
-                    ' -4152 is right alignment.
                     .Range("G3").NumberFormatLocal = "@"
-                    .Range("G3").HorizontalAlignment = -4152
+                    .Range("G3").HorizontalAlignment = xlRight
                     .cells(3, "G") = sTmpDay
 
 
@@ -165,26 +164,25 @@ Module ModGinouMeibo
                         szValue = "r" & kensaku & "c2"
                         szValue = getItemData(szFnameSjis, szValue)
                         .Cells(iRow, "D") = szValue
-                        ' -4131 is left alignment and -4108 is centre alignment.
-                        .Range("D" & iRow).HorizontalAlignment = -4131
+                        .Range("D" & iRow).HorizontalAlignment = xlLeft
 
                         ' D
                         szValue = "r" & kensaku & "c3"
                         szValue = getItemData(szFnameSjis, szValue)
                         .Cells(iRow, "E") = szValue
-                        .Range("E" & iRow).HorizontalAlignment = -4131
+                        .Range("E" & iRow).HorizontalAlignment = xlLeft
 
                         ' E
                         szValue = "r" & kensaku & "c4"
                         szValue = getItemData(szFnameSjis, szValue)
                         .Cells(iRow, "F") = szValue
-                        .Range("F" & iRow).HorizontalAlignment = -4108
+                        .Range("F" & iRow).HorizontalAlignment = xlCenter
 
                         ' F
                         szValue = "r" & kensaku & "c5"
                         szValue = getItemData(szFnameSjis, szValue)
                         .Cells(iRow, "G") = szValue
-                        .Range("G" & iRow).HorizontalAlignment = -4108
+                        .Range("G" & iRow).HorizontalAlignment = xlCenter
 
                         iRow = iRow + 1
                         kensaku = kensaku + 1

@@ -46,7 +46,7 @@ Module ModIniFile
         If IsNumeric(szWork) Then
             igSeibikyoku = CInt(szWork)
         Else
-            igSeibikyoku = 3
+            igSeibikyoku = SEIBIKYOKU_TODO
         End If
 
         '■法人No
@@ -77,7 +77,7 @@ Module ModIniFile
         If IsNumeric(szWork) Then
             igKaiseiNendo = CInt(szWork)
         Else
-            igKaiseiNendo = 9
+            igKaiseiNendo = KAISEINENDO_H27
         End If
 
         ' The output extension follows the source template, so "a.xls" gives ".xls". Without a

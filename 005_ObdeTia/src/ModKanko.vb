@@ -51,15 +51,15 @@ Module ModKanko
 		
 		szgSheetNameOrg = "工事種類別（元請）完成工事高"
 		Select Case ModMain.igSeibikyoku
-			Case 1 '北海道
+			Case SEIBIKYOKU_KKS '北海道
 				szgSheetNameOrg = "別紙一"
-			Case 2 '東北地方
+			Case SEIBIKYOKU_CHIHO '東北地方
 				Select Case ModMain.szgTodo
 					Case "中部地方"
 						szgSheetNameOrg = "別紙一　工事種別（元請）完成工事高"
 				End Select
 				
-			Case 3 '都道府県
+			Case SEIBIKYOKU_TODO '都道府県
 				Select Case ModMain.szgTodo
 					Case "群馬県"
 						szgSheetNameOrg = "様式第二十五号の十四別紙一"
@@ -413,7 +413,7 @@ Page_Top:
 					' layout.
 					objWs.Range("A84:GD85").MergeCells = False
 					objWs.Range("A84:CS85").MergeCells = True
-					objWs.Range("A84").HorizontalAlignment = -4152 'xlRight
+					objWs.Range("A84").HorizontalAlignment = xlRight
 					objWs.Range("A84").Value = "契約後ＶＥに係る完成工事高の評価の特例"
 					
 					objWs.Range("CT84:DC85").MergeCells = True
@@ -431,7 +431,7 @@ Page_Top:
 					objWs.Range("DZ84:ED85").MergeCells = True
 					objWs.Range("DZ84").Value = "無"
 					objWs.Range("EE84:GD85").MergeCells = True
-					objWs.Range("EE84").HorizontalAlignment = -4131 'xlLeft
+					objWs.Range("EE84").HorizontalAlignment = xlLeft
 					objWs.Range("EE84").Value = "）"
 			End Select
 			
@@ -492,7 +492,7 @@ Page_Top:
 										Dim lrowx As Long
 										lrowx = iDataOffset + 5 + iPActiveEoP
 										objWs.Range("B" & CStr(lrowx) & ":U" & CStr(lrowx + 2)).MergeCells = True
-										objWs.Range("B" & CStr(lrowx)).HorizontalAlignment = -4108 'xlCenter
+										objWs.Range("B" & CStr(lrowx)).HorizontalAlignment = xlCenter
 										objWs.Cells(lrowx, "B") = szData & "工事"
 										objWs.Range("B" & CStr(lrowx)).WrapText = True
 									Else
@@ -833,7 +833,7 @@ Exit_Prog:
 		' A circle is drawn only when bgPrintImage is set. Fill transparency 1 keeps the circled
 		' text visible, and the global counter gives each shape a unique KCSHAPE name.
 		If ModMain.bgPrintImage Then
-			With sheet.Shapes.AddShape(9, x1, y1, 25, 25) 'msoShapeOval=9 net版では変数にしないとエラーになった
+			With sheet.Shapes.AddShape(msoShapeOval, x1, y1, 25, 25)
 				.Line.ForeColor.RGB = RGB(0, 0, 0) 'excel97版では、colorプロパティ
 				.Fill.Transparency = 1
 				.Name = "KCSHAPE" & Trim(Str(ModMain.igKousinShpNum + 1))

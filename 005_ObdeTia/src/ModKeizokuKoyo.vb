@@ -142,8 +142,7 @@ Module ModKeizokuKoyo
                         szSheetBuf = getItemData(szFname, "sinDaiName")
                         .Cells(15, "AR") = szSheetBuf
 
-                        ' -4131 is Excel's left alignment.
-                        .Cells(15, "AR").HorizontalAlignment = -4131
+                        .Cells(15, "AR").HorizontalAlignment = xlLeft
 
                         iRow = 19
                         For idx2 As Integer = 0 To 19

@@ -206,8 +206,7 @@ Module ModKiboChibaH28
                         .Cells(16, "DG") = szItemData
                         szItemData = getItemData(szFnameSjis, "dairiName")
                         .Cells(17, "DG") = szItemData
-                        ' -4131 is Excel's xlLeft.
-                        .Cells(17, "DG").HorizontalAlignment = -4131
+                        .Cells(17, "DG").HorizontalAlignment = xlLeft
                     Case Else
                         szItemData = getItemData(szFnameSjis, "dairiAdr")
                         .Cells(18, "DG") = szItemData
@@ -223,7 +222,7 @@ Module ModKiboChibaH28
                 .Cells(21, "DG") = szItemData
                 szItemData = getItemData(szFnameSjis, "sinDaiName")
                 .Cells(22, "DG") = szItemData
-                .Cells(22, "DG").HorizontalAlignment = -4131
+                .Cells(22, "DG").HorizontalAlignment = xlLeft
 
                 szItemData = getItemData(szFnameSjis, "KNOcode0")
                 ' Padding keeps the code right-aligned in its two cells, e.g. "5" becomes "05".
@@ -508,13 +507,12 @@ Module ModKiboChibaH28
                 .range("B" & 154 + iAdd & ":CP" & 158 + iAdd).Merge()
                 ' <br> markers become line breaks inside the merged five-row area.
                 .cells(154 + iAdd, "B").Value = szItemData.Replace("<br>", vbCrLf)
-                ' -4108 is Excel's xlCenter.
-                .range("B" & 154 + iAdd).HorizontalAlignment = -4108
+                .range("B" & 154 + iAdd).HorizontalAlignment = xlCenter
 
                 szItemData = getItemData(szFnameSjis, "saisinRiyu")
                 .range("CQ" & 154 + iAdd & ":GE" & 158 + iAdd).Merge()
                 .cells(154 + iAdd, "CQ").Value = szItemData.Replace("<br>", vbCrLf)
-                .range("CQ" & 154 + iAdd).HorizontalAlignment = -4108
+                .range("CQ" & 154 + iAdd).HorizontalAlignment = xlCenter
 
                 ' These prefectures put the contact rows at 169 and 171, shifted by iAdd. 奈良県 uses
                 ' fixed rows 168 and 171, and every other prefecture uses rows 167 and 169.

@@ -173,8 +173,7 @@ Module ModKiboH2811Aomori
 
                         szdata = ModExcel.getItemData(szFnameSjis, "sinDaiName")
                         .Cells(22, "DG") = szdata
-                        ' -4131 is Excel's left alignment.
-                        .Cells(22, "DG").HorizontalAlignment = -4131
+                        .Cells(22, "DG").HorizontalAlignment = xlLeft
 
                 End Select
 
@@ -527,14 +526,13 @@ Module ModKiboH2811Aomori
                 .range("A" + CStr(153 + minus) + ":CO" + CStr(157 + minus)).Merge()
                 ' "<br>" in the saved text becomes a line break inside the merged cell.
                 .cells(153 + minus, "A").Value = szdata.Replace("<br>", vbNewLine)
-                ' -4108 is Excel's centre alignment.
-                .range("A" + CStr(153 + minus)).HorizontalAlignment = -4108
+                .range("A" + CStr(153 + minus)).HorizontalAlignment = xlCenter
 
                 '最新の審査欄参考日付
                 szdata = ModExcel.getItemData(szFnameSjis, "saisinRiyu")
                 .range("CP" + CStr(153 + minus) + ":GD" + CStr(157 + minus)).Merge()
                 .cells(153 + minus, "CP").Value = szdata.Replace("<br>", vbNewLine)
-                .range("CP" + CStr(153 + minus)).HorizontalAlignment = -4108
+                .range("CP" + CStr(153 + minus)).HorizontalAlignment = xlCenter
 
                 ' The only difference is the FAX cell: Aomori uses V174, the others Y172.
                 Select Case szgTodo

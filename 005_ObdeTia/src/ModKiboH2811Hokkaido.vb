@@ -160,8 +160,7 @@ Module ModKiboH2811Hokkaido
                 .Cells(21, "DF") = szFvalue
                 szFvalue = getItemData(szFsrc, "sinDaiName")
                 .Cells(22, "DF") = szFvalue
-                ' -4131 is Excel's left alignment.
-                .Cells(22, "DF").HorizontalAlignment = -4131
+                .Cells(22, "DF").HorizontalAlignment = xlLeft
 
                 ' Zero-padded to two digits, e.g. "5" becomes "05", then written one digit per box
                 ' 4 columns apart from BH.
@@ -464,16 +463,15 @@ Label_KANI_SKIP:
                             .cells(iTuchiRow + 0 + iReti, "CP").Value = szFvalue
                         End If
                         szFvalue = getItemData(szFsrc, "saisin")
-                        ' Each area is merged before writing. <br> becomes a line break, and -4108
-                        ' is Excel's centre alignment.
+                        ' Each area is merged before writing. <br> becomes a line break.
                         .range("A" & (153 + iReti) & ":CO" & (157 + iReti)).Merge()
                         .cells(153 + iReti, "A").Value = szFvalue.Replace("<br>", vbNewLine)
-                        .range("A" & (153 + iReti)).HorizontalAlignment = -4108
+                        .range("A" & (153 + iReti)).HorizontalAlignment = xlCenter
 
                         szFvalue = getItemData(szFsrc, "saisinRiyu")
                         .range("CP" & (153 + iReti) & ":GD" & (157 + iReti)).Merge()
                         .cells(153 + iReti, "CP").Value = szFvalue.Replace("<br>", vbNewLine)
-                        .range("CP" & (153 + iReti)).HorizontalAlignment = -4108
+                        .range("CP" & (153 + iReti)).HorizontalAlignment = xlCenter
                 End Select
 
 

@@ -168,8 +168,7 @@ Module ModKiboH2811Nara
             xlsWksheet.Cells(21, "DG") = str
             str = getItemData(szFnameSjis, "sinDaiName")
             xlsWksheet.Cells(22, "DG") = str
-            ' -4131 is Excel's left alignment constant.
-            xlsWksheet.Cells(22, "DG").HorizontalAlignment = -4131
+            xlsWksheet.Cells(22, "DG").HorizontalAlignment = xlLeft
 
             str = getItemData(szFnameSjis, "KNOcode0")
             ' Padded to two digits so a one-digit code fills both boxes, e.g. "5" becomes "05".
@@ -451,16 +450,15 @@ Module ModKiboH2811Nara
             End If
 
             str = getItemData(szFnameSjis, "saisin")
-            ' "<br>" in the data becomes a line break inside the merged five-row block. -4108 is
-            ' Excel's centre alignment.
+            ' "<br>" in the data becomes a line break inside the merged five-row block.
             xlsWksheet.range("B" & (155 + i) & ":" & "CP" & (159 + i)).Merge
             xlsWksheet.cells(155 + i, "B").Value = str.Replace("<br>", vbCrLf)
-            xlsWksheet.range("B" & (155 + i)).HorizontalAlignment = -4108
+            xlsWksheet.range("B" & (155 + i)).HorizontalAlignment = xlCenter
 
             str = getItemData(szFnameSjis, "saisinRiyu")
             xlsWksheet.range("CQ" & (155 + i) & ":" & "GE" & (159 + i)).Merge
             xlsWksheet.cells(155 + i, "CQ").Value = str.Replace("<br>", vbCrLf)
-            xlsWksheet.range("CQ" & (155 + i)).HorizontalAlignment = -4108
+            xlsWksheet.range("CQ" & (155 + i)).HorizontalAlignment = xlCenter
 
             Select Case szgTodo
                 Case Else

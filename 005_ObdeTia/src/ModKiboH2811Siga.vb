@@ -180,8 +180,7 @@ Module ModKiboH2811Siga
                 .Cells(21, "DG") = szItemData
                 szItemData = ModExcel.getItemData(szFnameSjisTmp, "sinDaiName")
                 .Cells(22, "DG") = szItemData
-                ' -4131 is Excel's left alignment.
-                .Cells(22, "DG").HorizontalAlignment = -4131  '左詰
+                .Cells(22, "DG").HorizontalAlignment = xlLeft  '左詰
 
                 '建設業法登録 一　組
                 szItemData = ModExcel.getItemData(szFnameSjisTmp, "KNOcode0")
@@ -513,16 +512,16 @@ Module ModKiboH2811Siga
                 szItemData = ModExcel.getItemData(szFnameSjisTmp, "saisin")
 
                 ' <br> markers from the data file become line breaks inside the five-row merged
-                ' block. -4108 is Excel's centre alignment.
+                ' block.
                 .range("B" & CStr(155 + iKogoshaNum) & ":CP" & CStr(159 + iKogoshaNum)).Merge()
                 .cells(155 + iKogoshaNum, "B").Value = szItemData.Replace("<br>", vbNewLine)   '改行
-                .range("B" & CStr(155 + iKogoshaNum)).HorizontalAlignment = -4108 '中央
+                .range("B" & CStr(155 + iKogoshaNum)).HorizontalAlignment = xlCenter '中央
 
                 szItemData = ModExcel.getItemData(szFnameSjisTmp, "saisinRiyu")
 
                 .range("CQ" & CStr(155 + iKogoshaNum) & ":GE" & CStr(159 + iKogoshaNum)).Merge()
                 .cells(155 + iKogoshaNum, "CQ").Value = szItemData.Replace("<br>", vbNewLine)   '改行
-                .range("CQ" & CStr(155 + iKogoshaNum)).HorizontalAlignment = -4108 '中央
+                .range("CQ" & CStr(155 + iKogoshaNum)).HorizontalAlignment = xlCenter '中央
 
                 Select Case szgTodo
 

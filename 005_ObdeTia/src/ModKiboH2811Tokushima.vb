@@ -185,7 +185,7 @@ Module ModKiboH2811Tokushima
                 .Cells(21, "DF") = szText
                 szText = getItemData(szFnameSjis, "sinDaiName")
                 .Cells(22, "DF") = szText
-                .Cells(22, "DF").HorizontalAlignment = -4131  '左揃え
+                .Cells(22, "DF").HorizontalAlignment = xlLeft  '左揃え
 
                 '================================================================================
 
@@ -500,11 +500,11 @@ Module ModKiboH2811Tokushima
                 ' "<br>" in the source text marks line breaks. It becomes CRLF so the merged block
                 ' shows separate lines.
                 .cells(154 + k, "A").Value = szText.Replace("<br>", vbCrLf)
-                .range("A" & 154 + k).HorizontalAlignment = -4108 ' 中央寄せ
+                .range("A" & 154 + k).HorizontalAlignment = xlCenter ' 中央寄せ
                 szText = getItemData(szFnameSjis, "saisinRiyu")
                 .range("CP" & 154 + k & ":GD" & 158 + k).Merge()
                 .cells(154 + k, "CP").Value = szText.Replace("<br>", vbCrLf)
-                .range("CP" & 154 + k).HorizontalAlignment = -4108 '中央寄せ
+                .range("CP" & 154 + k).HorizontalAlignment = xlCenter '中央寄せ
 
                 ' 20180304  PDF場合   Select Case szgTodo で
 

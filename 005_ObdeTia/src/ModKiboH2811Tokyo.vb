@@ -182,8 +182,7 @@ Module ModKiboH2811Tokyo
                     sheet.Cells(16, "DG") = szWk
                     szWk = ModExcel.getItemData(szFnameSjis, "dairiName")
                     sheet.Cells(17, "DG") = szWk
-                    ' -4131 is Excel's xlLeft constant.
-                    sheet.Cells(17, "DG").HorizontalAlignment = -4131
+                    sheet.Cells(17, "DG").HorizontalAlignment = xlLeft
                 Case Else
                     szWk = ModExcel.getItemData(szFnameSjis, "dairiAdr")
                     sheet.Cells(17, "DG") = szWk
@@ -197,7 +196,7 @@ Module ModKiboH2811Tokyo
             sheet.Cells(21, "DG") = szWk
             szWk = ModExcel.getItemData(szFnameSjis, "sinDaiName")
             sheet.Cells(22, "DG") = szWk
-            sheet.Cells(22, "DG").HorizontalAlignment = -4131
+            sheet.Cells(22, "DG").HorizontalAlignment = xlLeft
             '経営事項
             szWk = ModExcel.getItemData(szFnameSjis, "KNOcode0")
             ' Pads to two characters with leading zeros, so "5" fills the boxes as 0 and 5.
@@ -456,15 +455,14 @@ Module ModKiboH2811Tokyo
                 "B" & CStr(155 + ri) & _
                 ":CP" & CStr(159 + ri)).Merge()
             sheet.cells(155 + ri, "B").Value = szWk.Replace("<br>", vbCrLf)
-            ' -4108 is Excel's xlCenter constant. The merged 5-row block holds multi-line text,
-            ' with "<br>" turned into line breaks.
-            sheet.range("B" & CStr(155 + ri)).HorizontalAlignment = -4108
+            ' The merged 5-row block holds multi-line text, with "<br>" turned into line breaks.
+            sheet.range("B" & CStr(155 + ri)).HorizontalAlignment = xlCenter
             szWk = ModExcel.getItemData(szFnameSjis, "saisinRiyu")
             Call sheet.range( _
                 "CQ" & CStr(155 + ri) & _
                 ":GE" & CStr(159 + ri)).Merge()
             sheet.cells(155 + ri, "CQ").Value = szWk.Replace("<br>", vbCrLf)
-            sheet.range("CQ" & CStr(155 + ri)).HorizontalAlignment = -4108
+            sheet.range("CQ" & CStr(155 + ri)).HorizontalAlignment = xlCenter
             Select Case szgTodo
                 ' The 愛知県 template's cells are written directly without merging, at slightly
                 ' different columns.

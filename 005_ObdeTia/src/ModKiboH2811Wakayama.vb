@@ -405,12 +405,11 @@ Module ModKiboH2811Wakayama
                 Call .range("B" & 155 + iShift & ":" & "CP" & 159 + iShift).Merge
                 ' "<br>" in the item data becomes a line break inside the merged cell.
                 .cells(155 + iShift, "B").Value = szItemData.Replace("<br>", vbCrLf)
-                ' -4108 is Excel's xlCenter constant.
-                .range("B" & 155 + iShift).HorizontalAlignment = -4108
+                .range("B" & 155 + iShift).HorizontalAlignment = xlCenter
                 szItemData = ModExcel.getItemData(szFnameSjis, "saisinRiyu")
                 Call .range("CQ" & 155 + iShift & ":" & "GE" & 159 + iShift).Merge
                 .cells(155 + iShift, "CQ").Value = szItemData.Replace("<br>", vbCrLf)
-                .range("CQ" & 155 + iShift).HorizontalAlignment = -4108
+                .range("CQ" & 155 + iShift).HorizontalAlignment = xlCenter
                 ' The 和歌山県 template has its contact cells at rows 169 and 171 with no merging.
                 ' Other templates get merged cells at rows 170 and 172.
                 Select Case szgTodo

@@ -189,8 +189,7 @@ Module ModKiboR0105Kks
                     sheet.Cells(16, "DG") = szKey
                     szKey = GetItemData(szFNameSjis, "dairiName")
                     sheet.Cells(17, "DG") = szKey
-                    ' -4131 is Excel's left-alignment constant.
-                    sheet.Cells(17, "DG").HorizontalAlignment = -4131
+                    sheet.Cells(17, "DG").HorizontalAlignment = xlLeft
                 Case Else
                     szKey = GetItemData(szFNameSjis, "dairiAdr")
                     sheet.Cells(17, "DG") = szKey
@@ -212,7 +211,7 @@ Module ModKiboR0105Kks
                     sheet.Cells(21, "DG") = szKey
                     szKey = GetItemData(szFNameSjis, "sinDaiName")
                     sheet.Cells(22, "DG") = szKey
-                    sheet.Cells(22, "DG").HorizontalAlignment = -4131
+                    sheet.Cells(22, "DG").HorizontalAlignment = xlLeft
             End Select
             szKey = GetItemData(szFNameSjis, "KNOcode0")
             ' One digit per cell, 4 columns apart from BI. E.g. "5" becomes "05".
@@ -498,11 +497,11 @@ Module ModKiboR0105Kks
             ' "<br>" in the text becomes a line break inside the merged, centered area.
             sheet.range("B" & (155 + iPlus106) & ":CP" & (159 + iPlus106)).Merge()
             sheet.cells(155 + iPlus106, "B").Value = szKey.Replace("<br>", vbCrLf)
-            sheet.range("B" & (155 + iPlus106)).HorizontalAlignment = -4108
+            sheet.range("B" & (155 + iPlus106)).HorizontalAlignment = xlCenter
             szKey = GetItemData(szFNameSjis, "saisinRiyu")
             sheet.range("CQ" & (155 + iPlus106) & ":GE" & (159 + iPlus106)).Merge()
             sheet.cells(155 + iPlus106, "CQ").Value = szKey.Replace("<br>", vbCrLf)
-            sheet.range("CQ" & (155 + iPlus106)).HorizontalAlignment = -4108
+            sheet.range("CQ" & (155 + iPlus106)).HorizontalAlignment = xlCenter
 
             Select Case szgTodo
                 Case "広島県"

@@ -147,8 +147,7 @@ Module ModKiboR0105Miyagi
                         .Cells(16, "DG") = szItemdata
                         szItemdata = getItemData(szFnameSjis, "dairiName")
                         .Cells(17, "DG") = szItemdata
-                        ' -4131 is Excel's xlLeft constant.
-                        .Cells(17, "DG").HorizontalAlignment = -4131
+                        .Cells(17, "DG").HorizontalAlignment = xlLeft
 
                     Case Else
                         szItemdata = getItemData(szFnameSjis, "dairiAdr")
@@ -166,7 +165,7 @@ Module ModKiboR0105Miyagi
 
                         szItemdata = getItemData(szFnameSjis, "sinDaiName")
                         .Cells(21, "DI") = szItemdata
-                        .Cells(21, "DI").HorizontalAlignment = -4131
+                        .Cells(21, "DI").HorizontalAlignment = xlLeft
 
                     Case "宮城県"
                         szItemdata = getItemData(szFnameSjis, "sinAdr")
@@ -176,7 +175,7 @@ Module ModKiboR0105Miyagi
 
                         szItemdata = getItemData(szFnameSjis, "sinDaiName")
                         .Cells(22, "DF") = szItemdata & "　　　印"
-                        .Cells(22, "DF").HorizontalAlignment = -4131
+                        .Cells(22, "DF").HorizontalAlignment = xlLeft
                     Case Else
                         szItemdata = getItemData(szFnameSjis, "sinAdr")
                         .Cells(20, "DG") = szItemdata
@@ -185,7 +184,7 @@ Module ModKiboR0105Miyagi
 
                         szItemdata = getItemData(szFnameSjis, "sinDaiName")
                         .Cells(22, "DG") = szItemdata
-                        .Cells(22, "DG").HorizontalAlignment = -4131
+                        .Cells(22, "DG").HorizontalAlignment = xlLeft
                 End Select
                 '経審区分部門
                 szItemdata = getItemData(szFnameSjis, "KNOcode0")
@@ -550,14 +549,13 @@ Module ModKiboR0105Miyagi
                 .range("A" & 153 + ksub & ":CO" & 157 + ksub).Merge()
                 ' Each "<br>" marker becomes a line break inside the merged cell.
                 .cells(153 + ksub, "A").Value = szItemdata.Replace("<br>", vbCrLf)
-                ' -4108 is Excel's xlCenter constant.
-                .range("A" & 153 + ksub).HorizontalAlignment = -4108
+                .range("A" & 153 + ksub).HorizontalAlignment = xlCenter
 
                 '4 - 27
                 szItemdata = getItemData(szFnameSjis, "saisinRiyu")
                 .range("CP" & 153 + ksub & ":GD" & 157 + ksub).Merge()
                 .cells(153 + ksub, "CP").Value = szItemdata.Replace("<br>", vbCrLf)
-                .range("CP" & 153 + ksub).HorizontalAlignment = -4108
+                .range("CP" & 153 + ksub).HorizontalAlignment = xlCenter
 
                 '担当者
                 Select Case szgTodo

@@ -188,7 +188,7 @@ Module ModKiboR0501Kyoto
                     ExSheet.Cells(16, "DG") = vData
                     vData = ModExcel.getItemData(szFnameSjis, "dairiName")
                     ExSheet.Cells(17, "DG") = vData
-                    ExSheet.Cells(17, "DG").HorizontalAlignment = -4131 '左寄せ
+                    ExSheet.Cells(17, "DG").HorizontalAlignment = xlLeft '左寄せ
                 Case Else
                     vData = ModExcel.getItemData(szFnameSjis, "dairiAdr")
                     ExSheet.Cells(17, "DG") = vData
@@ -204,7 +204,7 @@ Module ModKiboR0501Kyoto
                     ExSheet.Cells(21, "DG") = vData
                     vData = ModExcel.getItemData(szFnameSjis, "sinDaiName")
                     ExSheet.Cells(22, "DG") = vData
-                    ExSheet.Cells(22, "DG").HorizontalAlignment = -4131 '左寄せ
+                    ExSheet.Cells(22, "DG").HorizontalAlignment = xlLeft '左寄せ
             End Select
             'Ｄg(Generic)：３２　許可番号の頭２桁
             'E：Exist（許可：受け）1:今回の許可番号がある，0:なし
@@ -545,12 +545,12 @@ Module ModKiboR0501Kyoto
             ExSheet.range("B" & CStr(155 + iAdd) & ":CP" & CStr(159 + iAdd)).Merge()
             ' "<br>" in the saved text becomes a line break inside the merged cell.
             ExSheet.cells(155 + iAdd, "B").Value = vData.Replace("<br>", vbCrLf)
-            ExSheet.range("B" & CStr(155 + iAdd)).HorizontalAlignment = -4108  '中央揃え
+            ExSheet.range("B" & CStr(155 + iAdd)).HorizontalAlignment = xlCenter  '中央揃え
 
             vData = ModExcel.getItemData(szFnameSjis, "saisinRiyu")
             ExSheet.range("CQ" & CStr(155 + iAdd) & ":GE" & CStr(159 + iAdd)).Merge()
             ExSheet.cells(155 + iAdd, "CQ").Value = vData.Replace("<br>", vbCrLf)
-            ExSheet.range("CQ" & CStr(155 + iAdd)).HorizontalAlignment = -4108  '中央揃え
+            ExSheet.range("CQ" & CStr(155 + iAdd)).HorizontalAlignment = xlCenter  '中央揃え
 
             Select Case szgTodo
                 Case "愛知県"

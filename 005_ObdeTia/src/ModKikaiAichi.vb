@@ -190,8 +190,8 @@ Module ModKikaiAichi
     Private Sub drawCircleExe(ByRef sheet As Object, x1 As Integer, y1 As Integer, iWidth As Integer, iHeight As Integer)
         If (bgPrintImage = True) Then
             Dim shp As Object
-            ' 9 is the oval AutoShape. Full fill transparency keeps the cell text visible.
-            shp = sheet.Shapes.AddShape(9, x1, y1, iWidth, iHeight)
+            ' Full fill transparency keeps the cell text visible.
+            shp = sheet.Shapes.AddShape(msoShapeOval, x1, y1, iWidth, iHeight)
             shp.Line.ForeColor.RGB = RGB(0, 0, 0)
             shp.Fill.Transparency = 1
             ' Str puts a leading space before positive numbers, so Trim removes it. The

@@ -156,7 +156,7 @@ Module ModKikaiAomori
         ' No circle is drawn unless bgPrintImage is set. The shape counter advances only when a
         ' shape is added.
         If ModMain.bgPrintImage = True Then
-            With sheet.Shapes.AddShape(9, x1, y1, iWidth, iHeight)
+            With sheet.Shapes.AddShape(msoShapeOval, x1, y1, iWidth, iHeight)
                 .Line.ForeColor.RGB = RGB(0, 0, 0)
                 .Fill.Transparency = 1
                 ' Shapes are named KCSHAPE plus the next counter value, which keeps the names

@@ -197,9 +197,8 @@ Module ModKikaiFukui
             Exit Sub
         End If
 
-        ' 9 is msoShapeOval. Full fill transparency keeps the printed choice readable under the
-        ' ring.
-        shape = sheet.Shapes.AddShape(9, x1, y1, iWidth, iHeight)
+        ' Full fill transparency keeps the printed choice readable under the ring.
+        shape = sheet.Shapes.AddShape(msoShapeOval, x1, y1, iWidth, iHeight)
         shape.Line.ForeColor.RGB = RGB(0, 0, 0)
         shape.Fill.Transparency = 1
 

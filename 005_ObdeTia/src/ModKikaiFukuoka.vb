@@ -211,8 +211,8 @@ Module ModKikaiFukuoka
 
         Dim shapeNew As Object
 
-        ' Shape type 9 is an oval. Full fill transparency keeps the cell text under it readable.
-        shapeNew = sheet.Shapes.AddShape(9, x1, y1, iWidth, iHeight)
+        ' Full fill transparency keeps the cell text under it readable.
+        shapeNew = sheet.Shapes.AddShape(msoShapeOval, x1, y1, iWidth, iHeight)
         shapeNew.Line.ForeColor.RGB = VB.RGB(0, 0, 0)
         shapeNew.Fill.Transparency = 1
         ' Names run on from the module counter igKousinShpNum, so each drawn shape gets a distinct

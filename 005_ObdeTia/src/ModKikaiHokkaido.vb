@@ -171,8 +171,8 @@ Module ModKikaiHokkaido
         ' Shapes are added only when bgPrintImage is set; otherwise nothing is drawn and the
         ' counter stays the same.
         If bgPrintImage Then
-            ' Type 9 is an oval, 13 points across, placed 14 points right of the cell's left edge.
-            shapeObj = sheet.Shapes.AddShape(9, x1 + 14, y1, 13, 13)  'msoShapeOval
+            ' The oval is 13 points across, placed 14 points right of the cell's left edge.
+            shapeObj = sheet.Shapes.AddShape(msoShapeOval, x1 + 14, y1, 13, 13)
             shapeObj.Line.ForeColor.RGB = RGB(0, 0, 0)  'エリアの境界線の色：黒
             shapeObj.Fill.Transparency = 1  'エリアの背景：透明
             ' Names run KCSHAPE1, KCSHAPE2, and so on from the shared counter, so they stay

@@ -219,9 +219,8 @@ Module ModKikaiHokkaidoKaihatukyoku
         If bgPrintImage = False Then Exit Sub
 
         With sheet
-            ' Shape type 9 is an oval. Full fill transparency keeps the cell text visible through
-            ' it.
-            drawShape = .Shapes.AddShape(9, x1, y1, iWidth, iHeight)
+            ' Full fill transparency keeps the cell text visible through it.
+            drawShape = .Shapes.AddShape(msoShapeOval, x1, y1, iWidth, iHeight)
             shp = drawShape
             shp.Line.ForeColor.RGB = RGB(0, 0, 0)
             shp.Fill.Transparency = 1

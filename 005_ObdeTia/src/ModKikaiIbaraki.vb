@@ -155,9 +155,8 @@ Module ModKikaiIbaraki
     Private Sub drawCircleExe(ByRef sheet As Object, ByVal x1 As Integer, ByVal y1 As Integer)
 
         If bgPrintImage = True Then
-            ' Shape type 9 is an oval, 13 points square, placed 14 points right of the cell's left
-            ' edge.
-            With sheet.Shapes.AddShape(9, x1 + 14, y1, 13, 13)
+            ' The oval is 13 points square, placed 14 points right of the cell's left edge.
+            With sheet.Shapes.AddShape(msoShapeOval, x1 + 14, y1, 13, 13)
                 .Line.ForeColor.RGB = RGB(0, 0, 0)
                 .Fill.Transparency = 1                                              '0:塗りつぶし
                 .Name = "KCSHAPE" & Trim(Str(igKousinShpNum + 1))

@@ -242,7 +242,7 @@ Module ModKikaiKagoshima
 
         Dim newshp As Object = Nothing
         '楕円を描く
-        newshp = sheet.Shapes.AddShape(9, x1, y1, iWidth, iHeight)
+        newshp = sheet.Shapes.AddShape(msoShapeOval, x1, y1, iWidth, iHeight)
         With newshp
             '枠の色を変える
             .Line.ForeColor.RGB = RGB(0, 0, 0)

@@ -142,8 +142,7 @@ Module ModKikaiKinkiChihouSeibikyoku
                     szItem = ModExcel.getItemData(szFnameSjis, szItem)
                     If szItem.Length > 0 Then
                         tmp_sheet.Cells(szRowNow, "K") = szItem
-                        ' -4108 is Excel's xlCenter.
-                        tmp_sheet.Range("K" & szRowNow).HorizontalAlignment = -4108
+                        tmp_sheet.Range("K" & szRowNow).HorizontalAlignment = xlCenter
                     End If
 
                     szRowNow = szRowNow + 2
@@ -197,8 +196,7 @@ Module ModKikaiKinkiChihouSeibikyoku
         ' Circles are drawn only when bgPrintImage is set. The counter gives each shape a distinct
         ' KCSHAPE number across all sheets.
         If bgPrintImage Then
-            ' Shape type 9 is Excel's oval.
-            shpToru = sheet.Shapes.AddShape(9, x1, y1, iWidth, iHeight)
+            shpToru = sheet.Shapes.AddShape(msoShapeOval, x1, y1, iWidth, iHeight)
             shpToru.Line.ForeColor.RGB = RGB(0, 0, 0)
             ' A fully transparent fill keeps the cell text under the circle visible.
             shpToru.Fill.Transparency = 1

@@ -287,9 +287,8 @@ Module ModKikaiNara
                           ByVal iWidth As Integer, ByVal iHeight As Integer)
         ' When bgPrintImage is off, nothing is drawn and the counter does not move.
         If bgPrintImage Then
-            ' Shape type 9 is an oval. Full fill transparency keeps the printed choice visible
-            ' under it.
-            With sheet.Shapes.AddShape(9, x1, y1, iWidth, iHeight)
+            ' Full fill transparency keeps the printed choice visible under it.
+            With sheet.Shapes.AddShape(msoShapeOval, x1, y1, iWidth, iHeight)
                 .Line.ForeColor.RGB = RGB(0, 0, 0)
                 .Fill.Transparency = 1
                 ' The running counter gives every shape a distinct "KCSHAPE" name across all calls

@@ -189,9 +189,8 @@ Module ModKikaiTochigi
     Private Sub drawCircleExe(ByRef sheet As Object, ByVal x1 As Integer, ByVal y1 As Integer)
         If bgPrintImage = False Then Exit Sub
 
-        ' Shape type 9 is an oval: a 13-point circle drawn 14 points right of the cell's left
-        ' edge.
-        With sheet.Shapes.AddShape(9, x1 + 14, y1, 13, 13)
+        ' A 13-point circle drawn 14 points right of the cell's left edge.
+        With sheet.Shapes.AddShape(msoShapeOval, x1 + 14, y1, 13, 13)
             .Line.ForeColor.RGB = RGB(0, 0, 0)
             .Fill.Transparency = 1
             ' Names count up from the shared counter, so each shape gets a new number.

@@ -163,8 +163,8 @@ Module ModKikaiTottori
         Dim obj As Object
         If bgPrintImage = True Then
 
-            ' Shape type 9 is an oval. Transparency 1 leaves only its outline visible.
-            obj = sheet.Shapes.AddShape(9, x1, y1, iWidth, iHeight)
+            ' Transparency 1 leaves only its outline visible.
+            obj = sheet.Shapes.AddShape(msoShapeOval, x1, y1, iWidth, iHeight)
             obj.Line.ForeColor.RGB = RGB(0, 0, 0)
             obj.Fill.Transparency = 1
             ' The name uses the counter plus one and the counter is then increased, so each shape

@@ -151,9 +151,9 @@ Module ModKikaiYamagata
     Private Sub drawCircleExe(ByRef sheet As Object, ByVal x1 As Integer, ByVal y1 As Integer)
 
         If bgPrintImage Then
-            ' Shape type 9 is an oval: 13 by 13 points, 14 points right of the cell's left edge.
+            ' An oval of 13 by 13 points, 14 points right of the cell's left edge.
             ' Nothing is drawn unless bgPrintImage is set.
-            Dim objCI As Object = sheet.Shapes.AddShape(9, x1 + 14, y1, 13, 13)
+            Dim objCI As Object = sheet.Shapes.AddShape(msoShapeOval, x1 + 14, y1, 13, 13)
             objCI.Line.ForeColor.RGB = RGB(0, 0, 0)
             objCI.Fill.Transparency = 1     '透明
             ' Str puts a leading space before positive numbers, so Trim is needed. The counter is

@@ -219,8 +219,8 @@ Module ModKikaiYamaguchi
 
 		' Circles are only drawn when bgPrintImage is True.
 		If bgPrintImage = False Then Exit Sub	'帳票出力
-		' AddShape type 9 is an oval, 50 by 40 points, placed at the top left of the cell.
-		addOBJ = sheet.Shapes.AddShape(9, x1, y1, 50, 40)
+		' An oval of 50 by 40 points, placed at the top left of the cell.
+		addOBJ = sheet.Shapes.AddShape(msoShapeOval, x1, y1, 50, 40)
 		With addOBJ
 			.Line.ForeColor.RGB = RGB(0, 0, 0)
 			.Fill.Transparency = 1

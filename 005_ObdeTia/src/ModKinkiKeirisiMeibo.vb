@@ -89,15 +89,14 @@ Module ModKinkiKeirisiMeibo
                     tbl_width = "k" & izCol & "c" & "0"
                     tbl_width = getItemData(szFnameTemp, tbl_width)
                     If tbl_width.Length > 0 Then
-                        ' -4108 is Excel's xlCenter.
-                        sheet.Cells(iCurPos, "B").HorizontalAlignment = -4108
+                        sheet.Cells(iCurPos, "B").HorizontalAlignment = xlCenter
                         sheet.Cells(iCurPos, "B") = tbl_width
                     End If
 
                     tbl_width = "k" & izCol & "c" & "1"
                     tbl_width = getItemData(szFnameTemp, tbl_width)
                     If tbl_width.Length > 0 Then
-                        sheet.Cells(iCurPos, "C").HorizontalAlignment = -4108
+                        sheet.Cells(iCurPos, "C").HorizontalAlignment = xlCenter
                         sheet.Cells(iCurPos, "C") = tbl_width
                     End If
 
@@ -110,7 +109,7 @@ Module ModKinkiKeirisiMeibo
                     tbl_width = "k" & izCol & "c" & "3"
                     tbl_width = getItemData(szFnameTemp, tbl_width)
                     If tbl_width.Length > 0 Then
-                        sheet.Cells(iCurPos, "E").HorizontalAlignment = -4108
+                        sheet.Cells(iCurPos, "E").HorizontalAlignment = xlCenter
                         sheet.Cells(iCurPos, "E") = tbl_width
                     End If
 

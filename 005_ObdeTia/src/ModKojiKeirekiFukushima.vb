@@ -417,9 +417,8 @@ Module ModKojiKeirekiFukushima
         End If
 
 
-        ' Shape type 9 is the Office oval. Full fill transparency keeps the cell text beneath it
-        ' visible.
-        With sheet.Shapes.AddShape(9, x1, y1, iWidth, iHeight)
+        ' Full fill transparency keeps the cell text beneath it visible.
+        With sheet.Shapes.AddShape(msoShapeOval, x1, y1, iWidth, iHeight)
             .Line.ForeColor.RGB = RGB(0, 0, 0)
             .Fill.Transparency = 1
             ' The name uses the counter plus one, and the counter is raised afterwards, so each

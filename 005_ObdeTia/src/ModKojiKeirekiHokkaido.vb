@@ -426,9 +426,9 @@ Module ModKojiKeirekiHokkaido
 
     Private Sub drawCircleExe(ByRef sheet As Object, ByVal x1 As Integer, ByVal y1 As Integer, ByVal iWidth As Integer, ByVal iHeight As Integer)
         If bgPrintImage Then
-            ' Shape type 9 is an oval. Fill transparency 1 keeps the cell text visible under the
+            ' Fill transparency 1 keeps the cell text visible under the
             ' circle. Nothing is drawn unless bgPrintImage is set.
-            With sheet.Shapes.AddShape(9, x1, y1, iWidth, iHeight) '楕円
+            With sheet.Shapes.AddShape(msoShapeOval, x1, y1, iWidth, iHeight) '楕円
                 .Line.ForeColor.RGB = RGB(0, 0, 0) '黒
                 .Fill.Transparency = 1
                 ' Shape names come from the global counter, so circles on different pages get

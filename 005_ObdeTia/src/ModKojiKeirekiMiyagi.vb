@@ -434,8 +434,7 @@ Module ModKojiKeirekiMiyagi
         ' When bgPrintImage is off, nothing is drawn and the shape counter is unchanged.
         If bgPrintImage Then
             With sheet.Shapes
-                ' Shape type 9 is the Office oval.
-                objLine = .AddShape(9, x1, y1, iWidth, iHeight)
+                objLine = .AddShape(msoShapeOval, x1, y1, iWidth, iHeight)
             End With
             With objLine
                 .Line.ForeColor.RGB = RGB(0, 0, 0)

@@ -356,9 +356,9 @@ Module ModKojikeirekiEhime
     Private Sub drawCircleExe(ByRef sheet As Object, x1 As Integer, y1 As Integer, iWidth As Integer, iHeight As Integer)
         ' When images are off, nothing is drawn and the shape counter does not advance.
         If bgPrintImage = False Then Exit Sub
-        ' AutoShape type 9 is an oval. Full fill transparency leaves only the outline, so the
+        ' Full fill transparency leaves only the outline, so the
         ' printed text stays visible.
-        With sheet.Shapes.AddShape(9, x1, y1, iWidth, iHeight)
+        With sheet.Shapes.AddShape(msoShapeOval, x1, y1, iWidth, iHeight)
             .Line.ForeColor.RGB = RGB(0, 0, 0)
             .Fill.Transparency = 1
             ' Str puts a leading space before positive numbers, which Trim removes. The global

@@ -492,9 +492,9 @@ Module ModKojikeirekiKyoto
         If bgPrintImage = False Then Exit Sub
 
         With sheet
-            ' Shape type 9 is an oval. A fill transparency of 1 keeps the cell text under the
+            ' A fill transparency of 1 keeps the cell text under the
             ' circle visible.
-            objShp = .Shapes.AddShape(9, x1, y1, iWidth, iHeight)
+            objShp = .Shapes.AddShape(msoShapeOval, x1, y1, iWidth, iHeight)
             With objShp
                 .Line.ForeColor.RGB = RGB(0, 0, 0)
                 .Fill.Transparency = 1

@@ -454,7 +454,7 @@ Module ModKojikeirekiToyama
     Private Sub drawCircleExe(ByRef sheet As Object, ByVal x1 As Integer, ByVal y1 As Integer, ByVal iWidth As Integer, ByVal iHeight As Integer)
         ' Nothing is drawn unless bgPrintImage is set.
         If bgPrintImage Then
-            With sheet.Shapes.AddShape(9, x1, y1, iWidth, iHeight) '中抜きの円
+            With sheet.Shapes.AddShape(msoShapeOval, x1, y1, iWidth, iHeight) '中抜きの円
                 .Line.ForeColor.RGB = RGB(0, 0, 0)
                 .Fill.Transparency = 1
                 ' Names continue from the module-wide counter, so repeated runs keep producing new

@@ -104,7 +104,7 @@ Public Class frmMain
         ' stops them from reaching the general dispatch. Any other sheet falls through to it.
         Select Case igSeibikyoku
 
-            Case 1
+            Case SEIBIKYOKU_KKS
 
                 Select Case szgSheet
                     Case "経営規模"

@@ -459,17 +459,16 @@ Module ModKibo
 
                 '再審査
                 szData = getItemData(szFnameSjis, "saisin")
-                ' The <br> markers in the text file become line breaks in the merged block, and
-                ' -4108 is Excel's xlCenter.
+                ' The <br> markers in the text file become line breaks in the merged block.
                 .range("A153:CO157").Merge()
                 .cells(153, "A").Value = szData.Replace("<br>", vbNewLine)
-                .range("A153:CO157").HorizontalAlignment = -4108
+                .range("A153:CO157").HorizontalAlignment = xlCenter
 
                 '再審査理由　”再審査”の記載内容と同じ saisinRiyu
                 szData = getItemData(szFnameSjis, "saisinRiyu")
                 .range("CP153:GD157").Merge()
                 .cells(153, "CP").Value = szData.Replace("<br>", vbNewLine)
-                .range("CP153").HorizontalAlignment = -4108
+                .range("CP153").HorizontalAlignment = xlCenter
 
                 ' Contact rows differ per authority. 北海道 and 香川県 use row 170 without merging, 宮城県
                 ' uses 168 and 170, 秋田県, 佐賀県 and 国交省 use 169 and 171, and all others use 167 and
@@ -522,9 +521,8 @@ Module ModKibo
                         szData = getItemData(szFnameSjis, "tantoFax")
                         .Range("V170:BF170").Merge()
                         .cells(170, "V").Value = szData
-                        ' -4142 is Excel's xlUnderlineStyleNone, which removes the underline from
-                        ' the Fax cell.
-                        .Range("V170").Font.Underline = -4142
+                        ' This removes the underline from the Fax cell.
+                        .Range("V170").Font.Underline = xlUnderlineStyleNone
 
                     Case "秋田県", "佐賀県", "国交省"
                         '担当 課

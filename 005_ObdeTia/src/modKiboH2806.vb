@@ -260,8 +260,7 @@ Module ModKiboH2806
             '-----------------------------
             szStr = ModExcel.getItemData(szFnameSjis, "sinDaiName")
             sheet.Cells(22, "DF") = szStr
-            ' -4131 is Excel's left-alignment constant.
-            sheet.Cells(22, "DF").HorizontalAlignment = -4131 '左詰め
+            sheet.Cells(22, "DF").HorizontalAlignment = xlLeft '左詰め
 
             szStr = ModExcel.getItemData(szFnameSjis, "KNOcode0")
             ' "".PadLeft(2, "0") gives "00", so an empty first licence code still writes "00". The
@@ -617,14 +616,14 @@ Module ModKiboH2806
 
             szStr = ModExcel.getItemData(szFnameSjis, "saisin") '2017/04/04
             sheet.range("A153:CO157").Merge()
-            ' "<br>" in the export marks line breaks. -4108 is Excel's centre-alignment constant.
+            ' "<br>" in the export marks line breaks.
             sheet.cells(153, "A").Value = szStr.Replace("<br>", vbCrLf)
-            sheet.range("A153:CO157").HorizontalAlignment = -4108
+            sheet.range("A153:CO157").HorizontalAlignment = xlCenter
 
             szStr = ModExcel.getItemData(szFnameSjis, "saisinRiyu") '2017/04/04
             sheet.range("CP153:GD157").Merge()
             sheet.cells(153, "CP").Value = szStr.Replace("<br>", vbCrLf)
-            sheet.range("CP153").HorizontalAlignment = -4108
+            sheet.range("CP153").HorizontalAlignment = xlCenter
 
             '審査機関決まって横に電話番号と担当者名'2014年度2013/08/09 2014年度
             Select Case szgTodo
@@ -694,9 +693,8 @@ Module ModKiboH2806
                     sheet.range("V170:BF170").Merge()
                     sheet.cells(170, "V").Value = szStr
 
-                    ' -4142 is Excel's no-underline constant. It removes the template's underline
-                    ' on the fax cell.
-                    sheet.Range("V170").Font.Underline = -4142
+                    ' This removes the template's underline on the fax cell.
+                    sheet.Range("V170").Font.Underline = xlUnderlineStyleNone
                 Case "中部地方", "山形県", "岡山県", "鳥取県"
                     szStr = ModExcel.getItemData(szFnameSjis, "tantoBusho")
                     sheet.range("O169:BF169").Merge()

@@ -425,9 +425,9 @@ Module ModKojiKeireki
     End Sub
     Private Sub drawCircleExe(ByRef sheet As Object, ByVal x1 As Integer, ByVal y1 As Integer, ByVal iWidth As Integer, ByVal iHeight As Integer)
         If bgPrintImage Then
-            ' Shape type 9 is an oval. A fill transparency of 1 leaves only the black outline over
+            ' A fill transparency of 1 leaves only the black outline over
             ' the cell text.
-            With sheet.Shapes.AddShape(9, x1, y1, iWidth, iHeight)                                     '楕円
+            With sheet.Shapes.AddShape(msoShapeOval, x1, y1, iWidth, iHeight)                                     '楕円
                 .Line.ForeColor.RGB = RGB(0, 0, 0)                     '黒線
                 .Fill.Transparency = 1
                 ' The name uses the counter plus one before it is incremented, so each oval drawn

@@ -580,7 +580,7 @@ Module ModKojikeirekiSyvitro
         ' When bgPrintImage is false nothing is drawn and the counter is unchanged.
         If bgPrintImage Then
 
-            With sheet.Shapes.AddShape(9, x1, y1, iWidth, iHeight)   'msoShapeOval
+            With sheet.Shapes.AddShape(msoShapeOval, x1, y1, iWidth, iHeight)
 
                 .Line.ForeColor.RGB = RGB(0, 0, 0)
                 ' Transparency 1 leaves the fill fully clear, so only the outline lies over the

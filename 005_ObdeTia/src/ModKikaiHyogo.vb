@@ -206,7 +206,7 @@ Module ModKikaiSyvitro
         If ModMain.bgPrintImage Then
             With sheet.Shapes
                 ' A 20 by 20 oval. Transparency 1 below leaves only the outline visible.
-                shp = .AddShape(9, x1, y1, 20, 20)  ' msoShapeOval
+                shp = .AddShape(msoShapeOval, x1, y1, 20, 20)
                 With shp
                     .Line.ForeColor.RGB = RGB(0, 0, 0)
                     .Fill.Transparency = 1
