@@ -83,11 +83,11 @@ Module ModDateCommon
                 szDate = getSeirekiEx(szDate) '明治から入った場合の判定ミスを改善
                 If CDate(szDate) > CDate(NENGOBEWDATEPRE) Then
                     dtDate = CDate(szDate)
-                    Dim getto As Long = dtDate.Year - 2018
+                    Dim lReiwaNen As Long = dtDate.Year - 2018
                     If iketa = 1 Then
-                        getNengoNen = NENGONEW & " " & Trim$(Format$(getto, "#0"))
+                        getNengoNen = NENGONEW & " " & Trim$(Format$(lReiwaNen, "#0"))
                     Else
-                        getNengoNen = NENGONEW & " " & Trim$(Format$(getto, "00"))
+                        getNengoNen = NENGONEW & " " & Trim$(Format$(lReiwaNen, "00"))
                     End If
                 Else
                     getNengoNen = ""
@@ -166,8 +166,7 @@ Module ModDateCommon
     Public Function getWarekiNoSpace(ByVal vDate) As String
         If isDateEx(vDate) = False Then getWarekiNoSpace = "" : Exit Function
         Dim dtDate As Date = getSeirekiEx(vDate)
-        Dim iketa As Integer = 2
-        Dim ret As String = getNengoNen(dtDate, iketa) & "年"
+        Dim ret As String = getNengoNen(dtDate, 2) & "年"
         ret = ret & Format(dtDate.Month, "0#") & "月" & Format(dtDate.Day, "0#") & "日"
         getWarekiNoSpace = ret
 
@@ -187,41 +186,41 @@ Module ModDateCommon
             Dim p1 As Long = InStr(szwk, NENGONEW, vbBinaryCompare)
             Dim p2 As Long = InStr(szwk, "年", vbBinaryCompare)
 
-            Dim szgengo As String
+            Dim szYear As String
             If p1 > 0 And p2 > 0 Then
                 If p1 + 2 >= p2 Then getSeirekiEx = "" : Exit Function
-                szgengo = Mid(szwk, p1 + 2, p2 - (p1 + 2))
-                If IsNumeric(szgengo) = False Then getSeirekiEx = "" : Exit Function
+                szYear = Mid(szwk, p1 + 2, p2 - (p1 + 2))
+                If IsNumeric(szYear) = False Then getSeirekiEx = "" : Exit Function
             Else
                 getSeirekiEx = "" : Exit Function
             End If
 
             p1 = InStr(szwk, "年", vbBinaryCompare)
             p2 = InStr(szwk, "月", vbBinaryCompare)
-            Dim szyear As String
+            Dim szMonth As String
             If p1 > 0 And p2 > 0 Then
                 If p1 + 1 >= p2 Then getSeirekiEx = "" : Exit Function
-                szyear = Mid(szwk, p1 + 1, p2 - (p1 + 1))
-                If IsNumeric(szyear) = False Then getSeirekiEx = "" : Exit Function
+                szMonth = Mid(szwk, p1 + 1, p2 - (p1 + 1))
+                If IsNumeric(szMonth) = False Then getSeirekiEx = "" : Exit Function
             Else
                 getSeirekiEx = "" : Exit Function
             End If
 
             p1 = InStr(szwk, "月", vbBinaryCompare)
             p2 = InStr(szwk, "日", vbBinaryCompare)
-            Dim szmonth As String
+            Dim szDay As String
             If p1 > 0 And p2 > 0 Then
                 If p1 + 1 >= p2 Then getSeirekiEx = "" : Exit Function
-                szmonth = Mid(szwk, p1 + 1, p2 - (p1 + 1))
-                If IsNumeric(szmonth) = False Then getSeirekiEx = "" : Exit Function
+                szDay = Mid(szwk, p1 + 1, p2 - (p1 + 1))
+                If IsNumeric(szDay) = False Then getSeirekiEx = "" : Exit Function
             Else
                 getSeirekiEx = "" : Exit Function
             End If
 
-            szgengo = CLng(szgengo) + 2018
+            szYear = CLng(szYear) + 2018
 
-            szwk = DateSerial(CLng(szgengo), CLng(szyear), CLng(szmonth))
-            If IsDate(szwk) AndAlso CDate(szwk).Month = CLng(szyear) AndAlso CDate(szwk).Day = CLng(szmonth) Then
+            szwk = DateSerial(CLng(szYear), CLng(szMonth), CLng(szDay))
+            If IsDate(szwk) AndAlso CDate(szwk).Month = CLng(szMonth) AndAlso CDate(szwk).Day = CLng(szDay) Then
                 getSeirekiEx = Format(szwk, "yyyy/MM/dd")
             Else
                 getSeirekiEx = ""

@@ -99,30 +99,30 @@ Module ModEncDec
         '読み込むファイルを開く
         Dim FSt As New FileStream(srcFname, FileMode.Open, FileAccess.Read)
         '復号化オブジェクトを取得
-        Dim desEncrypt As ICryptoTransform = aesAlg.CreateDecryptor()
+        Dim decryptor As ICryptoTransform = aesAlg.CreateDecryptor()
 
         '復号化ストリームを作成
-        Dim csEncrypt As New CryptoStream(FSt, desEncrypt, CryptoStreamMode.Read)
+        Dim csDecrypt As New CryptoStream(FSt, decryptor, CryptoStreamMode.Read)
 
         '書き込むファイルを開く
-        Dim fsEnc As New FileStream(dstFname, FileMode.Create, FileAccess.Write)
+        Dim fsDec As New FileStream(dstFname, FileMode.Create, FileAccess.Write)
 
         Dim buffer(1023) As Byte
 
         Do While True
-            Dim readSize As Integer = csEncrypt.Read(buffer, 0, buffer.Length)
+            Dim readSize As Integer = csDecrypt.Read(buffer, 0, buffer.Length)
 
             If readSize = 0 Then
                 Exit Do
             End If
 
-            fsEnc.Write(buffer, 0, readSize)
+            fsDec.Write(buffer, 0, readSize)
         Loop
 
         '閉じる
-        fsEnc.Close()
-        csEncrypt.Close()
-        desEncrypt.Dispose()
+        fsDec.Close()
+        csDecrypt.Close()
+        decryptor.Dispose()
         FSt.Close()
 
 
@@ -147,10 +147,7 @@ Module ModEncDec
         '共有鍵の設定
         Dim key As String = getKey()
 
-        Dim arereadustetetabikuokokyokokoehagokoro As String = key
-
-
-        des.Key = System.Text.Encoding.UTF8.GetBytes(arereadustetetabikuokokyokokoehagokoro)
+        des.Key = System.Text.Encoding.UTF8.GetBytes(key)
 
         '初期化ベクトル
         Dim IV As String = getIV()
@@ -203,10 +200,7 @@ Module ModEncDec
         '共有鍵の設定
         Dim key As String = getKey()
 
-        Dim arereadustetetabikuokokyokokoehagokoro As String = key
-
-
-        des.Key = System.Text.Encoding.UTF8.GetBytes(arereadustetetabikuokokyokokoehagokoro)
+        des.Key = System.Text.Encoding.UTF8.GetBytes(key)
 
         '初期化ベクトル
         Dim IV As String = getIV()
@@ -215,30 +209,30 @@ Module ModEncDec
         '読み込むファイルを開く
         Dim FSt As New FileStream(srcFname, FileMode.Open, FileAccess.Read)
         '復号化オブジェクトを取得
-        Dim desEncrypt As ICryptoTransform = des.CreateDecryptor(des.Key, des.IV)
+        Dim decryptor As ICryptoTransform = des.CreateDecryptor(des.Key, des.IV)
 
         '復号化ストリームを作成
-        Dim csEncrypt As New CryptoStream(FSt, desEncrypt, CryptoStreamMode.Read)
+        Dim csDecrypt As New CryptoStream(FSt, decryptor, CryptoStreamMode.Read)
 
         '書き込むファイルを開く
-        Dim fsEnc As New FileStream(dstFname, FileMode.Create, FileAccess.Write)
+        Dim fsDec As New FileStream(dstFname, FileMode.Create, FileAccess.Write)
 
         Dim buffer(1023) As Byte
 
         Do While True
-            Dim readSize As Integer = csEncrypt.Read(buffer, 0, buffer.Length)
+            Dim readSize As Integer = csDecrypt.Read(buffer, 0, buffer.Length)
 
             If readSize = 0 Then
                 Exit Do
             End If
 
-            fsEnc.Write(buffer, 0, readSize)
+            fsDec.Write(buffer, 0, readSize)
         Loop
 
         '閉じる
-        fsEnc.Close()
-        csEncrypt.Close()
-        desEncrypt.Dispose()
+        fsDec.Close()
+        csDecrypt.Close()
+        decryptor.Dispose()
         FSt.Close()
 
 

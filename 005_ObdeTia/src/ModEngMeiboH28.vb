@@ -59,7 +59,7 @@ Module ModEngMeiboH28
     ''' </summary>
     Public Sub Keisin技術職員名簿H28ExOut(ByRef objExcel As Object, bVisible As Boolean)
         Dim szSheet As String
-        Dim objSheet345678 As Object
+        Dim objSheet As Object
         Dim szFnameSjis As String
         Dim szCell As String
         Dim lngRowIndex As Integer
@@ -118,7 +118,7 @@ Module ModEngMeiboH28
         End If
 
         szSheet = szgSheetNameOrg
-        objSheet345678 = Nothing
+        objSheet = Nothing
         szCell = ""
         lngRowIndex = 0
         iColStep = 0
@@ -134,17 +134,17 @@ Module ModEngMeiboH28
         cultJpCal.DateTimeFormat.Calendar = New System.Globalization.JapaneseCalendar()
 
         Try
-            objSheet345678 = objExcel.sheets(szSheet)
+            objSheet = objExcel.sheets(szSheet)
             ' This runs before the copies are made, so every copy inherits its result.
-            DeleteAddShape(objSheet345678)
+            DeleteAddShape(objSheet)
             ' すでに出来ているエクセルの  2枚目以降を作成。必要分を先にコピー
-            必要なシート数をコピー(szFnameSjis, objExcel, objSheet345678, iNumSheet)
+            必要なシート数をコピー(szFnameSjis, objExcel, objSheet, iNumSheet)
 
             ' The body runs before j is checked, so the first sheet is filled once even when
             ' iNumSheet is 0 because no row was found.
             Do
-                objSheet345678 = objExcel.sheets(szSheet)
-                With objSheet345678
+                objSheet = objExcel.sheets(szSheet)
+                With objSheet
                     .select()     ' 選択 / activate
                     ' The firm name is written on each sheet, since this runs on every pass of the
                     ' loop.
@@ -168,20 +168,20 @@ Module ModEngMeiboH28
                     Select Case szgTodo
                         ' 二ブロック
                         Case "長野県"
-                            SetStrCol(objSheet345678, szUnit01, "DG", 8, 0, 3, 4)
+                            SetStrCol(objSheet, szUnit01, "DG", 8, 0, 3, 4)
                             Exit Select
                         Case "近畿地方", "青森県", "宮城県", "福島県", "新潟県", "埼玉県", "岐阜県", "京都府", "大阪府", "石川県", "茨城県", "千葉県", "東京都", "神奈川県", "群馬県", "山梨県", "兵庫県", "和歌山県", "三重県", "滋賀県", "静岡県", "岡山県", "広島県", "山口県", "愛媛県", "奈良県", "高知県", "福岡県", "長崎県", "大分県", "宮崎県", "佐賀県", "鹿児島県"
-                            SetStrCol(objSheet345678, szUnit01, "DF", 8, 0, 3, 4)
+                            SetStrCol(objSheet, szUnit01, "DF", 8, 0, 3, 4)
                             Exit Select
                         Case "徳島県"
-                            SetStrCol(objSheet345678, szUnit01, "DP", 8, 0, 3, 4)
+                            SetStrCol(objSheet, szUnit01, "DP", 8, 0, 3, 4)
                             Exit Select
                         Case "香川県"
-                            SetStrCol(objSheet345678, szUnit01, "DE", 8, 0, 3, 4)
+                            SetStrCol(objSheet, szUnit01, "DE", 8, 0, 3, 4)
                             Exit Select
                         Case Else
                             ' 二ブロック
-                            SetStrCol(objSheet345678, szUnit01, "DI", 8, 0, 3, 4)
+                            SetStrCol(objSheet, szUnit01, "DI", 8, 0, 3, 4)
                             Exit Select
                     End Select    ' ======= ２ブロック =======
                     ' Each person takes two rows, so the thirty people on a sheet fill rows 16 to
@@ -373,7 +373,7 @@ Module ModEngMeiboH28
                         End Select
                         ' Two characters are written, four columns apart, on the person's upper
                         ' row. Positions without a character are cleared.
-                        SetStrCol(objSheet345678, szUnit01, szCell, lngRowIndex, 0, 2, 4)
+                        SetStrCol(objSheet, szUnit01, szCell, lngRowIndex, 0, 2, 4)
 
                         ' 卒業年の年号 ( 中学校 )
                         szCell = "r" & iSub & "c8"
@@ -399,7 +399,7 @@ Module ModEngMeiboH28
                                 szCell = "DY"
                                 Exit Select
                         End Select
-                        SetStrCol(objSheet345678, szUnit01, szCell, lngRowIndex, 0, 3, 4)
+                        SetStrCol(objSheet, szUnit01, szCell, lngRowIndex, 0, 3, 4)
 
                         ' 卒業年の月 ( 中学校 )
                         szCell = "r" & iSub & "c10"
@@ -451,7 +451,7 @@ Module ModEngMeiboH28
                                 szCell = "EO"
                                 Exit Select
                         End Select
-                        SetStrCol(objSheet345678, szUnit01, szCell, lngRowIndex, 0, 2, 4)
+                        SetStrCol(objSheet, szUnit01, szCell, lngRowIndex, 0, 2, 4)
 
                         ' 卒業年の年号 ( 高等学校 )
                         szCell = "r" & iSub & "c12"
@@ -477,7 +477,7 @@ Module ModEngMeiboH28
                                 szCell = "EW"
                                 Exit Select
                         End Select
-                        SetStrCol(objSheet345678, szUnit01, szCell, lngRowIndex, 0, 3, 4)
+                        SetStrCol(objSheet, szUnit01, szCell, lngRowIndex, 0, 3, 4)
 
                         ' 卒業年の月 ( 高等学校 )
                         szCell = "r" & iSub & "c14"
@@ -594,7 +594,7 @@ Module ModEngMeiboH28
             Loop
             ' With bVisible False, Excel stays hidden and no sheet is activated.
             If bVisible = True Then
-                objSheet345678.activate()
+                objSheet.activate()
                 objExcel.visible = True
             End If
         Catch ex As Exception

@@ -127,8 +127,8 @@ Module ModEtc
 		
 		
 		Dim szData As String = ""
-		Dim izen As String = ""
-		Dim sonzai As String = ""
+		Dim szItemData As String = ""
+		Dim szItemName As String = ""
 		Dim szKoumokuName As String = ""
 		
         szKoumokuName = "その他の審査項目"
@@ -152,251 +152,251 @@ Module ModEtc
 
                 '         厚生年金保険等への加入状況
                 If bgKani Then
-                    sonzai = "P4_雇用保険"
+                    szItemName = "P4_雇用保険"
                 Else
-                    sonzai = "koyoHoken"
+                    szItemName = "koyoHoken"
                 End If
-                izen = ModExcel.getItemData(szFilePath, sonzai)
-                .Cells(11, "CG").Value = getHokenResult(izen)
+                szItemData = ModExcel.getItemData(szFilePath, szItemName)
+                .Cells(11, "CG").Value = getHokenResult(szItemData)
                 If bgKani Then
-                    sonzai = "P4_健康保険"
+                    szItemName = "P4_健康保険"
                 Else
-                    sonzai = "kenkoHoken"
+                    szItemName = "kenkoHoken"
                 End If
-                izen = ModExcel.getItemData(szFilePath, sonzai)
-                .Cells(14, "CG").Value = getHokenResult(izen)
+                szItemData = ModExcel.getItemData(szFilePath, szItemName)
+                .Cells(14, "CG").Value = getHokenResult(szItemData)
 
                 If bgKani Then
-                    sonzai = "P4_厚生年金"
+                    szItemName = "P4_厚生年金"
                 Else
-                    sonzai = "koseNenkin"
+                    szItemName = "koseNenkin"
                 End If
-                izen = ModExcel.getItemData(szFilePath, sonzai)
-                .Cells(17, "CG").Value = getHokenResult(izen)
+                szItemData = ModExcel.getItemData(szFilePath, szItemName)
+                .Cells(17, "CG").Value = getHokenResult(szItemData)
 
                 If bgKani Then
-                    sonzai = "P4_退職金共済制度"
+                    szItemName = "P4_退職金共済制度"
                 Else
-                    sonzai = "kentaikyo"
+                    szItemName = "kentaikyo"
                 End If
-                izen = ModExcel.getItemData(szFilePath, sonzai)
-                .Cells(20, "CG").Value = getHokenResult(izen)
+                szItemData = ModExcel.getItemData(szFilePath, szItemName)
+                .Cells(20, "CG").Value = getHokenResult(szItemData)
 
                 If bgKani Then
-                    sonzai = "P4_退職一時金制度"
+                    szItemName = "P4_退職一時金制度"
                 Else
-                    sonzai = "taishokuichiji"
+                    szItemName = "taishokuichiji"
                 End If
-                izen = ModExcel.getItemData(szFilePath, sonzai)
-                .Cells(23, "CG").Value = getHokenResult(izen)
+                szItemData = ModExcel.getItemData(szFilePath, szItemName)
+                .Cells(23, "CG").Value = getHokenResult(szItemData)
 
                 If bgKani Then
-                    sonzai = "P4_法定外労働災害補償制度"
+                    szItemName = "P4_法定外労働災害補償制度"
                 Else
-                    sonzai = "houteigai"
+                    szItemName = "houteigai"
                 End If
-                izen = ModExcel.getItemData(szFilePath, sonzai)
-                .Cells(26, "CG").Value = getHokenResult(izen)
+                szItemData = ModExcel.getItemData(szFilePath, szItemName)
+                .Cells(26, "CG").Value = getHokenResult(szItemData)
 
                 If bgKani Then
-                    sonzai = "P4_営業年数"
+                    szItemName = "P4_営業年数"
                 Else
-                    sonzai = "eigyoNensu"
+                    szItemName = "eigyoNensu"
                 End If
-                izen = ModExcel.getItemData(szFilePath, sonzai)
-                izen = izen.Replace(",", "")
+                szItemData = ModExcel.getItemData(szFilePath, szItemName)
+                szItemData = szItemData.Replace(",", "")
                 ' Padding right-aligns the number in three boxes. For example, "5" becomes "  5",
                 ' so only the third box (offset 8 from CG) gets "5". Only the first three
                 ' characters are ever written, so "1234" shows as "123".
-                izen = izen.PadLeft(3, " ")
-                SetStrCol(sheet, izen, "CG", 32, 0, 3, 4)
-                izen = ModExcel.getItemData(szFilePath, "hatuKyoka")
-                If ModExcel.isYukoDate(izen) Then
-                    If izen.Length > 2 Then
+                szItemData = szItemData.PadLeft(3, " ")
+                SetStrCol(sheet, szItemData, "CG", 32, 0, 3, 4)
+                szItemData = ModExcel.getItemData(szFilePath, "hatuKyoka")
+                If ModExcel.isYukoDate(szItemData) Then
+                    If szItemData.Length > 2 Then
                         ' The era prefix is circled on the form and removed from the text. An era
                         ' other than 昭和 or 平成 is left in the text and nothing is circled.
-                        Select Case izen.Substring(0, 2)
+                        Select Case szItemData.Substring(0, 2)
                             Case "昭和"
                                 drawShouwaHeisei(sheet, "CG36")
-                                izen = izen.Replace("昭和", "")
+                                szItemData = szItemData.Replace("昭和", "")
                             Case "平成"
                                 drawShouwaHeisei(sheet, "CG37")
-                                izen = izen.Replace("平成", "")
+                                szItemData = szItemData.Replace("平成", "")
                         End Select
-                        izen = Trim(izen)
-                        .Cells(36, "CL").Value = izen
+                        szItemData = Trim(szItemData)
+                        .Cells(36, "CL").Value = szItemData
                     End If
                 End If
 
                 '休業のあった場合にも手入力
-                izen = ModExcel.getItemData(szFilePath, "kyugyoNen")
+                szItemData = ModExcel.getItemData(szFilePath, "kyugyoNen")
                 szData = ModExcel.getItemData(szFilePath, "kyugyoTuki")
                 ' The text is written if either part is present. A missing year or month is left
                 ' blank between the 年 and か月 labels.
-                If izen.Length > 0 Or szData.Length > 0 Then
-                    .Cells(36, "DN").Value = izen & "　年　" & szData & "　か月"
+                If szItemData.Length > 0 Or szData.Length > 0 Then
+                    .Cells(36, "DN").Value = szItemData & "　年　" & szData & "　か月"
                 End If
-                izen = ModExcel.getItemData(szFilePath, "kyugyoBiko")
-                If izen.Length > 0 Then
-                    .Cells(36, "EU").Value = izen
+                szItemData = ModExcel.getItemData(szFilePath, "kyugyoBiko")
+                If szItemData.Length > 0 Then
+                    .Cells(36, "EU").Value = szItemData
                 End If
 
                 '民事再生法適用の有無
                 If bgKani Then
-                    sonzai = "P4_民事再生法"
+                    szItemName = "P4_民事再生法"
                 Else
-                    sonzai = "minjiSaisei"
+                    szItemName = "minjiSaisei"
                 End If
-                izen = ModExcel.getItemData(szFilePath, sonzai)
-                .Cells(39, "CG").Value = getHokenResult(izen)
-                izen = ModExcel.getItemData(szFilePath, "minjiSaisei1")
-                If ModExcel.isYukoDate(izen) Then
-                    If izen.Length > 2 Then
+                szItemData = ModExcel.getItemData(szFilePath, szItemName)
+                .Cells(39, "CG").Value = getHokenResult(szItemData)
+                szItemData = ModExcel.getItemData(szFilePath, "minjiSaisei1")
+                If ModExcel.isYukoDate(szItemData) Then
+                    If szItemData.Length > 2 Then
                         ' Only 平成 is stripped from these dates. No circle is drawn for them.
-                        Select Case izen.Substring(0, 2)
+                        Select Case szItemData.Substring(0, 2)
                             Case "平成"
-                                izen = izen.Replace("平成", "")
+                                szItemData = szItemData.Replace("平成", "")
                         End Select
-                        izen = Trim(izen)
-                        .Cells(43, "CL").Value = izen
+                        szItemData = Trim(szItemData)
+                        .Cells(43, "CL").Value = szItemData
                     End If
                 End If
-                izen = ModExcel.getItemData(szFilePath, "minjiSaisei2")
-                If ModExcel.isYukoDate(izen) Then
-                    If izen.Length > 2 Then
-                        Select Case izen.Substring(0, 2)
+                szItemData = ModExcel.getItemData(szFilePath, "minjiSaisei2")
+                If ModExcel.isYukoDate(szItemData) Then
+                    If szItemData.Length > 2 Then
+                        Select Case szItemData.Substring(0, 2)
                             Case "平成"
-                                izen = izen.Replace("平成", "")
+                                szItemData = szItemData.Replace("平成", "")
                         End Select
-                        izen = Trim(izen)
-                        .Cells(43, "DS").Value = izen
+                        szItemData = Trim(szItemData)
+                        .Cells(43, "DS").Value = szItemData
                     End If
                 End If
-                izen = ModExcel.getItemData(szFilePath, "minjiSaisei3")
-                If ModExcel.isYukoDate(izen) Then
-                    If izen.Length > 2 Then
-                        Select Case izen.Substring(0, 2)
+                szItemData = ModExcel.getItemData(szFilePath, "minjiSaisei3")
+                If ModExcel.isYukoDate(szItemData) Then
+                    If szItemData.Length > 2 Then
+                        Select Case szItemData.Substring(0, 2)
                             Case "平成"
-                                izen = izen.Replace("平成", "")
+                                szItemData = szItemData.Replace("平成", "")
                         End Select
-                        izen = Trim(izen)
-                        .Cells(43, "EZ").Value = izen
+                        szItemData = Trim(szItemData)
+                        .Cells(43, "EZ").Value = szItemData
                     End If
                 End If
 
                 '      防災協定
                 If bgKani Then
-                    sonzai = "P4_防災協定有無"
+                    szItemName = "P4_防災協定有無"
                 Else
-                    sonzai = "bosai"
+                    szItemName = "bosai"
                 End If
-                izen = ModExcel.getItemData(szFilePath, sonzai)
-                .Cells(49, "CG").Value = getHokenResult(izen)
+                szItemData = ModExcel.getItemData(szFilePath, szItemName)
+                .Cells(49, "CG").Value = getHokenResult(szItemData)
                 '      営業停止
                 If bgKani Then
-                    sonzai = "P4_営業停止"
+                    szItemName = "P4_営業停止"
                 Else
-                    sonzai = "eigyoTeisi"
+                    szItemName = "eigyoTeisi"
                 End If
-                izen = ModExcel.getItemData(szFilePath, sonzai)
-                .Cells(55, "CG").Value = getHokenResult(izen)
+                szItemData = ModExcel.getItemData(szFilePath, szItemName)
+                .Cells(55, "CG").Value = getHokenResult(szItemData)
                 '      指示処分
                 If bgKani Then
-                    sonzai = "P4_指示処分"
+                    szItemName = "P4_指示処分"
                 Else
-                    sonzai = "sijiShobun"
+                    szItemName = "sijiShobun"
                 End If
-                izen = ModExcel.getItemData(szFilePath, sonzai)
-                .Cells(58, "CG").Value = getHokenResult(izen)
+                szItemData = ModExcel.getItemData(szFilePath, szItemName)
+                .Cells(58, "CG").Value = getHokenResult(szItemData)
                 '      監査受審状況
                 If bgKani Then
-                    sonzai = "P4_監査受審状況"
+                    szItemName = "P4_監査受審状況"
                 Else
-                    sonzai = "kansa"
+                    szItemName = "kansa"
                 End If
-                izen = ModExcel.getItemData(szFilePath, sonzai)
-                .Cells(64, "CG").Value = getKansaResult(izen)
+                szItemData = ModExcel.getItemData(szFilePath, szItemName)
+                .Cells(64, "CG").Value = getKansaResult(szItemData)
 
                 '一級
                 If bgKani Then
-                    sonzai = "P4_一級経理事務士"
+                    szItemName = "P4_一級経理事務士"
                 Else
-                    sonzai = "konin"
+                    szItemName = "konin"
                 End If
-                izen = ModExcel.getItemData(szFilePath, sonzai)
+                szItemData = ModExcel.getItemData(szFilePath, szItemName)
                 ' Commas are removed so "1,234" fills four boxes as single digits.
-                izen = izen.Replace(",", "")
-                izen = izen.PadLeft(4, " ")
-                SetStrColNinzu(sheet, izen, "CG", 67)
+                szItemData = szItemData.Replace(",", "")
+                szItemData = szItemData.PadLeft(4, " ")
+                SetStrColNinzu(sheet, szItemData, "CG", 67)
 
                 '二級
                 If bgKani Then
-                    sonzai = "P4_二級経理事務士"
+                    szItemName = "P4_二級経理事務士"
                 Else
-                    sonzai = "nikyu"
+                    szItemName = "nikyu"
                 End If
-                izen = ModExcel.getItemData(szFilePath, sonzai)
-                izen = izen.Replace(",", "")
-                izen = izen.PadLeft(4, " ")
-                SetStrColNinzu(sheet, izen, "CG", 70)
+                szItemData = ModExcel.getItemData(szFilePath, szItemName)
+                szItemData = szItemData.Replace(",", "")
+                szItemData = szItemData.PadLeft(4, " ")
+                SetStrColNinzu(sheet, szItemData, "CG", 70)
 
                 '研究開発費
                 If bgKani Then
-                    sonzai = "P4_研究開発費"
+                    szItemName = "P4_研究開発費"
                 Else
-                    sonzai = "kenkyuHekin"
+                    szItemName = "kenkyuHekin"
                 End If
-                izen = ModExcel.getItemData(szFilePath, sonzai)
-                izen = izen.Replace(",", "")
+                szItemData = ModExcel.getItemData(szFilePath, szItemName)
+                szItemData = szItemData.Replace(",", "")
                 ' Padded to ten characters so SetStrColKingaku can read every index from 0 to 9.
                 ' With bgKani set, all three R&D cells read the same P4_研究開発費 item.
-                izen = izen.PadLeft(10, " ")
-                SetStrColKingaku(sheet, izen, "CG", 76)
+                szItemData = szItemData.PadLeft(10, " ")
+                SetStrColKingaku(sheet, szItemData, "CG", 76)
                 If bgKani Then
-                    sonzai = "P4_研究開発費"
+                    szItemName = "P4_研究開発費"
                 Else
-                    sonzai = "kenkyuKijyun"
+                    szItemName = "kenkyuKijyun"
                 End If
-                izen = ModExcel.getItemData(szFilePath, sonzai)
-                izen = izen.Replace(",", "")
-                izen = izen.PadLeft(10, " ")
-                SetStrCol(sheet, izen, "CH", 81, 0, 10, 3)
+                szItemData = ModExcel.getItemData(szFilePath, szItemName)
+                szItemData = szItemData.Replace(",", "")
+                szItemData = szItemData.PadLeft(10, " ")
+                SetStrCol(sheet, szItemData, "CH", 81, 0, 10, 3)
                 If bgKani Then
-                    sonzai = "P4_研究開発費"
+                    szItemName = "P4_研究開発費"
                 Else
-                    sonzai = "kenkyuPre"
+                    szItemName = "kenkyuPre"
                 End If
-                izen = ModExcel.getItemData(szFilePath, sonzai)
-                izen = izen.Replace(",", "")
-                izen = izen.PadLeft(10, " ")
-                SetStrCol(sheet, izen, "DV", 81, 0, 10, 3)
+                szItemData = ModExcel.getItemData(szFilePath, szItemName)
+                szItemData = szItemData.Replace(",", "")
+                szItemData = szItemData.PadLeft(10, " ")
+                SetStrCol(sheet, szItemData, "DV", 81, 0, 10, 3)
 
                 '機械台数
                 If bgKani Then
-                    sonzai = "P4_建設機械台数"
+                    szItemName = "P4_建設機械台数"
                 Else
-                    sonzai = "kikai"
+                    szItemName = "kikai"
                 End If
-                izen = ModExcel.getItemData(szFilePath, sonzai)
-                izen = izen.Replace(",", "")
-                izen = izen.PadLeft(3, " ")
-                SetStrCol(sheet, izen, "CG", 88, 0, 3, 4)
+                szItemData = ModExcel.getItemData(szFilePath, szItemName)
+                szItemData = szItemData.Replace(",", "")
+                szItemData = szItemData.PadLeft(3, " ")
+                SetStrCol(sheet, szItemData, "CG", 88, 0, 3, 4)
 
                 '取り組み状況
                 If bgKani Then
-                    sonzai = "P4_ISO9001"
+                    szItemName = "P4_ISO9001"
                 Else
-                    sonzai = "iso9001"
+                    szItemName = "iso9001"
                 End If
-                izen = ModExcel.getItemData(szFilePath, sonzai)
-                .Cells(94, "CG").Value = getHokenResult(izen)
+                szItemData = ModExcel.getItemData(szFilePath, szItemName)
+                .Cells(94, "CG").Value = getHokenResult(szItemData)
                 If bgKani Then
-                    sonzai = "P4_ISO14001"
+                    szItemName = "P4_ISO14001"
                 Else
-                sonzai = "iso14001"
+                szItemName = "iso14001"
                 End If
-                izen = ModExcel.getItemData(szFilePath, sonzai)
-                .Cells(97, "CG").Value = getHokenResult(izen)
+                szItemData = ModExcel.getItemData(szFilePath, szItemName)
+                .Cells(97, "CG").Value = getHokenResult(szItemData)
 
             End With
 

@@ -33,7 +33,7 @@ Module ModEtcH27Hokkaido
         Dim iRow As Long = 0
         ' Every row number below is a base row plus this offset. The offset stays 0 throughout
         ' this routine.
-        Dim iKeihi As Integer = 0
+        Dim iRowOffset As Integer = 0
 
         Try
 
@@ -57,7 +57,7 @@ Module ModEtcH27Hokkaido
             End If
 
             szData = getItemData(szDatFile, szItem)
-            iRow = 11 + iKeihi
+            iRow = 11 + iRowOffset
 
             objSheet.Cells(iRow, "BR") = getHokenResult(szData)
             With objSheet.Cells(iRow, "BR").font
@@ -70,7 +70,7 @@ Module ModEtcH27Hokkaido
                 szItem = "kenkoHoken"
             End If
             szData = getItemData(szDatFile, szItem)
-            iRow = 14 + iKeihi
+            iRow = 14 + iRowOffset
             objSheet.Cells(iRow, "BR") = getHokenResult(szData)
             With objSheet.Cells(iRow, "BR").font
                 .size = 11
@@ -82,7 +82,7 @@ Module ModEtcH27Hokkaido
                 szItem = "koseNenkin"
             End If
             szData = getItemData(szDatFile, szItem)
-            iRow = 17 + iKeihi
+            iRow = 17 + iRowOffset
             objSheet.Cells(iRow, "BR") = getHokenResult(szData)
             With objSheet.Cells(iRow, "BR").font
                 .size = 11
@@ -96,7 +96,7 @@ Module ModEtcH27Hokkaido
                 szItem = "kentaikyo"
             End If
             szData = getItemData(szDatFile, szItem)
-            iRow = 20 + iKeihi
+            iRow = 20 + iRowOffset
             objSheet.Cells(iRow, "BR") = getHokenResult(szData)
             With objSheet.Cells(iRow, "BR").font
                 .size = 11
@@ -110,7 +110,7 @@ Module ModEtcH27Hokkaido
                 szItem = "taishokuichiji"
             End If
             szData = getItemData(szDatFile, szItem)
-            iRow = 23 + iKeihi
+            iRow = 23 + iRowOffset
             objSheet.Cells(iRow, "BR") = getHokenResult(szData)
             With objSheet.Cells(iRow, "BR").font
                 .size = 11
@@ -122,14 +122,14 @@ Module ModEtcH27Hokkaido
                 szItem = "houteigai"
             End If
             szData = getItemData(szDatFile, szItem)
-            iRow = 26 + iKeihi
+            iRow = 26 + iRowOffset
             objSheet.Cells(iRow, "BR") = getHokenResult(szData)
             With objSheet.Cells(iRow, "BR").font
                 .size = 11
             End With
 
             '営業年数
-            iRow = 32 + iKeihi
+            iRow = 32 + iRowOffset
             If bgKani = True Then
                 szItem = "P4_営業年数"
             Else
@@ -191,7 +191,7 @@ Module ModEtcH27Hokkaido
 
 
             '民事再生法
-            iRow = 36 + iKeihi
+            iRow = 36 + iRowOffset
             If bgKani = True Then
                 szItem = "P4_民事再生法"
             Else
@@ -270,7 +270,7 @@ Module ModEtcH27Hokkaido
                 szItem = "bosai"
             End If
             szData = getItemData(szDatFile, szItem)
-            iRow = 42 + iKeihi
+            iRow = 42 + iRowOffset
             objSheet.Cells(iRow, "BR") = getHokenResult(szData)
             With objSheet.Cells(iRow, "BR").font
                 .size = 11
@@ -282,7 +282,7 @@ Module ModEtcH27Hokkaido
                 szItem = "eigyoTeisi"
             End If
             szData = getItemData(szDatFile, szItem)
-            iRow = 48 + iKeihi
+            iRow = 48 + iRowOffset
             objSheet.Cells(iRow, "BR") = getHokenResult(szData)
             With objSheet.Cells(iRow, "BR").font
                 .size = 11
@@ -294,7 +294,7 @@ Module ModEtcH27Hokkaido
                 szItem = "sijiShobun"
             End If
             szData = getItemData(szDatFile, szItem)
-            iRow = 51 + iKeihi
+            iRow = 51 + iRowOffset
             objSheet.Cells(iRow, "BR") = getHokenResult(szData)
             With objSheet.Cells(iRow, "BR").font
                 .size = 11
@@ -306,7 +306,7 @@ Module ModEtcH27Hokkaido
                 szItem = "kansa"
             End If
             szData = getItemData(szDatFile, szItem)
-            iRow = 57 + iKeihi
+            iRow = 57 + iRowOffset
             objSheet.Cells(iRow, "BR") = getKansaResult(szData)
             With objSheet.Cells(iRow, "BR").font
                 .size = 11
@@ -320,7 +320,7 @@ Module ModEtcH27Hokkaido
                 szItem = "konin"
             End If
 
-            iRow = 60 + iKeihi
+            iRow = 60 + iRowOffset
             szData = getItemData(szDatFile, szItem)
             szData = szData.Replace(",", "")
             ' Head counts are padded to 4 characters for SetStrColNinzu.
@@ -333,7 +333,7 @@ Module ModEtcH27Hokkaido
             Else
                 szItem = "nikyu"
             End If
-            iRow = 63 + iKeihi
+            iRow = 63 + iRowOffset
             szData = getItemData(szDatFile, szItem)
             szData = szData.Replace(",", "")
             szData = szData.PadLeft(4, " ")
@@ -343,7 +343,7 @@ Module ModEtcH27Hokkaido
             '研究開発費
             '研究開発比率
             '研究開発費2_前期
-            iRow = 69 + iKeihi
+            iRow = 69 + iRowOffset
             If bgKani = True Then
                 szItem = "P4_研究開発費"
             Else
@@ -380,7 +380,7 @@ Module ModEtcH27Hokkaido
             '----------------------
 
             '建設機械　'R1追加
-            iRow = 76 + iKeihi
+            iRow = 76 + iRowOffset
             If bgKani = True Then
                 szItem = "P4_建設機械台数"
             Else
@@ -392,7 +392,7 @@ Module ModEtcH27Hokkaido
             SetStrCol(objSheet, szData, "BR", iRow, 0, 3, 4)
 
             'ISO9001   'H29に移行した。
-            iRow = 82 + iKeihi
+            iRow = 82 + iRowOffset
             If bgKani = True Then
                 szItem = "P4_ISO9001"
             Else
@@ -406,7 +406,7 @@ Module ModEtcH27Hokkaido
             End With
 
             'ISO14001　H26-2に移行した
-            iRow = 85 + iKeihi
+            iRow = 85 + iRowOffset
 
             If bgKani = True Then
                 szItem = "P4_ISO14001"
@@ -420,7 +420,7 @@ Module ModEtcH27Hokkaido
                 .size = 11
             End With
 
-            iRow = 91 + iKeihi
+            iRow = 91 + iRowOffset
             Dim i技術者数A As Integer = 0
             Dim i技術者数B As Integer = 0
             Dim i技術者数C As Integer = 0
@@ -485,7 +485,7 @@ Module ModEtcH27Hokkaido
             objSheet.Cells(iRow, "EZ") = szData
             objSheet.Range("EZ" & iRow).Font.Underline = xlUnderlineStyleNone
             '新規若年　H25-2
-            iRow = 95 + iKeihi
+            iRow = 95 + iRowOffset
             If bgKani = True Then
                 szItem = "P4_新規若年技術職員育成"
             Else
@@ -553,7 +553,7 @@ Module ModEtcH27Hokkaido
         Dim i As Integer = 0
         Dim szChar As String = ""
         Dim szCol2 As String = ""
-        Dim iCommaCount As Integer = 0
+        Dim iColOffset As Integer = 0
 
 
         ' An empty string writes nothing. Padded input is never empty, so this only applies to
@@ -561,14 +561,14 @@ Module ModEtcH27Hokkaido
         If szStr.Length = 0 Then Exit Sub
 
         With sheet
-            iCommaCount = 0
+            iColOffset = 0
             For i = 0 To 9
                 If szStr.Length >= i Then
                     szChar = szStr.Substring(i, 1)
                 Else
                     szChar = ""
                 End If
-                szCol2 = GetSzCol(szCol, iCommaCount)
+                szCol2 = GetSzCol(szCol, iColOffset)
 
                 .cells(iRow, szCol2).Value = szChar
                 .cells(iRow, szCol2).Font.Underline = xlUnderlineStyleNone
@@ -580,9 +580,9 @@ Module ModEtcH27Hokkaido
                 ' 35, 39.
                 Select Case i
                     Case 0, 3, 6
-                        iCommaCount = iCommaCount + 5
+                        iColOffset = iColOffset + 5
                     Case Else
-                        iCommaCount = iCommaCount + 4
+                        iColOffset = iColOffset + 4
                 End Select
 
             Next

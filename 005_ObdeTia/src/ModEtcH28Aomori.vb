@@ -493,11 +493,10 @@ Module ModEtcH28Aomori
             objSheet.Range("BS" & lngRow).Font.Underline = xlUnderlineStyleNone
             objSheet.Cells(lngRow, "BS").font.size = 11
 
-            ' iSougaku receives item A and is the denominator for both ratios below; iNinzuA
-            ' receives item B and iNinzuB receives item C. Non-numeric input leaves them at 0.
-            Dim iSougaku As Integer = 0
-            Dim iNinzuA As Integer = 0
-            Dim iNinzuB As Integer = 0
+            ' iJyakunenA is the denominator for both ratios below. Non-numeric input leaves them at 0.
+            Dim iJyakunenA As Integer = 0
+            Dim iJyakunenB As Integer = 0
+            Dim iJyakunenC As Integer = 0
             If bgKani Then
                 szItemName = "P4_技術職員数A"
             Else
@@ -505,7 +504,7 @@ Module ModEtcH28Aomori
             End If
             szCellData = ModExcel.getItemData(szFullPath, szItemName)
             If IsNumeric(szCellData) Then
-                iSougaku = CInt(szCellData)
+                iJyakunenA = CInt(szCellData)
             End If
 
             ' Text format "@" keeps Excel from converting the written string. This cell gets the
@@ -521,7 +520,7 @@ Module ModEtcH28Aomori
             End If
             szCellData = ModExcel.getItemData(szFullPath, szItemName)
             If IsNumeric(szCellData) Then
-                iNinzuA = CInt(szCellData)
+                iJyakunenB = CInt(szCellData)
             End If
 
             ' Wakayama cells get the bare value with no unit suffix.
@@ -545,8 +544,8 @@ Module ModEtcH28Aomori
             ' Computed only when the exported ratio is empty and A is above zero; otherwise the
             ' exported value, or an empty cell, is written. The percent is floored to one decimal,
             ' e.g. B=3, A=7: 3/7*1000 = 428.57, floored to 428, divided by 10 gives 42.8.
-            If szCellData.Length = 0 And iSougaku > 0 Then
-                szCellData = CStr(Math.Floor(iNinzuA / iSougaku * 1000) / 10)
+            If szCellData.Length = 0 And iJyakunenA > 0 Then
+                szCellData = CStr(Math.Floor(iJyakunenB / iJyakunenA * 1000) / 10)
                 szCellData = ModString.dispNumKeta(szCellData, 1)
             End If
 
@@ -580,7 +579,7 @@ Module ModEtcH28Aomori
             End If
             szCellData = ModExcel.getItemData(szFullPath, szItemName)
             If IsNumeric(szCellData) Then
-                iNinzuB = CInt(szCellData)
+                iJyakunenC = CInt(szCellData)
             End If
 
 
@@ -602,8 +601,8 @@ Module ModEtcH28Aomori
             End If
             szCellData = ModExcel.getItemData(szFullPath, szItemName)
             ' Same rule as the B ratio, using item C over item A.
-            If szCellData.Length = 0 And iSougaku > 0 Then
-                szCellData = CStr(Math.Floor(iNinzuB / iSougaku * 1000) / 10)
+            If szCellData.Length = 0 And iJyakunenA > 0 Then
+                szCellData = CStr(Math.Floor(iJyakunenC / iJyakunenA * 1000) / 10)
                 szCellData = ModString.dispNumKeta(szCellData, 1)
             End If
 

@@ -168,8 +168,6 @@ Module ModEtcH28Tochigi
             End Select
             szData = ModExcel.getItemData(TmpFileName, "hatuKyoka")
 
-            Dim szval As String
-            Dim strTodo As String
             ' The Japanese-era text starts with a two-character era name. Strike lines go over the
             ' two eras that do not match, passed as 0 = 昭和, 1 = 平成, 2 = 令和. These cells are fixed
             ' at row 32 and do not follow iOffsetRow.
@@ -181,8 +179,7 @@ Module ModEtcH28Tochigi
                 ' At least one character must follow the era name, otherwise nothing is struck
                 ' through or written.
                 If szData.Length > 2 Then
-                    szval = szData.Substring(0, 2)
-                    Select Case szval
+                    Select Case szData.Substring(0, 2)
                         Case "昭和"
                             Add二重線Ex(objSheet, "CN32", "CQ32", 1)
                             Add二重線Ex(objSheet, "CN32", "CQ32", 2)
@@ -196,8 +193,7 @@ Module ModEtcH28Tochigi
 
                     szData = Trim(szData)
 
-                    strTodo = ModMain.szgTodo
-                    Select Case strTodo
+                    Select Case ModMain.szgTodo
                         Case Else
                             objSheet.Cells(iRow, "CS").value = szData.Substring(2)
                     End Select

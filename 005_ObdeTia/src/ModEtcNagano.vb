@@ -4,7 +4,7 @@ Module ModEtcNagano
     Private szgSheetNameOrg As String = "その他の審査項目"
     ''' <summary>
     ''' Fills the "その他の審査項目" sheet from key/value items in tempSjis.txt under the temp folder.
-    ''' bgKani picks the key set: "P4_" keys when True, short keys otherwise. iCol stays 0
+    ''' bgKani picks the key set: "P4_" keys when True, short keys otherwise. iRowOffset stays 0
     ''' throughout, so every lRow below is a fixed sheet row. Any exception, including a missing
     ''' sheet, ends in one generic message, and cells already written stay written.
     ''' </summary>
@@ -12,7 +12,7 @@ Module ModEtcNagano
         Dim szIniFile As String
         Dim szData As String, szData2 As String
         Dim szItemName As String
-        Dim lRow As Long, iCol As Integer
+        Dim lRow As Long, iRowOffset As Integer
         Dim objWorkSheet As Object
         ' 一時保存ファイル名 ＝ 「一時ディレクトリ取得」＋”tempSjis.txt"
         szIniFile = ModFolder.GetTmpFolder()
@@ -29,7 +29,7 @@ Module ModEtcNagano
         szData2 = ""
         szItemName = ""
         lRow = 0
-        iCol = 0
+        iRowOffset = 0
         Try
             ' エクセルシートの取り込み
             objWorkSheet = objExcel.sheets(szgSheetNameOrg)
@@ -49,7 +49,7 @@ Module ModEtcNagano
                     szItemName = "koyoHoken"
                 End If
                 szData = getItemData(szIniFile, szItemName)
-                lRow = 11 + iCol
+                lRow = 11 + iRowOffset
                 .Cells(lRow, "BR") = getHokenResult(szData)
                 .Cells(lRow, "BR").font.size = 11
                 '----------------------------------------------------------------------------------------------------
@@ -60,7 +60,7 @@ Module ModEtcNagano
                     szItemName = "kenkoHoken"
                 End If
                 szData = getItemData(szIniFile, szItemName)
-                lRow = 14 + iCol
+                lRow = 14 + iRowOffset
                 .Cells(lRow, "BR") = getHokenResult(szData)
                 .Cells(lRow, "BR").font.size = 11
                 '----------------------------------------------------------------------------------------------------
@@ -70,7 +70,7 @@ Module ModEtcNagano
                     szItemName = "koseNenkin"
                 End If
                 szData = getItemData(szIniFile, szItemName)
-                lRow = 17 + iCol
+                lRow = 17 + iRowOffset
                 .Cells(lRow, "BR") = getHokenResult(szData)
                 .Cells(lRow, "BR").font.size = 11
                 '----------------------------------------------------------------------------------------------------
@@ -81,7 +81,7 @@ Module ModEtcNagano
                     szItemName = "kentaikyo"
                 End If
                 szData = getItemData(szIniFile, szItemName)
-                lRow = 20 + iCol
+                lRow = 20 + iRowOffset
                 .Cells(lRow, "BR") = getHokenResult(szData)
                 .Cells(lRow, "BR").font.size = 11
                 '----------------------------------------------------------------------------------------------------
@@ -93,7 +93,7 @@ Module ModEtcNagano
                     szItemName = "taishokuichiji"
                 End If
                 szData = getItemData(szIniFile, szItemName)
-                lRow = 23 + iCol
+                lRow = 23 + iRowOffset
                 .Cells(lRow, "BR") = getHokenResult(szData)
                 .Cells(lRow, "BR").font.size = 11
                 '----------------------------------------------------------------------------------------------------
@@ -104,12 +104,12 @@ Module ModEtcNagano
                     szItemName = "houteigai"
                 End If
                 szData = getItemData(szIniFile, szItemName)
-                lRow = 26 + iCol
+                lRow = 26 + iRowOffset
                 .Cells(lRow, "BR") = getHokenResult(szData)
                 .Cells(lRow, "BR").font.size = 11
                 '----------------------------------------------------------------------------------------------------
                 ' 営業年数
-                lRow = 32 + iCol
+                lRow = 32 + iRowOffset
                 If bgKani = True Then
                     szItemName = "P4_営業年数"
                 Else
@@ -161,7 +161,7 @@ Module ModEtcNagano
                 ' 民事再生法等の規定に基づき徳区を提出したこと、又は会社更正法等に規定に基づき更生手続開始を申立てたこと
                 ' Or 弁産法等の規定に基づき清算手続開始の申立てを行ったこと
                 ' 無
-                lRow = 36 + iCol
+                lRow = 36 + iRowOffset
                 If bgKani = True Then
                     szItemName = "P4_民事再生法"
                 Else
@@ -235,7 +235,7 @@ Module ModEtcNagano
                     szItemName = "bosai"
                 End If
                 szData = getItemData(szIniFile, szItemName)
-                lRow = 42 + iCol
+                lRow = 42 + iRowOffset
                 .Cells(lRow, "BR") = getHokenResult(szData)
                 .Cells(lRow, "BR").font.size = 11
                 '----------------------------------------------------------------------------------------------------
@@ -246,7 +246,7 @@ Module ModEtcNagano
                     szItemName = "eigyoTeisi"
                 End If
                 szData = getItemData(szIniFile, szItemName)
-                lRow = 48 + iCol
+                lRow = 48 + iRowOffset
                 .Cells(lRow, "BR") = getHokenResult(szData)
                 .Cells(lRow, "BR").font.size = 11
                 '----------------------------------------------------------------------------------------------------
@@ -258,7 +258,7 @@ Module ModEtcNagano
                     szItemName = "sijiShobun"
                 End If
                 szData = getItemData(szIniFile, szItemName)
-                lRow = 51 + iCol
+                lRow = 51 + iRowOffset
                 .Cells(lRow, "BR") = getHokenResult(szData)
                 .Cells(lRow, "BR").font.size = 11
                 '----------------------------------------------------------------------------------------------------
@@ -269,7 +269,7 @@ Module ModEtcNagano
                     szItemName = "kansa"
                 End If
                 szData = getItemData(szIniFile, szItemName)
-                lRow = 57 + iCol
+                lRow = 57 + iRowOffset
                 ' The audit item uses getKansaResult instead of getHokenResult, so its answer
                 ' values are mapped separately from the yes/no items.
                 .Cells(lRow, "BR") = getKansaResult(szData)
@@ -282,7 +282,7 @@ Module ModEtcNagano
                 Else
                     szItemName = "konin"
                 End If
-                lRow = 60 + iCol
+                lRow = 60 + iRowOffset
                 szData = getItemData(szIniFile, szItemName)
                 szData = szData.Replace(",", "")
                 ' The value is padded to 4 characters for the per-digit cells written by
@@ -295,14 +295,14 @@ Module ModEtcNagano
                 Else
                     szItemName = "nikyu"
                 End If
-                lRow = 63 + iCol
+                lRow = 63 + iRowOffset
                 szData = getItemData(szIniFile, szItemName)
                 szData = szData.Replace(",", "")
                 szData = szData.PadLeft(4, " "c)
                 Call SetStrColNinzu(objWorkSheet, szData, "BR", lRow)
                 '----------------------------------------------------------------------------------------------------
                 ' 研究開発費
-                lRow = 69 + iCol
+                lRow = 69 + iRowOffset
                 If bgKani = True Then
                     szItemName = "P4_研究開発費"
                 Else
@@ -334,7 +334,7 @@ Module ModEtcNagano
                 Call SetStrCol(objWorkSheet, szData, "EX", lRow, 0, 10, 2)
                 '----------------------------------------------------------------------------------------------------
                 ' 建設機械　保有台数  台
-                lRow = 76 + iCol
+                lRow = 76 + iRowOffset
                 If bgKani = True Then
                     szItemName = "P4_建設機械台数"
                 Else
@@ -346,7 +346,7 @@ Module ModEtcNagano
                 Call SetStrCol(objWorkSheet, szData, "BR", lRow, 0, 3, 4)
                 '----------------------------------------------------------------------------------------------------
                 ' ISO9001
-                lRow = 82 + iCol
+                lRow = 82 + iRowOffset
                 If bgKani = True Then
                     szItemName = "P4_ISO9001"
                 Else
@@ -357,7 +357,7 @@ Module ModEtcNagano
                 .Cells(lRow, "BR").font.size = 11
                 '----------------------------------------------------------------------------------------------------
                 ' ISO14001
-                lRow = 85 + iCol
+                lRow = 85 + iRowOffset
                 If bgKani = True Then
                     szItemName = "P4_ISO14001"
                 Else
@@ -367,7 +367,7 @@ Module ModEtcNagano
                 .Cells(lRow, "BR") = getHokenResult(szData)
                 .Cells(lRow, "BR").font.size = 11
                 ' 若年技術職員数の継続的な育成（若手職員の割合が年々増加する傾向にある場合）
-                lRow = 91 + iCol
+                lRow = 91 + iRowOffset
                 If bgKani = True Then
                     szItemName = "P4_若年技術職員継続的育成"
                 Else
@@ -429,7 +429,7 @@ Module ModEtcNagano
                 .Cells(lRow, "EZ") = szData
                 .Range("EZ" & lRow).Font.Underline = xlUnderlineStyleNone    ' 下線なし
                 ' 新規に若年技術職員を育成
-                lRow = 95 + iCol
+                lRow = 95 + iRowOffset
                 If bgKani = True Then
                     szItemName = "P4_新規若年技術職員育成"
                 Else

@@ -96,7 +96,7 @@ Module ModEtcR0501
             MsgBox("ファイルがありません（" & szPath & "）", MsgBoxStyle.Information, "エクセル出力")
             Exit Sub
         End If
-        Dim objBook As Object = Nothing
+        Dim objSheet As Object = Nothing
         Dim szText As String = ""
         Dim szKeizoku As String = ""
         Dim sKey As String = ""
@@ -113,12 +113,12 @@ Module ModEtcR0501
         Try
             ' A sheet name missing from the workbook raises here and ends in the generic message
             ' in the Catch.
-            objBook = objExcel.sheets(szgSheetNameOrg)
+            objSheet = objExcel.sheets(szgSheetNameOrg)
 
-            DeleteAddShape(objBook)
+            DeleteAddShape(objSheet)
 
             Dim sheet As Object
-            sheet = objBook
+            sheet = objSheet
             sheet.select()
 
             Dim objCulture As System.Globalization.CultureInfo
@@ -311,30 +311,30 @@ Module ModEtcR0501
             ' its first 8 characters are written.
             sResult = sResult.Replace(",", "")
             sResult = sResult.PadLeft(8, " ")
-            SetStrColNum(objBook, sResult, "CJ", iRow, 8)
+            SetStrColNum(objSheet, sResult, "CJ", iRow, 8)
             ' Same row as CPDtani, in the boxes starting at FF.
             iRow = 37 + iTitleOffset
             sKey = "CPDeng"
             sResult = ModExcel.getItemData(szPath, sKey)
             sResult = sResult.Replace(",", "")
             sResult = sResult.PadLeft(6, " ")
-            SetStrColNum(objBook, sResult, "FF", iRow, 6)
+            SetStrColNum(objSheet, sResult, "FF", iRow, 6)
             iRow = 40 + iTitleOffset
             sKey = "CPDginokoujyo"
             sResult = ModExcel.getItemData(szPath, sKey)
             sResult = sResult.Replace(",", "")
             sResult = sResult.PadLeft(6, " ")
-            SetStrColNum(objBook, sResult, "CJ", iRow, 6)
+            SetStrColNum(objSheet, sResult, "CJ", iRow, 6)
             sKey = "CPDginonum"
             sResult = ModExcel.getItemData(szPath, sKey)
             sResult = sResult.Replace(",", "")
             sResult = sResult.PadLeft(6, " ")
-            SetStrColNum(objBook, sResult, "EE", iRow, 6)
+            SetStrColNum(objSheet, sResult, "EE", iRow, 6)
             sKey = "CPDkojyo"
             sResult = ModExcel.getItemData(szPath, sKey)
             sResult = sResult.Replace(",", "")
             sResult = sResult.PadLeft(6, " ")
-            SetStrColNum(objBook, sResult, "GH", iRow, 6)
+            SetStrColNum(objSheet, sResult, "GH", iRow, 6)
             iRow = 43 + iTitleOffset
             sKey = "woman"
             sResult = ModExcel.getItemData(szPath, sKey)
@@ -383,7 +383,7 @@ Module ModEtcR0501
             sResult = ModExcel.getItemData(szPath, sKey)
             sResult = sResult.Replace(",", "")
             sResult = sResult.PadLeft(3, " ")
-            ModEtc.SetStrCol(objBook, sResult, "CJ", iRow, 0, 3, 4)
+            ModEtc.SetStrCol(objSheet, sResult, "CJ", iRow, 0, 3, 4)
             ' Always False here, so Add二重線 uses the plain cell height.
             Dim bBusyo As Boolean = False
             sResult = ModExcel.getItemData(szPath, "hatuKyoka")
@@ -395,23 +395,21 @@ Module ModEtcR0501
                         ' it.
                         Case "山形県"
                         Case Else
-                            Dim sWareki As String
-                            sWareki = sResult.Substring(0, 2)
                             ' Each era leaves one position clear and gets double lines at the
                             ' other two: 昭和 leaves position 0, 平成 position 1 and 令和 position 2.
                             ' The prefix is then removed so it does not also appear in DV.
-                            Select Case sWareki
+                            Select Case sResult.Substring(0, 2)
                                 Case "昭和"
-                                    Add二重線(objBook, "DQ" & CStr(iRow), "DT" & CStr(iRow), 1, bBusyo)
-                                    Add二重線(objBook, "DQ" & CStr(iRow), "DT" & CStr(iRow), 2, bBusyo)
+                                    Add二重線(objSheet, "DQ" & CStr(iRow), "DT" & CStr(iRow), 1, bBusyo)
+                                    Add二重線(objSheet, "DQ" & CStr(iRow), "DT" & CStr(iRow), 2, bBusyo)
                                     sResult = sResult.Replace("昭和", "")
                                 Case "平成"
-                                    Add二重線(objBook, "DQ" & CStr(iRow), "DT" & CStr(iRow), 0, bBusyo)
-                                    Add二重線(objBook, "DQ" & CStr(iRow), "DT" & CStr(iRow), 2, bBusyo)
+                                    Add二重線(objSheet, "DQ" & CStr(iRow), "DT" & CStr(iRow), 0, bBusyo)
+                                    Add二重線(objSheet, "DQ" & CStr(iRow), "DT" & CStr(iRow), 2, bBusyo)
                                     sResult = sResult.Replace("平成", "")
                                 Case "令和"
-                                    Add二重線(objBook, "DQ" & CStr(iRow), "DT" & CStr(iRow), 0, bBusyo)
-                                    Add二重線(objBook, "DQ" & CStr(iRow), "DT" & CStr(iRow), 1, bBusyo)
+                                    Add二重線(objSheet, "DQ" & CStr(iRow), "DT" & CStr(iRow), 0, bBusyo)
+                                    Add二重線(objSheet, "DQ" & CStr(iRow), "DT" & CStr(iRow), 1, bBusyo)
                                     sResult = sResult.Replace("令和", "")
                             End Select
                     End Select
@@ -452,9 +450,7 @@ Module ModEtcR0501
             sResult = ModDateCommon.getWareki(sResult, 1)
             If ModExcel.isYukoDate(sResult) Then
                 If sResult.Length > 2 Then
-                    Dim sWareki As String
-                    sWareki = sResult.Substring(0, 2)
-                    Select Case sWareki
+                    Select Case sResult.Substring(0, 2)
                         Case "平成"
                             sResult = sResult.Replace("平成", "")
                         Case "令和"
@@ -471,9 +467,7 @@ Module ModEtcR0501
             sResult = ModDateCommon.getWareki(sResult, 1)
             If ModExcel.isYukoDate(sResult) Then
                 If sResult.Length > 2 Then
-                    Dim sWareki As String
-                    sWareki = sResult.Substring(0, 2)
-                    Select Case sWareki
+                    Select Case sResult.Substring(0, 2)
                         Case "平成"
                             sResult = sResult.Replace("平成", "")
                         Case "令和"
@@ -490,9 +484,7 @@ Module ModEtcR0501
             sResult = ModDateCommon.getWareki(sResult, 1)
             If ModExcel.isYukoDate(sResult) Then
                 If sResult.Length > 2 Then
-                    Dim sWareki As String
-                    sWareki = sResult.Substring(0, 2)
-                    Select Case sWareki
+                    Select Case sResult.Substring(0, 2)
                         Case "平成"
                             sResult = sResult.Replace("平成", "")
                         Case "令和"
@@ -550,7 +542,7 @@ Module ModEtcR0501
             sResult = ModExcel.getItemData(szPath, sKey)
             sResult = sResult.Replace(",", "")
             sResult = sResult.PadLeft(4, " ")
-            ModEtc.SetStrColNinzu(objBook, sResult, "CJ", iRow)
+            ModEtc.SetStrColNinzu(objSheet, sResult, "CJ", iRow)
             If bgKani = True Then
                 sKey = "P4_二級経理事務士"
             Else
@@ -560,7 +552,7 @@ Module ModEtcR0501
             sResult = ModExcel.getItemData(szPath, sKey)
             sResult = sResult.Replace(",", "")
             sResult = sResult.PadLeft(4, " ")
-            ModEtc.SetStrColNinzu(objBook, sResult, "CJ", iRow)
+            ModEtc.SetStrColNinzu(objSheet, sResult, "CJ", iRow)
             iRow = 96 + iTitleOffset
             If bgKani = True Then
                 sKey = "P4_研究開発費"
@@ -570,7 +562,7 @@ Module ModEtcR0501
             sResult = ModExcel.getItemData(szPath, sKey)
             sResult = sResult.Replace(",", "")
             sResult = sResult.PadLeft(10, " ")
-            SetStrColKingaku(objBook, sResult, "CJ", iRow)
+            SetStrColKingaku(objSheet, sResult, "CJ", iRow)
             If bgKani = True Then
                 sKey = "P4_研究開発費"
             Else
@@ -579,7 +571,7 @@ Module ModEtcR0501
             sResult = ModExcel.getItemData(szPath, sKey)
             sResult = sResult.Replace(",", "")
             sResult = sResult.PadLeft(10, " ")
-            ModEtc.SetStrCol(objBook, sResult, "EL", iRow, 0, 10, 3)
+            ModEtc.SetStrCol(objSheet, sResult, "EL", iRow, 0, 10, 3)
             If bgKani = True Then
                 sKey = "P4_研究開発費"
             Else
@@ -588,7 +580,7 @@ Module ModEtcR0501
             sResult = ModExcel.getItemData(szPath, sKey)
             sResult = sResult.Replace(",", "")
             sResult = sResult.PadLeft(10, " ")
-            ModEtc.SetStrCol(objBook, sResult, "FZ", iRow, 0, 10, 3)
+            ModEtc.SetStrCol(objSheet, sResult, "FZ", iRow, 0, 10, 3)
             iRow = 103 + iTitleOffset
             If bgKani = True Then
                 sKey = "P4_建設機械台数"
@@ -598,7 +590,7 @@ Module ModEtcR0501
             sResult = ModExcel.getItemData(szPath, sKey)
             sResult = sResult.Replace(",", "")
             sResult = sResult.PadLeft(3, " ")
-            ModEtc.SetStrCol(objBook, sResult, "CJ", iRow, 0, 3, 4)
+            ModEtc.SetStrCol(objSheet, sResult, "CJ", iRow, 0, 3, 4)
             iRow = 109 + iTitleOffset
             sKey = "eco21"
             sResult = ModExcel.getItemData(szPath, sKey)
@@ -635,7 +627,7 @@ Module ModEtcR0501
             sheet = Nothing
             ' Excel is shown, with this sheet active, only when bVisible is set.
             If bVisible Then
-                objBook.activate()
+                objSheet.activate()
                 objExcel.visible = True
             End If
         Catch ex As Exception

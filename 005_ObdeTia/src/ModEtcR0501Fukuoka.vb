@@ -95,11 +95,11 @@ Module ModEtcR0501Fukuoka
         End Select
         ' Every item below is read from tempSjis.txt in the temp folder through getItemData.
         ' Without the file, nothing is written to the workbook.
-        Dim szTegata As String = GetTmpFolder()
-        AppendBackslash(szTegata)
-        szTegata = szTegata & "tempSjis.txt"
-        If File.Exists(szTegata) = False Then
-            MsgBox("ファイルがありません（" & szTegata & "）", MsgBoxStyle.Information, "エクセル出力")
+        Dim szFilePath As String = GetTmpFolder()
+        AppendBackslash(szFilePath)
+        szFilePath = szFilePath & "tempSjis.txt"
+        If File.Exists(szFilePath) = False Then
+            MsgBox("ファイルがありません（" & szFilePath & "）", MsgBoxStyle.Information, "エクセル出力")
             Exit Sub
         End If
         Dim sheet As Object = Nothing
@@ -107,11 +107,11 @@ Module ModEtcR0501Fukuoka
         Dim szKagetsu As String = ""
         Dim szItemName As String = ""
         Dim iRow As Long = 0
-        Dim kani As Integer = 0
-        ' kani shifts only the insurance and young-engineer rows by one for 静岡県; it is reset to 0
+        Dim iRowOffset As Integer = 0
+        ' iRowOffset shifts only the insurance and young-engineer rows by one for 静岡県; it is reset to 0
         ' before the CPD block.
         If szgTodo = "静岡県" Then
-            kani = 1
+            iRowOffset = 1
         End If
         Try
             ' A sheet name missing from the workbook throws here and ends in the single message in
@@ -144,8 +144,8 @@ Module ModEtcR0501Fukuoka
             End If
             ' bgKani only chooses which key name is looked up. The rest of the handling is the
             ' same for both key sets.
-            szdata = getItemData(szTegata, szItemName)
-            iRow = 16 + kani
+            szdata = getItemData(szFilePath, szItemName)
+            iRow = 16 + iRowOffset
             sheet.Cells(iRow, "CJ") = getHokenResult(szdata)
             '--------------------
             sheet.Cells(iRow, "CJ").font.size = 11
@@ -155,8 +155,8 @@ Module ModEtcR0501Fukuoka
             Else
                 szItemName = "kenkoHoken"
             End If
-            szdata = getItemData(szTegata, szItemName)
-            iRow = 19 + kani
+            szdata = getItemData(szFilePath, szItemName)
+            iRow = 19 + iRowOffset
             sheet.Cells(iRow, "CJ") = getHokenResult(szdata)
             '--------------------
             sheet.Cells(iRow, "CJ").font.size = 11
@@ -166,8 +166,8 @@ Module ModEtcR0501Fukuoka
             Else
                 szItemName = "koseNenkin"
             End If
-            szdata = getItemData(szTegata, szItemName)
-            iRow = 22 + kani
+            szdata = getItemData(szFilePath, szItemName)
+            iRow = 22 + iRowOffset
             sheet.Cells(iRow, "CJ") = getHokenResult(szdata)
             '--------------------
             sheet.Cells(iRow, "CJ").font.size = 11
@@ -177,8 +177,8 @@ Module ModEtcR0501Fukuoka
             Else
                 szItemName = "kentaikyo"
             End If
-            szdata = getItemData(szTegata, szItemName)
-            iRow = 25 + kani
+            szdata = getItemData(szFilePath, szItemName)
+            iRow = 25 + iRowOffset
             sheet.Cells(iRow, "CJ") = getHokenResult(szdata)
             '--------------------
             sheet.Cells(iRow, "CJ").font.size = 11
@@ -188,8 +188,8 @@ Module ModEtcR0501Fukuoka
             Else
                 szItemName = "taishokuichiji"
             End If
-            szdata = getItemData(szTegata, szItemName)
-            iRow = 28 + kani
+            szdata = getItemData(szFilePath, szItemName)
+            iRow = 28 + iRowOffset
             sheet.Cells(iRow, "CJ") = getHokenResult(szdata)
             '--------------------
             sheet.Cells(iRow, "CJ").font.size = 11
@@ -200,20 +200,20 @@ Module ModEtcR0501Fukuoka
             Else
                 szItemName = "houteigai"
             End If
-            szdata = getItemData(szTegata, szItemName)
-            iRow = 31 + kani
+            szdata = getItemData(szFilePath, szItemName)
+            iRow = 31 + iRowOffset
             sheet.Cells(iRow, "CJ") = getHokenResult(szdata)
             '--------------------
             sheet.Cells(iRow, "CJ").font.size = 11
 
-            iRow = 34 + kani
+            iRow = 34 + iRowOffset
             ' 若年技術職員の存在(継続的育成)
             If bgKani = True Then
                 szItemName = "P4_若年技術職員継続的育成"
             Else
                 szItemName = "jyakunenkeizoku"
             End If
-            szdata = getItemData(szTegata, szItemName)
+            szdata = getItemData(szFilePath, szItemName)
             sheet.Cells(iRow, "CJ") = getJyakunenResult(szdata)
             ' The written value shows without underline, whatever the cell's format.
             sheet.Range("CJ" & iRow).Font.Underline = xlUnderlineStyleNone
@@ -228,7 +228,7 @@ Module ModEtcR0501Fukuoka
             Else
                 szItemName = "jyakunenA"
             End If
-            szdata = getItemData(szTegata, szItemName)
+            szdata = getItemData(szFilePath, szItemName)
             If IsNumeric(szdata) = True Then
                 iJyaku = CInt(szdata)
             End If
@@ -243,7 +243,7 @@ Module ModEtcR0501Fukuoka
             Else
                 szItemName = "jyakunenB"
             End If
-            szdata = getItemData(szTegata, szItemName)
+            szdata = getItemData(szFilePath, szItemName)
             If IsNumeric(szdata) = True Then
                 iJyakuB = CInt(szdata)
             End If
@@ -256,7 +256,7 @@ Module ModEtcR0501Fukuoka
             Else
                 szItemName = "jyakunenBA"
             End If
-            szdata = getItemData(szTegata, szItemName)
+            szdata = getItemData(szFilePath, szItemName)
             ' The ratio is computed only when the file gives none and A is above zero; otherwise
             ' the cell gets the file value, possibly empty. Math.Floor truncates to one decimal,
             ' for example B=2 and A=3 give 666.66 floored to 666, then 66.6, not 66.7.
@@ -268,13 +268,13 @@ Module ModEtcR0501Fukuoka
             sheet.Cells(iRow, "GF") = szdata
             sheet.Range("GF" & iRow).Font.Underline = xlUnderlineStyleNone
             ' 若年技術職員の存在(新規若年技術職員育成)
-            iRow = 38 + kani
+            iRow = 38 + iRowOffset
             If bgKani = True Then
                 szItemName = "P4_新規若年技術職員育成"
             Else
                 szItemName = "jyakunensinki"
             End If
-            szdata = getItemData(szTegata, szItemName)
+            szdata = getItemData(szFilePath, szItemName)
             sheet.Cells(iRow, "CJ") = getJyakunenResult(szdata)
             '---------------------
             sheet.Range("CJ" & iRow).Font.Underline = xlUnderlineStyleNone
@@ -285,7 +285,7 @@ Module ModEtcR0501Fukuoka
             Else
                 szItemName = "jyakunenC"
             End If
-            szdata = getItemData(szTegata, szItemName)
+            szdata = getItemData(szFilePath, szItemName)
             If IsNumeric(szdata) = True Then
                 iJyakuC = CInt(szdata)
             End If
@@ -298,7 +298,7 @@ Module ModEtcR0501Fukuoka
             Else
                 szItemName = "jyakunenCA"
             End If
-            szdata = getItemData(szTegata, szItemName)
+            szdata = getItemData(szFilePath, szItemName)
             ' A is the denominator here as well, for example C=1 and A=8 give 125 and so 12.5.
             If szdata.Length = 0 And iJyaku > 0 Then
                 szdata = Math.Floor(iJyakuC / iJyaku * 1000) / 10
@@ -309,12 +309,12 @@ Module ModEtcR0501Fukuoka
             sheet.Range("GF" & iRow).Font.Underline = xlUnderlineStyleNone
 
             ' From here on row numbers are the same for every sheet, including 静岡県.
-            kani = 0
+            iRowOffset = 0
             '---------------------
-            iRow = 41 + kani
+            iRow = 41 + iRowOffset
             'ＣＰＤ点数
             szItemName = "CPDtani"
-            szdata = getItemData(szTegata, szItemName)
+            szdata = getItemData(szFilePath, szItemName)
             ' Commas are removed and the value is padded to the digit width, so the number
             ' right-aligns across the one-digit cells. PadLeft never shortens, so a longer value
             ' sends only its first characters to the sheet.
@@ -324,35 +324,35 @@ Module ModEtcR0501Fukuoka
 
             '外国語型
             szItemName = "CPDeng"
-            szdata = getItemData(szTegata, szItemName)
+            szdata = getItemData(szFilePath, szItemName)
             szdata = szdata.Replace(",", "")
             szdata = szdata.PadLeft(6, " ")
             SetStrColNum(sheet, szdata, "FF", iRow, 6)
 
-            iRow = 44 + kani
+            iRow = 44 + iRowOffset
             '技術職員数S38.4.1
             szItemName = "CPDginokoujyo"
-            szdata = getItemData(szTegata, szItemName)
+            szdata = getItemData(szFilePath, szItemName)
             szdata = szdata.Replace(",", "")
             szdata = szdata.PadLeft(6, " ")
             SetStrColNum(sheet, szdata, "CJ", iRow, 6)
             '技術職員数H20.10.1
             szItemName = "CPDginonum"
-            szdata = getItemData(szTegata, szItemName)
+            szdata = getItemData(szFilePath, szItemName)
             szdata = szdata.Replace(",", "")
             szdata = szdata.PadLeft(6, " ")
             SetStrColNum(sheet, szdata, "EE", iRow, 6)
             '技術職員数控除額
             szItemName = "CPDkojyo"
-            szdata = getItemData(szTegata, szItemName)
+            szdata = getItemData(szFilePath, szItemName)
             szdata = szdata.Replace(",", "")
             szdata = szdata.PadLeft(6, " ")
             SetStrColNum(sheet, szdata, "GH", iRow, 6)
 
             '女性の技能労働者
-            iRow = 47 + kani
+            iRow = 47 + iRowOffset
             szItemName = "woman"
-            szdata = getItemData(szTegata, szItemName)
+            szdata = getItemData(szFilePath, szItemName)
             If szdata.Length > 1 Then
                 szdata = szdata.Substring(0, 1)
             End If
@@ -361,12 +361,12 @@ Module ModEtcR0501Fukuoka
             sheet.Range("CJ" & iRow).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(iRow, "CJ").font.size = 11
 
-            iRow = 50 + kani
-            ' The literal address matches iRow only because kani is 0 at this point.
+            iRow = 50 + iRowOffset
+            ' The literal address matches iRow only because iRowOffset is 0 at this point.
             sheet.Range("CJ50:CL51").MergeCells = True
             ' 次世代認定 plan
             szItemName = "jisedai"
-            szdata = getItemData(szTegata, szItemName)
+            szdata = getItemData(szFilePath, szItemName)
             If szdata.Length > 1 Then
                 szdata = szdata.Substring(0, 1)
             End If
@@ -376,10 +376,10 @@ Module ModEtcR0501Fukuoka
             sheet.Range("CJ" & iRow).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(iRow, "CJ").font.size = 11
 
-            iRow = 53 + kani
+            iRow = 53 + iRowOffset
             ' 青年者（29歳以下の社員）雇用の有無
             szItemName = "seishonen"
-            szdata = getItemData(szTegata, szItemName)
+            szdata = getItemData(szFilePath, szItemName)
             If szdata.Length > 1 Then
                 szdata = szdata.Substring(0, 1)
             End If
@@ -388,10 +388,10 @@ Module ModEtcR0501Fukuoka
             sheet.Range("CJ" & iRow).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(iRow, "CJ").font.size = 11
 
-            iRow = 56 + kani
+            iRow = 56 + iRowOffset
             ' ccus
             szItemName = "ccus"
-            szdata = getItemData(szTegata, szItemName)
+            szdata = getItemData(szFilePath, szItemName)
             If szdata.Length > 1 Then
                 szdata = szdata.Substring(0, 1)
             End If
@@ -400,14 +400,14 @@ Module ModEtcR0501Fukuoka
             sheet.Range("CJ" & iRow).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(iRow, "CJ").font.size = 11
 
-            iRow = 62 + kani
+            iRow = 62 + iRowOffset
             ' 営業年数
             If bgKani = True Then
                 szItemName = "P4_営業年数"
             Else
                 szItemName = "eigyoNensu"
             End If
-            szdata = getItemData(szTegata, szItemName)
+            szdata = getItemData(szFilePath, szItemName)
             szdata = szdata.Replace(",", "")
             szdata = szdata.PadLeft(3, " ")
             SetStrCol(sheet, szdata, "CJ", iRow, 0, 3, 4)
@@ -415,7 +415,7 @@ Module ModEtcR0501Fukuoka
             'G208
             ' 初回年月
             Dim bTateClear As Boolean = False
-            szdata = getItemData(szTegata, "hatuKyoka")
+            szdata = getItemData(szFilePath, "hatuKyoka")
             ' Each era keeps its own band (昭和 0, 平成 1, 令和 2) and strikes the other two. Only the
             ' year and month go to DV. Another era draws no lines and keeps its prefix.
             If isYukoDate(szdata) = True Then
@@ -457,8 +457,8 @@ Module ModEtcR0501Fukuoka
 
             ' 休業期間
             'G209
-            szdata = getItemData(szTegata, "kyugyoNen")
-            szKagetsu = getItemData(szTegata, "kyugyoTuki")
+            szdata = getItemData(szFilePath, "kyugyoNen")
+            szKagetsu = getItemData(szFilePath, "kyugyoTuki")
             ' Written when either part is present; a missing part leaves its unit text with
             ' nothing before it.
             If szdata.Length > 0 Or szKagetsu.Length > 0 Then
@@ -469,25 +469,25 @@ Module ModEtcR0501Fukuoka
             End If
 
             'G210
-            szdata = getItemData(szTegata, "kyugyoBiko")
+            szdata = getItemData(szFilePath, "kyugyoBiko")
             If szdata.Length > 0 Then
                 sheet.Cells(iRow, "GE") = szdata
             End If
 
-            iRow = 66 + kani
+            iRow = 66 + iRowOffset
             ' 民事再生法 plan
             If bgKani = True Then
                 szItemName = "P4_民事再生法"
             Else
                 szItemName = "minjiSaisei"
             End If
-            szdata = getItemData(szTegata, szItemName)
+            szdata = getItemData(szFilePath, szItemName)
             sheet.Cells(iRow, "CJ") = getHokenResult(szdata)
             '----------------------------------------
             '【山口県】　和暦の場合は、「平成」を削除する。
             sheet.Cells(iRow, "CJ").font.size = 11
             ' No strike lines here. Only 平成 and 令和 are stripped; any other era stays in the text.
-            szdata = getItemData(szTegata, "minjiSaisei1")
+            szdata = getItemData(szFilePath, "minjiSaisei1")
             szdata = getWareki(szdata, 1)
             If isYukoDate(szdata) = True Then
                 If szdata.Length > 2 Then
@@ -505,7 +505,7 @@ Module ModEtcR0501Fukuoka
                 End If
             End If
 
-            szdata = getItemData(szTegata, "minjiSaisei2")
+            szdata = getItemData(szFilePath, "minjiSaisei2")
             szdata = getWareki(szdata, 1)
             If isYukoDate(szdata) = True Then
                 If szdata.Length > 2 Then
@@ -523,7 +523,7 @@ Module ModEtcR0501Fukuoka
                 End If
             End If
 
-            szdata = getItemData(szTegata, "minjiSaisei3")
+            szdata = getItemData(szFilePath, "minjiSaisei3")
             szdata = getWareki(szdata, 1)
             If isYukoDate(szdata) = True Then
                 If szdata.Length > 2 Then
@@ -547,8 +547,8 @@ Module ModEtcR0501Fukuoka
             Else
                 szItemName = "bosai"
             End If
-            szdata = getItemData(szTegata, szItemName)
-            iRow = 72 + kani
+            szdata = getItemData(szFilePath, szItemName)
+            iRow = 72 + iRowOffset
             sheet.Cells(iRow, "CJ") = getHokenResult(szdata)
             '-------------------
             sheet.Cells(iRow, "CJ").font.size = 11
@@ -559,8 +559,8 @@ Module ModEtcR0501Fukuoka
             Else
                 szItemName = "eigyoTeisi"
             End If
-            szdata = getItemData(szTegata, szItemName)
-            iRow = 78 + kani
+            szdata = getItemData(szFilePath, szItemName)
+            iRow = 78 + iRowOffset
             sheet.Cells(iRow, "CJ") = getHokenResult(szdata)
             ' ------------------------------------------------------------------
             sheet.Cells(iRow, "CJ").font.size = 11
@@ -570,8 +570,8 @@ Module ModEtcR0501Fukuoka
             Else
                 szItemName = "sijiShobun"
             End If
-            szdata = getItemData(szTegata, szItemName)
-            iRow = 81 + kani
+            szdata = getItemData(szFilePath, szItemName)
+            iRow = 81 + iRowOffset
             sheet.Cells(iRow, "CJ") = getHokenResult(szdata)
             '--------------------
             sheet.Cells(iRow, "CJ").font.size = 11
@@ -582,8 +582,8 @@ Module ModEtcR0501Fukuoka
             Else
                 szItemName = "kansa"
             End If
-            szdata = getItemData(szTegata, szItemName)
-            iRow = 87 + kani
+            szdata = getItemData(szFilePath, szItemName)
+            iRow = 87 + iRowOffset
             sheet.Cells(iRow, "CJ") = getKansaResult(szdata)
             '--------------------
             sheet.Cells(iRow, "CJ").font.size = 11
@@ -595,8 +595,8 @@ Module ModEtcR0501Fukuoka
             Else
                 szItemName = "konin"
             End If
-            iRow = 90 + kani
-            szdata = getItemData(szTegata, szItemName)
+            iRow = 90 + iRowOffset
+            szdata = getItemData(szFilePath, szItemName)
             szdata = szdata.Replace(",", "")
             szdata = szdata.PadLeft(4, " ")
             SetStrColNinzu(sheet, szdata, "CJ", iRow)
@@ -607,20 +607,20 @@ Module ModEtcR0501Fukuoka
             Else
                 szItemName = "nikyu"
             End If
-            iRow = 93 + kani
-            szdata = getItemData(szTegata, szItemName)
+            iRow = 93 + iRowOffset
+            szdata = getItemData(szFilePath, szItemName)
             szdata = szdata.Replace(",", "")
             szdata = szdata.PadLeft(4, " ")
             SetStrColNinzu(sheet, szdata, "CJ", iRow)
 
             '研究開発費
-            iRow = 100 + kani
+            iRow = 100 + iRowOffset
             If bgKani = True Then
                 szItemName = "P4_研究開発費"
             Else
                 szItemName = "kenkyuHekin"
             End If
-            szdata = getItemData(szTegata, szItemName)
+            szdata = getItemData(szFilePath, szItemName)
             szdata = szdata.Replace(",", "")
             szdata = szdata.PadLeft(10, " ")
             SetStrColKingaku(sheet, szdata, "CJ", iRow)
@@ -632,7 +632,7 @@ Module ModEtcR0501Fukuoka
             Else
                 szItemName = "kenkyuKijyun"
             End If
-            szdata = getItemData(szTegata, szItemName)
+            szdata = getItemData(szFilePath, szItemName)
             szdata = szdata.Replace(",", "")
             szdata = szdata.PadLeft(10, " ")
             SetStrCol(sheet, szdata, "EL", iRow, 0, 10, 3)
@@ -642,27 +642,27 @@ Module ModEtcR0501Fukuoka
             Else
                 szItemName = "kenkyuPre"
             End If
-            szdata = getItemData(szTegata, szItemName)
+            szdata = getItemData(szFilePath, szItemName)
             szdata = szdata.Replace(",", "")
             szdata = szdata.PadLeft(10, " ")
             SetStrCol(sheet, szdata, "FZ", iRow, 0, 10, 3)
 
             '建設機械台数
-            iRow = 107 + kani
+            iRow = 107 + iRowOffset
             If bgKani = True Then
                 szItemName = "P4_建設機械台数"
             Else
                 szItemName = "kikai"
             End If
-            szdata = getItemData(szTegata, szItemName)
+            szdata = getItemData(szFilePath, szItemName)
             szdata = szdata.Replace(",", "")
             szdata = szdata.PadLeft(3, " ")
             SetStrCol(sheet, szdata, "CJ", iRow, 0, 3, 4)
 
             '建設業STEP2
-            iRow = 113 + kani
+            iRow = 113 + iRowOffset
             szItemName = "eco21"
-            szdata = getItemData(szTegata, szItemName)
+            szdata = getItemData(szFilePath, szItemName)
             If szdata.Length > 1 Then
                 szdata = szdata.Substring(0, 1)
             End If
@@ -672,13 +672,13 @@ Module ModEtcR0501Fukuoka
             sheet.Cells(iRow, "CJ").font.size = 11
 
             'ISO9001
-            iRow = 116 + kani
+            iRow = 116 + iRowOffset
             If bgKani = True Then
                 szItemName = "P4_ISO9001"
             Else
                 szItemName = "iso9001"
             End If
-            szdata = getItemData(szTegata, szItemName)
+            szdata = getItemData(szFilePath, szItemName)
             If szdata.Length > 1 Then
                 szdata = szdata.Substring(0, 1)
             End If
@@ -687,13 +687,13 @@ Module ModEtcR0501Fukuoka
             '--------------------
             sheet.Cells(iRow, "CJ").font.size = 11
             'ISO140001
-            iRow = 119 + kani
+            iRow = 119 + iRowOffset
             If bgKani = True Then
                 szItemName = "P4_ISO14001"
             Else
                 szItemName = "iso14001"
             End If
-            szdata = getItemData(szTegata, szItemName)
+            szdata = getItemData(szFilePath, szItemName)
             If szdata.Length > 1 Then
                 szdata = szdata.Substring(0, 1)
             End If

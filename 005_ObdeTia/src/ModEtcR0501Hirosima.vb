@@ -218,14 +218,14 @@ Module ModEtcR0501Hirosima
             sheet.Range("BQ" & liRow).Font.Underline = XlUnderlineStyle.xlUnderlineStyleNone
             sheet.Cells(liRow, "BQ").font.size = 11
 
-            Dim iINtu As Integer
-            Dim iINum As Integer
-            Dim iRENhr As Integer
+            Dim iJyakunenA As Integer
+            Dim iJyakunenB As Integer
+            Dim iJyakunenC As Integer
 
             'A
-            iINtu = 0
-            iINum = 0
-            iRENhr = 0
+            iJyakunenA = 0
+            iJyakunenB = 0
+            iJyakunenC = 0
 
             If bgKani Then
                 szValH1 = "P4_技術職員数A"
@@ -234,9 +234,9 @@ Module ModEtcR0501Hirosima
             End If
             szVal = getItemData(szTmpFolder, szValH1)
 
-            ' iINtu stays 0 for non-numeric input, so no ratio is computed. A numeric value too
+            ' iJyakunenA stays 0 for non-numeric input, so no ratio is computed. A numeric value too
             ' large for Integer makes CInt throw and ends in the Catch.
-            If IsNumeric(szVal) Then iINtu = CInt(szVal)
+            If IsNumeric(szVal) Then iJyakunenA = CInt(szVal)
 
             ' Cells are set to text format before the value is written, so Excel stores the string
             ' as given instead of converting it.
@@ -250,7 +250,7 @@ Module ModEtcR0501Hirosima
                 szValH1 = "jyakunenB"
             End If
             szVal = getItemData(szTmpFolder, szValH1)
-            If IsNumeric(szVal) Then iINum = CInt(szVal)
+            If IsNumeric(szVal) Then iJyakunenB = CInt(szVal)
 
             sheet.Range("EE" & liRow).NumberFormatLocal = "@"
             sheet.Cells(liRow, "EE") = szVal
@@ -266,8 +266,8 @@ Module ModEtcR0501Hirosima
             ' The ratio is computed only when the file gives none and A is above zero, which
             ' avoids dividing by zero. Floor truncates. For example, B = 2 and A = 3 give 666.6 →
             ' 666 → 66.6. With A = 0 and no value, FL is written empty.
-            If szVal.Length = 0 And iINtu > 0 Then
-                szVal = Math.Floor(iINum / iINtu * 1000) / 10 '⇒データなしの場合は計算
+            If szVal.Length = 0 And iJyakunenA > 0 Then
+                szVal = Math.Floor(iJyakunenB / iJyakunenA * 1000) / 10 '⇒データなしの場合は計算
                 szVal = dispNumKeta(szVal, 1)
             End If
             sheet.Range("FL" & liRow).NumberFormatLocal = "@"
@@ -294,7 +294,7 @@ Module ModEtcR0501Hirosima
                 szValH1 = "jyakunenC"
             End If
             szVal = getItemData(szTmpFolder, szValH1)
-            If IsNumeric(szVal) Then iRENhr = CInt(szVal)
+            If IsNumeric(szVal) Then iJyakunenC = CInt(szVal)
 
 
             sheet.Range("EE" & liRow).NumberFormatLocal = "@"
@@ -311,8 +311,8 @@ Module ModEtcR0501Hirosima
 
             ' This is the same rule as above, using the C count over A. For example, C = 1 and A =
             ' 8 give 125 → 12.5.
-            If szVal.Length = 0 And iINtu > 0 Then
-                szVal = Math.Floor(iRENhr / iINtu * 1000) / 10 '⇒データなしの場合は計算
+            If szVal.Length = 0 And iJyakunenA > 0 Then
+                szVal = Math.Floor(iJyakunenC / iJyakunenA * 1000) / 10 '⇒データなしの場合は計算
                 szVal = dispNumKeta(szVal, 1)
             End If
 
@@ -411,13 +411,13 @@ Module ModEtcR0501Hirosima
             szVal = szVal.PadLeft(3, " ")
             Call SetStrCol(sheet, szVal, "BQ", liRow, 0, 3, 4)
 
-            Dim bSingleLine As Boolean
+            Dim bNumRow3 As Boolean
 
-            bSingleLine = False
+            bNumRow3 = False
             ' This flag is passed as bNumRow3 to Add二重線. For these prefectures the era labels are
             ' spread over 1.5 row heights.
             If szgTodo = "千葉県" OrElse szgTodo = "新潟県" OrElse szgTodo = "静岡県" OrElse szgTodo = "広島県" OrElse szgTodo = "沖縄県" Then
-                bSingleLine = True
+                bNumRow3 = True
             End If
 
 
@@ -434,16 +434,16 @@ Module ModEtcR0501Hirosima
                 If szVal.Length > 2 Then
                     If szgTodo = "山形県" Then '26年様式（令和のみの場合）
                     ElseIf szVal.Substring(0, 2) = "昭和" Then
-                        Call Add二重線(sheet, "CO" & liRow, "CS" & liRow, 1, bSingleLine)
-                        Call Add二重線(sheet, "CO" & liRow, "CS" & liRow, 2, bSingleLine)
+                        Call Add二重線(sheet, "CO" & liRow, "CS" & liRow, 1, bNumRow3)
+                        Call Add二重線(sheet, "CO" & liRow, "CS" & liRow, 2, bNumRow3)
                         szVal = szVal.Replace("昭和", "")
                     ElseIf szVal.Substring(0, 2) = "平成" Then
-                        Call Add二重線(sheet, "CO" & liRow, "CS" & liRow, 0, bSingleLine)
-                        Call Add二重線(sheet, "CO" & liRow, "CS" & liRow, 2, bSingleLine)
+                        Call Add二重線(sheet, "CO" & liRow, "CS" & liRow, 0, bNumRow3)
+                        Call Add二重線(sheet, "CO" & liRow, "CS" & liRow, 2, bNumRow3)
                         szVal = szVal.Replace("平成", "")
                     ElseIf szVal.Substring(0, 2) = "令和" Then
-                        Call Add二重線(sheet, "CO" & liRow, "CS" & liRow, 0, bSingleLine)
-                        Call Add二重線(sheet, "CO" & liRow, "CS" & liRow, 1, bSingleLine)
+                        Call Add二重線(sheet, "CO" & liRow, "CS" & liRow, 0, bNumRow3)
+                        Call Add二重線(sheet, "CO" & liRow, "CS" & liRow, 1, bNumRow3)
                         szVal = szVal.Replace("令和", "")
                     End If
                     szVal = Trim(szVal)

@@ -133,13 +133,13 @@ Module ModEtcR0501Ibaraki
         Dim oSheet As Object = Nothing
         Dim szItemData As String = ""
         Dim szMonth As String = ""
-        Dim szhoge As String = ""
-        Dim ihoge As Long = 0
+        Dim szItemName As String = ""
+        Dim iRow As Long = 0
         ' This offset shifts every later row for the prefectures listed. For 静岡県 it stays 1 to the
         ' end, because only 茨城県, 愛知県 and 長崎県 reset it.
-        Dim iAhoge As Integer = 0
+        Dim iRowOffset As Integer = 0
         Select Case szgTodo
-            Case "静岡県" : iAhoge = 1
+            Case "静岡県" : iRowOffset = 1
         End Select
 
         ' Any failure below ends up in the same message. That includes a sheet name not present in
@@ -180,120 +180,120 @@ Module ModEtcR0501Ibaraki
 
             '保険
             If bgKani Then
-                szhoge = "P4_雇用保険"
+                szItemName = "P4_雇用保険"
             Else
-                szhoge = "koyoHoken"
+                szItemName = "koyoHoken"
             End If
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
             ' The insurance rows sit 3 apart, starting at 11. For 静岡県 they start at 12.
-            ihoge = 11 + iAhoge
-            oSheet.Cells(ihoge, "BQ") = getHokenResult(szItemData)
-            oSheet.Cells(ihoge, "BQ").font.size = 11
+            iRow = 11 + iRowOffset
+            oSheet.Cells(iRow, "BQ") = getHokenResult(szItemData)
+            oSheet.Cells(iRow, "BQ").font.size = 11
 
             If bgKani Then
-                szhoge = "P4_健康保険"
+                szItemName = "P4_健康保険"
             Else
-                szhoge = "kenkoHoken"
+                szItemName = "kenkoHoken"
             End If
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
-            ihoge = 14 + iAhoge
-            oSheet.Cells(ihoge, "BQ") = getHokenResult(szItemData)
-            oSheet.Cells(ihoge, "BQ").font.size = 11
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
+            iRow = 14 + iRowOffset
+            oSheet.Cells(iRow, "BQ") = getHokenResult(szItemData)
+            oSheet.Cells(iRow, "BQ").font.size = 11
 
             If bgKani Then
-                szhoge = "P4_厚生年金"
+                szItemName = "P4_厚生年金"
             Else
-                szhoge = "koseNenkin"
+                szItemName = "koseNenkin"
             End If
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
-            ihoge = 17 + iAhoge
-            oSheet.Cells(ihoge, "BQ") = getHokenResult(szItemData)
-            oSheet.Cells(ihoge, "BQ").font.size = 11
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
+            iRow = 17 + iRowOffset
+            oSheet.Cells(iRow, "BQ") = getHokenResult(szItemData)
+            oSheet.Cells(iRow, "BQ").font.size = 11
 
             If bgKani Then
-                szhoge = "P4_退職金共済制度"
+                szItemName = "P4_退職金共済制度"
             Else
-                szhoge = "kentaikyo"
+                szItemName = "kentaikyo"
             End If
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
-            ihoge = 20 + iAhoge
-            oSheet.Cells(ihoge, "BQ") = getHokenResult(szItemData)
-            oSheet.Cells(ihoge, "BQ").font.size = 11
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
+            iRow = 20 + iRowOffset
+            oSheet.Cells(iRow, "BQ") = getHokenResult(szItemData)
+            oSheet.Cells(iRow, "BQ").font.size = 11
 
             If bgKani Then
-                szhoge = "P4_退職一時金制度"
+                szItemName = "P4_退職一時金制度"
             Else
-                szhoge = "taishokuichiji"
+                szItemName = "taishokuichiji"
             End If
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
-            ihoge = 23 + iAhoge
-            oSheet.Cells(ihoge, "BQ") = getHokenResult(szItemData)
-            oSheet.Cells(ihoge, "BQ").font.size = 11
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
+            iRow = 23 + iRowOffset
+            oSheet.Cells(iRow, "BQ") = getHokenResult(szItemData)
+            oSheet.Cells(iRow, "BQ").font.size = 11
 
             If bgKani Then
-                szhoge = "P4_法定外労働災害補償制度"
+                szItemName = "P4_法定外労働災害補償制度"
             Else
-                szhoge = "houteigai"
+                szItemName = "houteigai"
             End If
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
-            ihoge = 26 + iAhoge
-            oSheet.Cells(ihoge, "BQ") = getHokenResult(szItemData)
-            oSheet.Cells(ihoge, "BQ").font.size = 11
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
+            iRow = 26 + iRowOffset
+            oSheet.Cells(iRow, "BQ") = getHokenResult(szItemData)
+            oSheet.Cells(iRow, "BQ").font.size = 11
 
             Select Case szgTodo
                 Case "茨城県"
                     ' For 茨城県 the youth-staff rows move up one, to 29 and 33.
-                    iAhoge = -1
+                    iRowOffset = -1
             End Select
 
             '若年技術職員の継続的な育成・確保
-            ihoge = 30 + iAhoge
+            iRow = 30 + iRowOffset
             If bgKani Then
-                szhoge = "P4_若年技術職員継続的育成"
+                szItemName = "P4_若年技術職員継続的育成"
             Else
-                szhoge = "jyakunenkeizoku"
+                szItemName = "jyakunenkeizoku"
             End If
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
-            oSheet.Cells(ihoge, "BQ") = getJyakunenResult(szItemData)
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
+            oSheet.Cells(iRow, "BQ") = getJyakunenResult(szItemData)
             ' This clears any underline the template puts on these cells.
-            oSheet.Range("BQ" & ihoge).Font.Underline = xlUnderlineStyleNone
-            oSheet.Cells(ihoge, "BQ").font.size = 11
+            oSheet.Range("BQ" & iRow).Font.Underline = xlUnderlineStyleNone
+            oSheet.Cells(iRow, "BQ").font.size = 11
 
             Dim digit1 As Integer = 0
             Dim digit2 As Integer = 0
             Dim digit3 As Integer = 0
 
             If bgKani Then
-                szhoge = "P4_技術職員数A"
+                szItemName = "P4_技術職員数A"
             Else
-                szhoge = "jyakunenA"
+                szItemName = "jyakunenA"
             End If
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
             ' A non-numeric value leaves the count at 0. For A, that also stops the ratios below
             ' from being worked out.
             If IsNumeric(szItemData) Then digit1 = CInt(szItemData)
             ' Text format keeps Excel from turning the written string into a number or date.
-            oSheet.Range("CV" & ihoge).NumberFormatLocal = "@"
-            oSheet.Cells(ihoge, "CV") = szItemData
-            oSheet.Range("CV" & ihoge).Font.Underline = xlUnderlineStyleNone
+            oSheet.Range("CV" & iRow).NumberFormatLocal = "@"
+            oSheet.Cells(iRow, "CV") = szItemData
+            oSheet.Range("CV" & iRow).Font.Underline = xlUnderlineStyleNone
 
             If bgKani Then
-                szhoge = "P4_技術職員数B"
+                szItemName = "P4_技術職員数B"
             Else
-                szhoge = "jyakunenB"
+                szItemName = "jyakunenB"
             End If
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
             If IsNumeric(szItemData) Then digit2 = CInt(szItemData)
-            oSheet.Range("EC" & ihoge).NumberFormatLocal = "@"
-            oSheet.Cells(ihoge, "EC") = szItemData
-            oSheet.Range("EC" & ihoge).Font.Underline = xlUnderlineStyleNone
+            oSheet.Range("EC" & iRow).NumberFormatLocal = "@"
+            oSheet.Cells(iRow, "EC") = szItemData
+            oSheet.Range("EC" & iRow).Font.Underline = xlUnderlineStyleNone
 
             If bgKani Then
-                szhoge = "P4_JYAKUNENBA"
+                szItemName = "P4_JYAKUNENBA"
             Else
-                szhoge = "jyakunenBA"
+                szItemName = "jyakunenBA"
             End If
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
             ' When the ratio field is empty and A is above zero, B/A is worked out as a percentage
             ' cut down to one decimal. For example, A=7 and B=2 gives 2/7*1000 = 285.7, which
             ' floors to 285, then /10 gives 28.5. The A > 0 test also keeps the division from
@@ -302,209 +302,209 @@ Module ModEtcR0501Ibaraki
                 szItemData = Math.Floor(digit2 / digit1 * 1000) / 10
                 szItemData = dispNumKeta(szItemData, 1)
             End If
-            oSheet.Range("FJ" & ihoge).NumberFormatLocal = "@"
-            oSheet.Cells(ihoge, "FJ") = szItemData
-            oSheet.Range("FJ" & ihoge).Font.Underline = xlUnderlineStyleNone
+            oSheet.Range("FJ" & iRow).NumberFormatLocal = "@"
+            oSheet.Cells(iRow, "FJ") = szItemData
+            oSheet.Range("FJ" & iRow).Font.Underline = xlUnderlineStyleNone
 
             '（4）新規若年技術職員の育成
-            ihoge = 34 + iAhoge
+            iRow = 34 + iRowOffset
             If bgKani Then
-                szhoge = "P4_新規若年技術職員育成"
+                szItemName = "P4_新規若年技術職員育成"
             Else
-                szhoge = "jyakunensinki"
+                szItemName = "jyakunensinki"
             End If
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
-            oSheet.Cells(ihoge, "BQ") = getJyakunenResult(szItemData)
-            oSheet.Range("BQ" & ihoge).Font.Underline = xlUnderlineStyleNone
-            oSheet.Cells(ihoge, "BQ").font.size = 11
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
+            oSheet.Cells(iRow, "BQ") = getJyakunenResult(szItemData)
+            oSheet.Range("BQ" & iRow).Font.Underline = xlUnderlineStyleNone
+            oSheet.Cells(iRow, "BQ").font.size = 11
 
             If bgKani Then
-                szhoge = "P4_技術職員数C"
+                szItemName = "P4_技術職員数C"
             Else
-                szhoge = "jyakunenC"
+                szItemName = "jyakunenC"
             End If
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
             If IsNumeric(szItemData) Then digit3 = CInt(szItemData)
-            oSheet.Range("EC" & ihoge).NumberFormatLocal = "@"
-            oSheet.Cells(ihoge, "EC") = szItemData
-            oSheet.Range("EC" & ihoge).Font.Underline = xlUnderlineStyleNone
+            oSheet.Range("EC" & iRow).NumberFormatLocal = "@"
+            oSheet.Cells(iRow, "EC") = szItemData
+            oSheet.Range("EC" & iRow).Font.Underline = xlUnderlineStyleNone
 
             If bgKani Then
-                szhoge = "P4_JYAKUNENCA"
+                szItemName = "P4_JYAKUNENCA"
             Else
-                szhoge = "jyakunenCA"
+                szItemName = "jyakunenCA"
             End If
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
             ' C is divided by A from the earlier block, not by B. For example, A=8 and C=3 gives
             ' 375/10 = 37.5. digit1 must therefore be read before this block.
             If szItemData.Length = 0 And digit1 > 0 Then
                 szItemData = Math.Floor(digit3 / digit1 * 1000) / 10
                 szItemData = dispNumKeta(szItemData, 1)
             End If
-            oSheet.Range("FJ" & ihoge).NumberFormatLocal = "@"
-            oSheet.Cells(ihoge, "FJ") = szItemData
-            oSheet.Range("FJ" & ihoge).Font.Underline = xlUnderlineStyleNone
+            oSheet.Range("FJ" & iRow).NumberFormatLocal = "@"
+            oSheet.Cells(iRow, "FJ") = szItemData
+            oSheet.Range("FJ" & iRow).Font.Underline = xlUnderlineStyleNone
 
             ' CPD and skill figures are written only for these three prefectures, each at its own
             ' rows and columns. On every other sheet these rows are left as they are.
             Select Case szgTodo
                 Case "茨城県"
-                    iAhoge = 0
-                    ihoge = 36 + iAhoge
-                    szhoge = "CPDtani"
-                    szItemData = getItemData(szTempSjisPathfile, szhoge)
+                    iRowOffset = 0
+                    iRow = 36 + iRowOffset
+                    szItemName = "CPDtani"
+                    szItemData = getItemData(szTempSjisPathfile, szItemName)
                     szItemData = szItemData.Replace(",", "")
                     ' Commas are removed and the value is padded to the cell count, so the last
                     ' digit always lands in the rightmost cell.
                     szItemData = szItemData.PadLeft(8, " ")
-                    SetStrColNum(oSheet, szItemData, "BQ", ihoge, 8)
+                    SetStrColNum(oSheet, szItemData, "BQ", iRow, 8)
 
-                    szhoge = "CPDeng"
-                    szItemData = getItemData(szTempSjisPathfile, szhoge)
+                    szItemName = "CPDeng"
+                    szItemData = getItemData(szTempSjisPathfile, szItemName)
                     szItemData = szItemData.Replace(",", "")
                     szItemData = szItemData.PadLeft(6, " ")
-                    SetStrColNum(oSheet, szItemData, "EJ", ihoge, 6)
+                    SetStrColNum(oSheet, szItemData, "EJ", iRow, 6)
 
-                    ihoge = 39 + iAhoge
-                    szhoge = "CPDginokoujyo"
-                    szItemData = getItemData(szTempSjisPathfile, szhoge)
+                    iRow = 39 + iRowOffset
+                    szItemName = "CPDginokoujyo"
+                    szItemData = getItemData(szTempSjisPathfile, szItemName)
                     szItemData = szItemData.Replace(",", "")
                     szItemData = szItemData.PadLeft(6, " ")
-                    SetStrColNum(oSheet, szItemData, "BQ", ihoge, 6)
+                    SetStrColNum(oSheet, szItemData, "BQ", iRow, 6)
 
-                    szhoge = "CPDginonum"
-                    szItemData = getItemData(szTempSjisPathfile, szhoge)
+                    szItemName = "CPDginonum"
+                    szItemData = getItemData(szTempSjisPathfile, szItemName)
                     szItemData = szItemData.Replace(",", "")
                     szItemData = szItemData.PadLeft(6, " ")
-                    SetStrColNum(oSheet, szItemData, "DM", ihoge, 6)
+                    SetStrColNum(oSheet, szItemData, "DM", iRow, 6)
 
-                    szhoge = "CPDkojyo"
-                    szItemData = getItemData(szTempSjisPathfile, szhoge)
+                    szItemName = "CPDkojyo"
+                    szItemData = getItemData(szTempSjisPathfile, szItemName)
                     szItemData = szItemData.Replace(",", "")
                     szItemData = szItemData.PadLeft(6, " ")
-                    SetStrColNum(oSheet, szItemData, "FM", ihoge, 6)
+                    SetStrColNum(oSheet, szItemData, "FM", iRow, 6)
 
                 Case "愛知県"
-                    iAhoge = 0
-                    ihoge = 38 + iAhoge
-                    szhoge = "CPDtani"
-                    szItemData = getItemData(szTempSjisPathfile, szhoge)
+                    iRowOffset = 0
+                    iRow = 38 + iRowOffset
+                    szItemName = "CPDtani"
+                    szItemData = getItemData(szTempSjisPathfile, szItemName)
                     szItemData = szItemData.Replace(",", "")
                     szItemData = szItemData.PadLeft(8, " ")
-                    SetStrColNum(oSheet, szItemData, "BQ", ihoge, 8)
+                    SetStrColNum(oSheet, szItemData, "BQ", iRow, 8)
 
-                    ihoge = 38 + iAhoge
-                    szhoge = "CPDeng"
-                    szItemData = getItemData(szTempSjisPathfile, szhoge)
+                    iRow = 38 + iRowOffset
+                    szItemName = "CPDeng"
+                    szItemData = getItemData(szTempSjisPathfile, szItemName)
                     szItemData = szItemData.Replace(",", "")
                     szItemData = szItemData.PadLeft(6, " ")
-                    SetStrColNum(oSheet, szItemData, "EG", ihoge, 6)
+                    SetStrColNum(oSheet, szItemData, "EG", iRow, 6)
 
-                    ihoge = 42 + iAhoge
-                    szhoge = "CPDginokoujyo"
-                    szItemData = getItemData(szTempSjisPathfile, szhoge)
+                    iRow = 42 + iRowOffset
+                    szItemName = "CPDginokoujyo"
+                    szItemData = getItemData(szTempSjisPathfile, szItemName)
                     szItemData = szItemData.Replace(",", "")
                     szItemData = szItemData.PadLeft(6, " ")
-                    SetStrColNum(oSheet, szItemData, "BQ", ihoge, 6)
+                    SetStrColNum(oSheet, szItemData, "BQ", iRow, 6)
 
-                    szhoge = "CPDginonum"
-                    szItemData = getItemData(szTempSjisPathfile, szhoge)
+                    szItemName = "CPDginonum"
+                    szItemData = getItemData(szTempSjisPathfile, szItemName)
                     szItemData = szItemData.Replace(",", "")
                     szItemData = szItemData.PadLeft(6, " ")
-                    SetStrColNum(oSheet, szItemData, "DO", ihoge, 6)
+                    SetStrColNum(oSheet, szItemData, "DO", iRow, 6)
 
-                    szhoge = "CPDkojyo"
-                    szItemData = getItemData(szTempSjisPathfile, szhoge)
+                    szItemName = "CPDkojyo"
+                    szItemData = getItemData(szTempSjisPathfile, szItemName)
                     szItemData = szItemData.Replace(",", "")
                     szItemData = szItemData.PadLeft(6, " ")
-                    SetStrColNum(oSheet, szItemData, "FK", ihoge, 6)
+                    SetStrColNum(oSheet, szItemData, "FK", iRow, 6)
 
                 Case "長崎県"
-                    iAhoge = 0
-                    ihoge = 38 + iAhoge
-                    szhoge = "CPDtani"
-                    szItemData = getItemData(szTempSjisPathfile, szhoge)
+                    iRowOffset = 0
+                    iRow = 38 + iRowOffset
+                    szItemName = "CPDtani"
+                    szItemData = getItemData(szTempSjisPathfile, szItemName)
                     szItemData = szItemData.Replace(",", "")
                     szItemData = szItemData.PadLeft(8, " ")
-                    SetStrColNum(oSheet, szItemData, "BQ", ihoge, 8)
+                    SetStrColNum(oSheet, szItemData, "BQ", iRow, 8)
 
-                    ihoge = 38 + iAhoge
-                    szhoge = "CPDeng"
-                    szItemData = getItemData(szTempSjisPathfile, szhoge)
+                    iRow = 38 + iRowOffset
+                    szItemName = "CPDeng"
+                    szItemData = getItemData(szTempSjisPathfile, szItemName)
                     szItemData = szItemData.Replace(",", "")
                     szItemData = szItemData.PadLeft(6, " ")
-                    SetStrColNum(oSheet, szItemData, "EM", ihoge, 6)
+                    SetStrColNum(oSheet, szItemData, "EM", iRow, 6)
 
-                    ihoge = 42 + iAhoge
-                    szhoge = "CPDginokoujyo"
-                    szItemData = getItemData(szTempSjisPathfile, szhoge)
+                    iRow = 42 + iRowOffset
+                    szItemName = "CPDginokoujyo"
+                    szItemData = getItemData(szTempSjisPathfile, szItemName)
                     szItemData = szItemData.Replace(",", "")
                     szItemData = szItemData.PadLeft(6, " ")
-                    SetStrColNum(oSheet, szItemData, "BQ", ihoge, 6)
+                    SetStrColNum(oSheet, szItemData, "BQ", iRow, 6)
 
-                    szhoge = "CPDginonum"
-                    szItemData = getItemData(szTempSjisPathfile, szhoge)
+                    szItemName = "CPDginonum"
+                    szItemData = getItemData(szTempSjisPathfile, szItemName)
                     szItemData = szItemData.Replace(",", "")
                     szItemData = szItemData.PadLeft(6, " ")
-                    SetStrColNum(oSheet, szItemData, "DM", ihoge, 6)
+                    SetStrColNum(oSheet, szItemData, "DM", iRow, 6)
 
-                    szhoge = "CPDkojyo"
-                    szItemData = getItemData(szTempSjisPathfile, szhoge)
+                    szItemName = "CPDkojyo"
+                    szItemData = getItemData(szTempSjisPathfile, szItemName)
                     szItemData = szItemData.Replace(",", "")
                     szItemData = szItemData.PadLeft(6, " ")
-                    SetStrColNum(oSheet, szItemData, "FN", ihoge, 6)
+                    SetStrColNum(oSheet, szItemData, "FN", iRow, 6)
             End Select
 
             Select Case szgTodo
                 ' For 茨城県 every row from here on moves up three. For example, woman goes to row 42
                 ' and the ISO14001 entry to row 114.
-                Case "茨城県" : iAhoge = -3
+                Case "茨城県" : iRowOffset = -3
             End Select
 
-            ihoge = 45 + iAhoge
-            szhoge = "woman"
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
+            iRow = 45 + iRowOffset
+            szItemName = "woman"
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
             ' Only the first character of the value is written.
             If szItemData.Length > 1 Then szItemData = szItemData.Substring(0, 1)
-            oSheet.Cells(ihoge, "BQ") = szItemData
-            oSheet.Range("BQ" & ihoge).Font.Underline = xlUnderlineStyleNone
-            oSheet.Cells(ihoge, "BQ").font.size = 11
+            oSheet.Cells(iRow, "BQ") = szItemData
+            oSheet.Range("BQ" & iRow).Font.Underline = xlUnderlineStyleNone
+            oSheet.Cells(iRow, "BQ").font.size = 11
 
-            ihoge = 48 + iAhoge
-            szhoge = "jisedai"
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
+            iRow = 48 + iRowOffset
+            szItemName = "jisedai"
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
             If szItemData.Length > 1 Then szItemData = szItemData.Substring(0, 1)
-            oSheet.Cells(ihoge, "BQ") = szItemData
-            oSheet.Range("BQ" & ihoge).Font.Underline = xlUnderlineStyleNone
-            oSheet.Cells(ihoge, "BQ").font.size = 11
+            oSheet.Cells(iRow, "BQ") = szItemData
+            oSheet.Range("BQ" & iRow).Font.Underline = xlUnderlineStyleNone
+            oSheet.Cells(iRow, "BQ").font.size = 11
 
-            ihoge = 51 + iAhoge
-            szhoge = "seishonen"
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
+            iRow = 51 + iRowOffset
+            szItemName = "seishonen"
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
             If szItemData.Length > 1 Then szItemData = szItemData.Substring(0, 1)
-            oSheet.Cells(ihoge, "BQ") = szItemData
-            oSheet.Range("BQ" & ihoge).Font.Underline = xlUnderlineStyleNone
-            oSheet.Cells(ihoge, "BQ").font.size = 11
+            oSheet.Cells(iRow, "BQ") = szItemData
+            oSheet.Range("BQ" & iRow).Font.Underline = xlUnderlineStyleNone
+            oSheet.Cells(iRow, "BQ").font.size = 11
 
-            ihoge = 54 + iAhoge
-            szhoge = "ccus"
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
+            iRow = 54 + iRowOffset
+            szItemName = "ccus"
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
             If szItemData.Length > 1 Then szItemData = szItemData.Substring(0, 1)
-            oSheet.Cells(ihoge, "BQ") = szItemData
-            oSheet.Range("BQ" & ihoge).Font.Underline = xlUnderlineStyleNone
-            oSheet.Cells(ihoge, "BQ").font.size = 11
+            oSheet.Cells(iRow, "BQ") = szItemData
+            oSheet.Range("BQ" & iRow).Font.Underline = xlUnderlineStyleNone
+            oSheet.Cells(iRow, "BQ").font.size = 11
 
-            ihoge = 60 + iAhoge
+            iRow = 60 + iRowOffset
             If bgKani Then
-                szhoge = "P4_営業年数"
+                szItemName = "P4_営業年数"
             Else
-                szhoge = "eigyoNensu"
+                szItemName = "eigyoNensu"
             End If
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
             szItemData = szItemData.Replace(",", "")
             ' Padded to 3 so that SetStrCol fills its cells from the right.
             szItemData = szItemData.PadLeft(3, " ")
-            Call SetStrCol(oSheet, szItemData, "BQ", ihoge, 0, 3, 4)
+            Call SetStrCol(oSheet, szItemData, "BQ", iRow, 0, 3, 4)
 
             '許可年月日
             Dim bNumRow3 As Boolean = False
@@ -529,15 +529,15 @@ Module ModEtcR0501Ibaraki
                                 ' and 2 for 令和. The two eras not in use are struck through, so
                                 ' only the date's own era stays readable. The era text is then
                                 ' removed, because the label already shows it.
-                                Case "昭和" : Add二重線(oSheet, "CO" & ihoge, "CS" & ihoge, 1, bNumRow3) : Add二重線(oSheet, "CO" & ihoge, "CS" & ihoge, 2, bNumRow3) : szItemData = szItemData.Replace("昭和", "")
-                                Case "平成" : Add二重線(oSheet, "CO" & ihoge, "CS" & ihoge, 0, bNumRow3) : Add二重線(oSheet, "CO" & ihoge, "CS" & ihoge, 2, bNumRow3) : szItemData = szItemData.Replace("平成", "")
-                                Case "令和" : Add二重線(oSheet, "CO" & ihoge, "CS" & ihoge, 0, bNumRow3) : Add二重線(oSheet, "CO" & ihoge, "CS" & ihoge, 1, bNumRow3) : szItemData = szItemData.Replace("令和", "")
+                                Case "昭和" : Add二重線(oSheet, "CO" & iRow, "CS" & iRow, 1, bNumRow3) : Add二重線(oSheet, "CO" & iRow, "CS" & iRow, 2, bNumRow3) : szItemData = szItemData.Replace("昭和", "")
+                                Case "平成" : Add二重線(oSheet, "CO" & iRow, "CS" & iRow, 0, bNumRow3) : Add二重線(oSheet, "CO" & iRow, "CS" & iRow, 2, bNumRow3) : szItemData = szItemData.Replace("平成", "")
+                                Case "令和" : Add二重線(oSheet, "CO" & iRow, "CS" & iRow, 0, bNumRow3) : Add二重線(oSheet, "CO" & iRow, "CS" & iRow, 1, bNumRow3) : szItemData = szItemData.Replace("令和", "")
                             End Select
                     End Select
                     szItemData = Trim(szItemData)
                     Select Case szgTodo
                     End Select
-                    oSheet.Cells(ihoge, "CT") = szItemData
+                    oSheet.Cells(iRow, "CT") = szItemData
                 End If
             End If
 
@@ -550,22 +550,22 @@ Module ModEtcR0501Ibaraki
                 Select Case szgTodo
                 End Select
                 ' The suspension period and its note share the business-years row.
-                oSheet.Cells(ihoge, "DV") = szItemData & "　年　" & szMonth & "　か月"
+                oSheet.Cells(iRow, "DV") = szItemData & "　年　" & szMonth & "　か月"
             End If
 
             szItemData = getItemData(szTempSjisPathfile, "kyugyoBiko")
-            If szItemData.Length > 0 Then oSheet.Cells(ihoge, "FC") = szItemData
+            If szItemData.Length > 0 Then oSheet.Cells(iRow, "FC") = szItemData
 
-            ihoge = 64 + iAhoge
+            iRow = 64 + iRowOffset
 
             If bgKani Then
-                szhoge = "P4_民事再生法"
+                szItemName = "P4_民事再生法"
             Else
-                szhoge = "minjiSaisei"
+                szItemName = "minjiSaisei"
             End If
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
-            oSheet.Cells(ihoge, "BQ") = getHokenResult(szItemData)
-            oSheet.Cells(ihoge, "BQ").font.size = 11
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
+            oSheet.Cells(iRow, "BQ") = getHokenResult(szItemData)
+            oSheet.Cells(iRow, "BQ").font.size = 11
 
             szItemData = getItemData(szTempSjisPathfile, "minjiSaisei1")
             szItemData = getWareki(szItemData, 1)
@@ -580,7 +580,7 @@ Module ModEtcR0501Ibaraki
                     szItemData = Trim(szItemData)
                     Select Case szgTodo
                     End Select
-                    oSheet.Cells(ihoge, "CT") = szItemData
+                    oSheet.Cells(iRow, "CT") = szItemData
                 End If
             End If
 
@@ -595,7 +595,7 @@ Module ModEtcR0501Ibaraki
                     szItemData = Trim(szItemData)
                     Select Case szgTodo
                     End Select
-                    oSheet.Cells(ihoge, "EA") = szItemData
+                    oSheet.Cells(iRow, "EA") = szItemData
                 End If
             End If
 
@@ -612,151 +612,151 @@ Module ModEtcR0501Ibaraki
                     Select Case szgTodo
                     End Select
 
-                    oSheet.Cells(ihoge, "FH") = szItemData
+                    oSheet.Cells(iRow, "FH") = szItemData
                 End If
             End If
 
             If bgKani Then
-                szhoge = "P4_防災協定有無"
+                szItemName = "P4_防災協定有無"
             Else
-                szhoge = "bosai"
+                szItemName = "bosai"
             End If
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
-            ihoge = 70 + iAhoge
-            oSheet.Cells(ihoge, "BQ") = getHokenResult(szItemData)
-            oSheet.Cells(ihoge, "BQ").font.size = 11
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
+            iRow = 70 + iRowOffset
+            oSheet.Cells(iRow, "BQ") = getHokenResult(szItemData)
+            oSheet.Cells(iRow, "BQ").font.size = 11
 
             '営業停止
             If bgKani Then
-                szhoge = "P4_営業停止"
+                szItemName = "P4_営業停止"
             Else
-                szhoge = "eigyoTeisi"
+                szItemName = "eigyoTeisi"
             End If
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
-            ihoge = 76 + iAhoge
-            oSheet.Cells(ihoge, "BQ") = getHokenResult(szItemData)
-            oSheet.Cells(ihoge, "BQ").font.size = 11
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
+            iRow = 76 + iRowOffset
+            oSheet.Cells(iRow, "BQ") = getHokenResult(szItemData)
+            oSheet.Cells(iRow, "BQ").font.size = 11
 
             '指示処分
             If bgKani Then
-                szhoge = "P4_指示処分"
+                szItemName = "P4_指示処分"
             Else
-                szhoge = "sijiShobun"
+                szItemName = "sijiShobun"
             End If
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
-            ihoge = 79 + iAhoge
-            oSheet.Cells(ihoge, "BQ") = getHokenResult(szItemData)
-            oSheet.Cells(ihoge, "BQ").font.size = 11
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
+            iRow = 79 + iRowOffset
+            oSheet.Cells(iRow, "BQ") = getHokenResult(szItemData)
+            oSheet.Cells(iRow, "BQ").font.size = 11
 
             '監査受審状況
             If bgKani Then
-                szhoge = "P4_監査受審状況"
+                szItemName = "P4_監査受審状況"
             Else
-                szhoge = "kansa"
+                szItemName = "kansa"
             End If
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
-            ihoge = 85 + iAhoge
-            oSheet.Cells(ihoge, "BQ") = getKansaResult(szItemData)
-            oSheet.Cells(ihoge, "BQ").font.size = 11
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
+            iRow = 85 + iRowOffset
+            oSheet.Cells(iRow, "BQ") = getKansaResult(szItemData)
+            oSheet.Cells(iRow, "BQ").font.size = 11
 
             '一級
             If bgKani Then
-                szhoge = "P4_一級経理事務士"
+                szItemName = "P4_一級経理事務士"
             Else
-                szhoge = "konin"
+                szItemName = "konin"
             End If
-            ihoge = 88 + iAhoge
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
+            iRow = 88 + iRowOffset
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
             szItemData = szItemData.Replace(",", "")
             ' Padded to 4 for the per-digit headcount cells.
             szItemData = szItemData.PadLeft(4, " ")
-            SetStrColNinzu(oSheet, szItemData, "BQ", ihoge)
+            SetStrColNinzu(oSheet, szItemData, "BQ", iRow)
 
             '二級
             If bgKani Then
-                szhoge = "P4_二級経理事務士"
+                szItemName = "P4_二級経理事務士"
             Else
-                szhoge = "nikyu"
+                szItemName = "nikyu"
             End If
-            ihoge = 91 + iAhoge
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
+            iRow = 91 + iRowOffset
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
             szItemData = szItemData.Replace(",", "")
             szItemData = szItemData.PadLeft(4, " ")
 
-            SetStrColNinzu(oSheet, szItemData, "BQ", ihoge)
+            SetStrColNinzu(oSheet, szItemData, "BQ", iRow)
 
             '研究開発費
-            ihoge = 98 + iAhoge
+            iRow = 98 + iRowOffset
             If bgKani Then
-                szhoge = "P4_研究開発費"
+                szItemName = "P4_研究開発費"
             Else
-                szhoge = "kenkyuHekin"
+                szItemName = "kenkyuHekin"
             End If
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
             szItemData = szItemData.Replace(",", "")
             ' Padded to 10, the fixed cell count of SetStrColKingaku.
             szItemData = szItemData.PadLeft(10, " ")
-            Call SetStrColKingaku(oSheet, szItemData, "BQ", ihoge)
+            Call SetStrColKingaku(oSheet, szItemData, "BQ", iRow)
 
             If bgKani Then
-                szhoge = "P4_研究開発費"
+                szItemName = "P4_研究開発費"
             Else
-                szhoge = "kenkyuKijyun"
+                szItemName = "kenkyuKijyun"
             End If
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
             szItemData = szItemData.Replace(",", "")
             szItemData = szItemData.PadLeft(10, " ")
-            Call SetStrCol(oSheet, szItemData, "DS", ihoge, 0, 10, 3)
+            Call SetStrCol(oSheet, szItemData, "DS", iRow, 0, 10, 3)
 
             If bgKani Then
-                szhoge = "P4_研究開発費"
+                szItemName = "P4_研究開発費"
             Else
-                szhoge = "kenkyuPre"
+                szItemName = "kenkyuPre"
             End If
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
             szItemData = szItemData.Replace(",", "")
             szItemData = szItemData.PadLeft(10, " ")
-            Call SetStrCol(oSheet, szItemData, "FG", ihoge, 0, 10, 3)
+            Call SetStrCol(oSheet, szItemData, "FG", iRow, 0, 10, 3)
 
-            ihoge = 105 + iAhoge
+            iRow = 105 + iRowOffset
             If bgKani Then
-                szhoge = "P4_建設機械台数"
+                szItemName = "P4_建設機械台数"
             Else
-                szhoge = "kikai"
+                szItemName = "kikai"
             End If
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
             szItemData = szItemData.Replace(",", "")
             szItemData = szItemData.PadLeft(3, " ")
-            Call SetStrCol(oSheet, szItemData, "BQ", ihoge, 0, 3, 4)
+            Call SetStrCol(oSheet, szItemData, "BQ", iRow, 0, 3, 4)
 
-            ihoge = 111 + iAhoge
-            szhoge = "eco21"
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
+            iRow = 111 + iRowOffset
+            szItemName = "eco21"
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
             If szItemData.Length > 1 Then szItemData = szItemData.Substring(0, 1)
-            oSheet.Cells(ihoge, "BQ") = szItemData
-            oSheet.Cells(ihoge, "BQ").font.size = 11
+            oSheet.Cells(iRow, "BQ") = szItemData
+            oSheet.Cells(iRow, "BQ").font.size = 11
 
-            ihoge = 114 + iAhoge
+            iRow = 114 + iRowOffset
             If bgKani Then
-                szhoge = "P4_ISO9001"
+                szItemName = "P4_ISO9001"
             Else
-                szhoge = "iso9001"
+                szItemName = "iso9001"
             End If
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
             If szItemData.Length > 1 Then szItemData = szItemData.Substring(0, 1)
-            oSheet.Cells(ihoge, "BQ") = szItemData
-            oSheet.Cells(ihoge, "BQ").font.size = 11
+            oSheet.Cells(iRow, "BQ") = szItemData
+            oSheet.Cells(iRow, "BQ").font.size = 11
 
-            ihoge = 117 + iAhoge
+            iRow = 117 + iRowOffset
             If bgKani Then
-                szhoge = "P4_ISO14001"
+                szItemName = "P4_ISO14001"
             Else
-                szhoge = "iso14001"
+                szItemName = "iso14001"
             End If
-            szItemData = getItemData(szTempSjisPathfile, szhoge)
+            szItemData = getItemData(szTempSjisPathfile, szItemName)
             If szItemData.Length > 1 Then szItemData = szItemData.Substring(0, 1)
-            oSheet.Cells(ihoge, "BQ") = szItemData
-            oSheet.Cells(ihoge, "BQ").font.size = 11
+            oSheet.Cells(iRow, "BQ") = szItemData
+            oSheet.Cells(iRow, "BQ").font.size = 11
 
             'シート選択
             If bVisible = True Then
@@ -779,7 +779,7 @@ Module ModEtcR0501Ibaraki
 
         ' All of these are Integer, so the point values from Excel and the halved heights are
         ' rounded when stored.
-        Dim X1, Y1, X2, Y2, iwidth, ihight, iRow2, iRow3 As Integer
+        Dim X1, Y1, X2, Y2, iwidth, ihight, iEndX, iLineY1 As Integer
 
         X1 = sheet.Range(szRange1).Left
         Y1 = sheet.Range(szRange1).Top
@@ -793,25 +793,25 @@ Module ModEtcR0501Ibaraki
             ihight = ihight * 1.5
         End If
         X2 = X1            '始点x座標
-        iRow2 = X1 + iwidth     '終点x座標
-        iRow3 = CInt(Y1 + ihight / 2 - 2)            '始点y座標
+        iEndX = X1 + iwidth     '終点x座標
+        iLineY1 = CInt(Y1 + ihight / 2 - 2)            '始点y座標
         Y2 = CInt(Y1 + ihight / 2 + 2)
 
         Select Case iIndex
             '区分中段
             Case 1
                 ' Middle position: half a row height lower.
-                iRow3 = CInt(iRow3 + ihight / 2)
+                iLineY1 = CInt(iLineY1 + ihight / 2)
                 Y2 = CInt(Y2 + ihight / 2)
                 '最下段
             Case 2
                 ' Bottom position: a full row height lower.
-                iRow3 = iRow3 + ihight
+                iLineY1 = iLineY1 + ihight
                 Y2 = Y2 + ihight
         End Select
 
-        Call drawLineExe(sheet, X2, iRow3, iRow2, iRow3)
-        Call drawLineExe(sheet, X2, Y2, iRow2, Y2)
+        Call drawLineExe(sheet, X2, iLineY1, iEndX, iLineY1)
+        Call drawLineExe(sheet, X2, Y2, iEndX, Y2)
 
     End Sub
 

@@ -104,7 +104,6 @@ Module ModEtcR0501Okinawa
         End If
 
         Dim sheet As Object = Nothing
-        Dim isDate As Boolean = False
 
         Dim szItemVal As String = ""    '対象項目の値
         Dim szYear As String = ""
@@ -291,7 +290,7 @@ Module ModEtcR0501Okinawa
             If (szItemVal.Length = 0) And (cntA > 0) Then
                 ' Truncates rather than rounds to one decimal. Example: B = 2, A = 7 gives 285.71…
                 ' → 285 → 28.5.
-                szItemVal = Math.Floor(CDbl((cntB / cntA) * 1000)) / 10
+                szItemVal = Math.Floor((cntB / cntA) * 1000) / 10
                 szItemVal = dispNumKeta(szItemVal, 1)
             End If
             sheet.Range("FL" & iPosY).NumberFormatLocal = "@"
@@ -331,7 +330,7 @@ Module ModEtcR0501Okinawa
             szItemVal = getItemData(csvPath, _itemName)
             ' Same truncation with C. Example: C = 1, A = 3 gives 333.33… → 333 → 33.3.
             If (szItemVal.Length = 0) And (cntA > 0) Then
-                szItemVal = Math.Floor(CDbl((cntC / cntA) * 1000)) / 10
+                szItemVal = Math.Floor((cntC / cntA) * 1000) / 10
                 szItemVal = dispNumKeta(szItemVal, 1)
             End If
             sheet.Range("FL" & iPosY).NumberFormatLocal = "@"
@@ -451,9 +450,8 @@ Module ModEtcR0501Okinawa
                 add複数行 = True
             End If
             szItemVal = getItemData(csvPath, "hatuKyoka")
-            isDate = IsYukoDate(szItemVal)
             ' An invalid or empty date leaves the era cells untouched and writes nothing to CT.
-            If isDate = True Then
+            If IsYukoDate(szItemVal) = True Then
                 szItemVal = getWareki(szItemVal, 1)
                 ' The length check keeps Substring(0, 2) in range.
                 If szItemVal.Length > 2 Then

@@ -25,7 +25,7 @@ Module ModEtcR0501Saga
         Dim szKey As String = ""    'キー文字列
         Dim iRow As Long = 0    'エクセル行
         ' This is added to every row number. It is 0 throughout, so rows are the template's own.
-        Dim igVisual As Integer = 0     '一時的な可視フラグ 0:既存ファイル 1:選択２表示 日決調等
+        Dim iRowOffset As Integer = 0     '一時的な可視フラグ 0:既存ファイル 1:選択２表示 日決調等
         Dim idt As Date
 
         Try
@@ -52,7 +52,7 @@ Module ModEtcR0501Saga
                     szKey = "koyoHoken"
                 End If
                 szItem = ModExcel.getItemData(szFilePath, szKey)
-                iRow = 11 + igVisual
+                iRow = 11 + iRowOffset
                 .Cells(iRow, "BP") = ModEtc.getHokenResult(szItem)
                 '損害保険（健康保険）
                 If ModMain.bgKani Then
@@ -61,7 +61,7 @@ Module ModEtcR0501Saga
                     szKey = "kenkoHoken"
                 End If
                 szItem = ModExcel.getItemData(szFilePath, szKey)
-                iRow = 14 + igVisual
+                iRow = 14 + iRowOffset
                 .Cells(iRow, "BP") = ModEtc.getHokenResult(szItem)
                 '損害保険（厚生年金）
                 If ModMain.bgKani Then
@@ -70,7 +70,7 @@ Module ModEtcR0501Saga
                     szKey = "koseNenkin"
                 End If
                 szItem = ModExcel.getItemData(szFilePath, szKey)
-                iRow = 17 + igVisual
+                iRow = 17 + iRowOffset
                 .Cells(iRow, "BP") = ModEtc.getHokenResult(szItem)
                 '退職金共済制度
                 If ModMain.bgKani Then
@@ -79,7 +79,7 @@ Module ModEtcR0501Saga
                     szKey = "kentaikyo"
                 End If
                 szItem = ModExcel.getItemData(szFilePath, szKey)
-                iRow = 20 + igVisual
+                iRow = 20 + iRowOffset
                 .Cells(iRow, "BP") = ModEtc.getHokenResult(szItem)
                 '退職一時金制度
                 If ModMain.bgKani Then
@@ -88,7 +88,7 @@ Module ModEtcR0501Saga
                     szKey = "taishokuichiji"
                 End If
                 szItem = ModExcel.getItemData(szFilePath, szKey)
-                iRow = 23 + igVisual
+                iRow = 23 + iRowOffset
                 .Cells(iRow, "BP") = ModEtc.getHokenResult(szItem)
                 '法定外労働災害補償制度
                 If ModMain.bgKani Then
@@ -97,10 +97,10 @@ Module ModEtcR0501Saga
                     szKey = "houteigai"
                 End If
                 szItem = ModExcel.getItemData(szFilePath, szKey)
-                iRow = 26 + igVisual
+                iRow = 26 + iRowOffset
                 .Cells(iRow, "BP") = ModEtc.getHokenResult(szItem)
                 '若年技術職員継続的育成
-                iRow = 29 + igVisual
+                iRow = 29 + iRowOffset
                 If ModMain.bgKani Then
                     szKey = "P4_若年技術職員継続的育成"
                 Else
@@ -153,7 +153,7 @@ Module ModEtcR0501Saga
                 .Range("FK" & iRow).NumberFormatLocal = "@"
                 .Cells(iRow, "FK") = szItem
                 .Range("FK" & iRow).Font.Underline = xlUnderlineStyleNone
-                iRow = 33 + igVisual
+                iRow = 33 + iRowOffset
                 '新規若年技術職員育成
                 If ModMain.bgKani Then
                     szKey = "P4_新規若年技術職員育成"
@@ -190,15 +190,15 @@ Module ModEtcR0501Saga
                 .Range("FK" & iRow).Font.Underline = xlUnderlineStyleNone
 
                 'ＣＰＤ単位取得数・技能レベル向上者数
-                Dim bAkita As Boolean
+                Dim bNumRow3 As Boolean
                 ' The CPD block is filled only for 佐賀県. Other prefectures leave those cells as
                 ' they are.
                 Select Case ModMain.szgTodo
                     Case "愛知県"
                     Case "佐賀県"
                         ' The row offset stays 0, so all rows below are the fixed template rows.
-                        igVisual = 0
-                        iRow = 36 + igVisual
+                        iRowOffset = 0
+                        iRow = 36 + iRowOffset
                         szKey = "CPDtani"
                         szItem = ModExcel.getItemData(szFilePath, szKey)
                         szItem = szItem.Replace(",", "")
@@ -212,7 +212,7 @@ Module ModEtcR0501Saga
                         szItem = szItem.Replace(",", "")
                         szItem = szItem.PadLeft(6, " "c)
                         SetStrColNum(sheet, szItem, "EN", iRow, 6)
-                        iRow = 39 + igVisual
+                        iRow = 39 + iRowOffset
                         szKey = "CPDginokoujyo"
                         szItem = ModExcel.getItemData(szFilePath, szKey)
                         szItem = szItem.Replace(",", "")
@@ -231,7 +231,7 @@ Module ModEtcR0501Saga
                 End Select
 
                 '女性活躍推進
-                iRow = 42 + igVisual
+                iRow = 42 + iRowOffset
                 szKey = "woman"
                 szItem = ModExcel.getItemData(szFilePath, szKey)
                 ' Only the first character of the value is written to the cell.
@@ -241,7 +241,7 @@ Module ModEtcR0501Saga
                 .Cells(iRow, "BP") = szItem
                 .Range("BP" & iRow).Font.Underline = xlUnderlineStyleNone
                 '次世代育成支援
-                iRow = 45 + igVisual
+                iRow = 45 + iRowOffset
                 szKey = "jisedai"
                 szItem = ModExcel.getItemData(szFilePath, szKey)
                 If szItem.Length > 1 Then
@@ -251,7 +251,7 @@ Module ModEtcR0501Saga
                 .Range("BP" & iRow).Font.Underline = xlUnderlineStyleNone
 
                 '青少年雇用促進
-                iRow = 48 + igVisual
+                iRow = 48 + iRowOffset
                 szKey = "seishonen"
                 szItem = ModExcel.getItemData(szFilePath, szKey)
                 If szItem.Length > 1 Then
@@ -261,7 +261,7 @@ Module ModEtcR0501Saga
                 .Range("BP" & iRow).Font.Underline = xlUnderlineStyleNone
 
                 '建設キャリアアップシステム
-                iRow = 51 + igVisual
+                iRow = 51 + iRowOffset
                 szKey = "ccus"
                 szItem = ModExcel.getItemData(szFilePath, szKey)
                 If szItem.Length > 1 Then
@@ -270,7 +270,7 @@ Module ModEtcR0501Saga
                 .Cells(iRow, "BP") = szItem
                 .Range("BP" & iRow).Font.Underline = xlUnderlineStyleNone
 
-                iRow = 56 + igVisual
+                iRow = 56 + iRowOffset
                 '建設業の営業年数
                 If ModMain.bgKani Then
                     szKey = "P4_営業年数"
@@ -284,10 +284,10 @@ Module ModEtcR0501Saga
                 ModEtc.SetStrCol(sheet, szItem, "BP", iRow, 0, 3, 4)
 
                 '秋田県　建設業の営業年数、目標基準A・B、自己実績金額、売上高に占める割合の最後に年月を追加
-                bAkita = False
+                bNumRow3 = False
                 Select Case ModMain.szgTodo
                     Case "千葉県", "新潟県", "静岡県", "沖縄県"
-                        bAkita = True
+                        bNumRow3 = True
                 End Select
                 szItem = ModExcel.getItemData(szFilePath, "hatuKyoka")
                 If ModExcel.isYukoDate(szItem) Then
@@ -303,18 +303,18 @@ Module ModEtcR0501Saga
                                 ' The other two positions get double lines.
                                 Select Case szItem.Substring(0, 2)
                                     Case "昭和"
-                                        ' bAkita is True only for the four prefectures listed
+                                        ' bNumRow3 is True only for the four prefectures listed
                                         ' above, and it scales the line spacing.
-                                        Add二重線(sheet, "CN" & iRow, "CQ" & iRow, 1, bAkita)
-                                        Add二重線(sheet, "CN" & iRow, "CQ" & iRow, 2, bAkita)
+                                        Add二重線(sheet, "CN" & iRow, "CQ" & iRow, 1, bNumRow3)
+                                        Add二重線(sheet, "CN" & iRow, "CQ" & iRow, 2, bNumRow3)
                                         szItem = szItem.Replace("昭和", "")
                                     Case "平成"
-                                        Add二重線(sheet, "CN" & iRow, "CQ" & iRow, 0, bAkita)
-                                        Add二重線(sheet, "CN" & iRow, "CQ" & iRow, 2, bAkita)
+                                        Add二重線(sheet, "CN" & iRow, "CQ" & iRow, 0, bNumRow3)
+                                        Add二重線(sheet, "CN" & iRow, "CQ" & iRow, 2, bNumRow3)
                                         szItem = szItem.Replace("平成", "")
                                     Case "令和"
-                                        Add二重線(sheet, "CN" & iRow, "CQ" & iRow, 0, bAkita)
-                                        Add二重線(sheet, "CN" & iRow, "CQ" & iRow, 1, bAkita)
+                                        Add二重線(sheet, "CN" & iRow, "CQ" & iRow, 0, bNumRow3)
+                                        Add二重線(sheet, "CN" & iRow, "CQ" & iRow, 1, bNumRow3)
                                         szItem = szItem.Replace("令和", "")
                                 End Select
                         End Select
@@ -344,7 +344,7 @@ Module ModEtcR0501Saga
                 End If
 
                 '民事再生法又は会社更生法の適用の有無
-                iRow = 60 + igVisual
+                iRow = 60 + iRowOffset
                 If ModMain.bgKani Then
                     szKey = "P4_民事再生法"
                 Else
@@ -414,7 +414,7 @@ Module ModEtcR0501Saga
                     szKey = "bosai"
                 End If
                 szItem = ModExcel.getItemData(szFilePath, szKey)
-                iRow = 66 + igVisual
+                iRow = 66 + iRowOffset
                 .Cells(iRow, "BP") = ModEtc.getHokenResult(szItem)
                 '営業停止処分
                 If ModMain.bgKani Then
@@ -423,7 +423,7 @@ Module ModEtcR0501Saga
                     szKey = "eigyoTeisi"
                 End If
                 szItem = ModExcel.getItemData(szFilePath, szKey)
-                iRow = 72 + igVisual
+                iRow = 72 + iRowOffset
                 .Cells(iRow, "BP") = ModEtc.getHokenResult(szItem)
                 ' The font is set to 11 after the value is written.
                 .Cells(iRow, "BP").font.size = 11
@@ -435,7 +435,7 @@ Module ModEtcR0501Saga
                     szKey = "sijiShobun"
                 End If
                 szItem = ModExcel.getItemData(szFilePath, szKey)
-                iRow = 75 + igVisual
+                iRow = 75 + iRowOffset
                 .Cells(iRow, "BP") = ModEtc.getHokenResult(szItem)
                 .Cells(iRow, "BP").font.size = 11
                 '監査の受審状況
@@ -445,7 +445,7 @@ Module ModEtcR0501Saga
                     szKey = "kansa"
                 End If
                 szItem = ModExcel.getItemData(szFilePath, szKey)
-                iRow = 81 + igVisual
+                iRow = 81 + iRowOffset
                 .Cells(iRow, "BP") = ModEtc.getKansaResult(szItem)
                 .Cells(iRow, "BP").font.size = 11
 
@@ -455,7 +455,7 @@ Module ModEtcR0501Saga
                 Else
                     szKey = "konin"
                 End If
-                iRow = 84 + igVisual
+                iRow = 84 + iRowOffset
                 szItem = ModExcel.getItemData(szFilePath, szKey)
                 szItem = szItem.Replace(",", "")
                 ' Padded to 4 characters before being written one per cell.
@@ -467,14 +467,14 @@ Module ModEtcR0501Saga
                 Else
                     szKey = "nikyu"
                 End If
-                iRow = 87 + igVisual
+                iRow = 87 + iRowOffset
                 szItem = ModExcel.getItemData(szFilePath, szKey)
                 szItem = szItem.Replace(",", "")
                 szItem = szItem.PadLeft(4, " "c)
                 ModEtc.SetStrColNinzu(sheet, szItem, "BP", iRow)
 
                 '研究開発費
-                iRow = 94 + igVisual
+                iRow = 94 + iRowOffset
                 If ModMain.bgKani Then
                     szKey = "P4_研究開発費"
                 Else
@@ -504,7 +504,7 @@ Module ModEtcR0501Saga
                 szItem = szItem.PadLeft(10, " "c)
                 ModEtc.SetStrCol(sheet, szItem, "FF", iRow, 0, 10, 3)
                 '建設機械台数
-                iRow = 101 + igVisual
+                iRow = 101 + iRowOffset
                 If ModMain.bgKani Then
                     szKey = "P4_建設機械台数"
                 Else
@@ -515,7 +515,7 @@ Module ModEtcR0501Saga
                 szItem = szItem.PadLeft(3, " "c)
                 ModEtc.SetStrCol(sheet, szItem, "BP", iRow, 0, 3, 4)
                 'エコアクション21実施の有無
-                iRow = 107 + igVisual
+                iRow = 107 + iRowOffset
                 szKey = "eco21"
                 szItem = ModExcel.getItemData(szFilePath, szKey)
                 If szItem.Length > 1 Then
@@ -523,7 +523,7 @@ Module ModEtcR0501Saga
                 End If
                 .Cells(iRow, "BP") = szItem
                 'ISO9001有無
-                iRow = 110 + igVisual
+                iRow = 110 + iRowOffset
                 If ModMain.bgKani Then
                     szKey = "P4_ISO9001"
                 Else
@@ -535,7 +535,7 @@ Module ModEtcR0501Saga
                 End If
                 .Cells(iRow, "BP") = szItem
                 'ISO14001有無
-                iRow = 113 + igVisual
+                iRow = 113 + iRowOffset
                 If ModMain.bgKani Then
                     szKey = "P4_ISO14001"
                 Else

@@ -679,7 +679,7 @@ Module ModEtcR0501Sizuoka
         Dim x2 As Integer = 0
         Dim h2 As Integer = 0
         Dim sx As Integer = 0
-        Dim sy As Integer = 0
+        Dim iEndX As Integer = 0
         Dim dy As Integer = 0
         Dim dy2 As Integer = 0
 
@@ -697,7 +697,7 @@ Module ModEtcR0501Sizuoka
         End If
 
         sx = x1
-        sy = x1 + x2
+        iEndX = x1 + x2
         ' The lines sit 2 points above and below the row's middle. With top 200 and height 12,
         ' index 0 gives 204/208, index 1 gives 210/214, and index 2 gives 216/220.
         dy = y1 + h2 / 2 - 2
@@ -712,8 +712,8 @@ Module ModEtcR0501Sizuoka
                 dy2 = dy2 + h2
         End Select
 
-        Call drawLineExe(sheet, sx, dy, sy, dy)
-        Call drawLineExe(sheet, sx, dy2, sy, dy2)
+        Call drawLineExe(sheet, sx, dy, iEndX, dy)
+        Call drawLineExe(sheet, sx, dy2, iEndX, dy2)
     End Sub
 
 
@@ -749,13 +749,13 @@ Module ModEtcR0501Sizuoka
         Dim iStr As Integer
         Dim szStr1 As String = ""
         Dim szCol1 As String = ""
-        Dim iNumGetu As Integer = 0
+        Dim iColOffset As Integer = 0
 
         If szStr.Length = 0 Then
             Exit Sub
         End If
 
-        iNumGetu = 0
+        iColOffset = 0
 
         For iStr = 0 To 9   'フィールド桁数ループ
 
@@ -765,7 +765,7 @@ Module ModEtcR0501Sizuoka
                 szStr1 = ""
             End If
 
-            szCol1 = GetSzCol(szCol, iNumGetu)
+            szCol1 = GetSzCol(szCol, iColOffset)
 
             sheet.cells(iRow, szCol1).Value = szStr1
             sheet.cells(iRow, szCol1).Font.Underline = xlUnderlineStyleNone
@@ -775,9 +775,9 @@ Module ModEtcR0501Sizuoka
             ' digits behind for thousands grouping. The offsets are 0,5,9,13,18,22,26,31,35,39.
             Select Case iStr
                 Case 0, 3, 6          'スペースを読み飛ばす
-                    iNumGetu = iNumGetu + 5
+                    iColOffset = iColOffset + 5
                 Case Else
-                    iNumGetu = iNumGetu + 4
+                    iColOffset = iColOffset + 4
             End Select
         Next
 
@@ -792,7 +792,7 @@ Module ModEtcR0501Sizuoka
         Dim iStr As Integer
         Dim szStr1 As String = ""
         Dim szCol1 As String = ""
-        Dim iNumGetu As Integer = 0
+        Dim iColOffset As Integer = 0
 
         ' An empty string writes nothing. The callers pad first, so a blank field still writes
         ' spaces that overwrite the boxes.
@@ -800,7 +800,7 @@ Module ModEtcR0501Sizuoka
             Exit Sub
         End If
 
-        iNumGetu = 0
+        iColOffset = 0
 
 
         For iStr = 0 To iNum - 1   'フィールド桁数ループ
@@ -811,7 +811,7 @@ Module ModEtcR0501Sizuoka
                 szStr1 = ""
             End If
 
-            szCol1 = GetSzCol(szCol, iNumGetu)
+            szCol1 = GetSzCol(szCol, iColOffset)
             sheet.cells(iRow, szCol1).Value = szStr1
             sheet.cells(iRow, szCol1).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(iRow, szCol1).font.size = 11
@@ -821,9 +821,9 @@ Module ModEtcR0501Sizuoka
             ' 0,4,9,13,17,22,26,30.
             Select Case iNum - (iStr + 1)
                 Case 3, 6, 9         'スペースを読み飛ばす
-                    iNumGetu = iNumGetu + 5
+                    iColOffset = iColOffset + 5
                 Case Else
-                    iNumGetu = iNumGetu + 4
+                    iColOffset = iColOffset + 4
             End Select
         Next
 

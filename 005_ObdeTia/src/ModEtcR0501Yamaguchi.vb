@@ -180,14 +180,14 @@ Module ModEtcR0501Yamaguchi
             sheet.Range("BS" & iRow).Font.Underline = xlUnderlineStyleNone
             sheet.Cells(iRow, "BS").font.size = 11
 
-            Dim iSekisan As Integer = 0
-            Dim kisai As Integer = 0
-            Dim kisai2 As Integer = 0
+            Dim iJyakunenA As Integer = 0
+            Dim iJyakunenB As Integer = 0
+            Dim iJyakunenC As Integer = 0
             If bgKani Then szItem = "P4_技術職員数A" Else szItem = "jyakunenA"
             szWareki = getItemData(tempTxt, szItem)
-            ' A non-numeric value leaves iSekisan at 0, which also turns off the ratio computation
+            ' A non-numeric value leaves iJyakunenA at 0, which also turns off the ratio computation
             ' below.
-            If IsNumeric(szWareki) Then iSekisan = CInt(szWareki)
+            If IsNumeric(szWareki) Then iJyakunenA = CInt(szWareki)
             ' Setting text format before writing makes Excel keep the value as given instead of
             ' converting it to a number.
             sheet.Range("CZ" & iRow).NumberFormatLocal = "@"
@@ -196,7 +196,7 @@ Module ModEtcR0501Yamaguchi
 
             If bgKani Then szItem = "P4_技術職員数B" Else szItem = "jyakunenB"
             szWareki = getItemData(tempTxt, szItem)
-            If IsNumeric(szWareki) Then kisai = CInt(szWareki)
+            If IsNumeric(szWareki) Then iJyakunenB = CInt(szWareki)
             sheet.Range("EG" & iRow).NumberFormatLocal = "@"
             sheet.Cells(iRow, "EG") = szWareki
             sheet.Range("EG" & iRow).Font.Underline = xlUnderlineStyleNone
@@ -206,8 +206,8 @@ Module ModEtcR0501Yamaguchi
             ' The ratio is computed only when the file gives none and A is positive, so a zero or
             ' non-numeric A never divides. Floor keeps one decimal without rounding up: B = 1 and
             ' A = 3 gives 333.33…, then 333, then 33.3.
-            If szWareki.Length = 0 And iSekisan > 0 Then
-                szWareki = CStr(System.Math.Floor(kisai / iSekisan * 1000) / 10)
+            If szWareki.Length = 0 And iJyakunenA > 0 Then
+                szWareki = CStr(System.Math.Floor(iJyakunenB / iJyakunenA * 1000) / 10)
                 szWareki = dispNumKeta(szWareki, 1)
             End If
             sheet.Range("FN" & iRow).NumberFormatLocal = "@"
@@ -223,17 +223,17 @@ Module ModEtcR0501Yamaguchi
 
             If bgKani Then szItem = "P4_技術職員数C" Else szItem = "jyakunenC"
             szWareki = getItemData(tempTxt, szItem)
-            If IsNumeric(szWareki) Then kisai2 = CInt(szWareki)
+            If IsNumeric(szWareki) Then iJyakunenC = CInt(szWareki)
             sheet.Range("EG" & iRow).NumberFormatLocal = "@"
             sheet.Cells(iRow, "EG") = szWareki
             sheet.Range("EG" & iRow).Font.Underline = xlUnderlineStyleNone
 
             If bgKani Then szItem = "P4_JYAKUNENCA" Else szItem = "jyakunenCA"
             szWareki = getItemData(tempTxt, szItem)
-            If szWareki.Length = 0 And iSekisan > 0 Then
+            If szWareki.Length = 0 And iJyakunenA > 0 Then
                 ' This uses the same denominator A as the B ratio above, with the same empty and
                 ' zero rules.
-                szWareki = CStr(System.Math.Floor(kisai2 / iSekisan * 1000) / 10)
+                szWareki = CStr(System.Math.Floor(iJyakunenC / iJyakunenA * 1000) / 10)
                 szWareki = dispNumKeta(szWareki, 1)
             End If
             sheet.Range("FN" & iRow).NumberFormatLocal = "@"

@@ -16,7 +16,7 @@ Module ModEtcSaga
             Dim szDate2 As String = ""          '休業月数取得用
             Dim szItem As String = ""
             Dim iRow As Long = 0
-            Dim iColAdd As Integer = 0
+            Dim iRowShift As Integer = 0
             Try
                 ' Any failure from here on, including a missing sheet name, goes to the single
                 ' catch below. Cells already written before the failure keep their new values.
@@ -25,7 +25,7 @@ Module ModEtcSaga
                 DeleteAddShape(objSheet)
                 ' Each item below reads its value under a P4_ key when bgKani is set, and under
                 ' the other key name when it is not. All row numbers are fixed template rows plus
-                ' iColAdd, which stays 0.
+                ' iRowShift, which stays 0.
                 objSheet.select()
                 Dim jpCalendar As New Globalization.JapaneseCalendar()
                 Dim newCultureInfo As New System.Globalization.CultureInfo("ja-JP", True)
@@ -46,7 +46,7 @@ Module ModEtcSaga
                 szgInputData = ModExcel.getItemData(szTemp, szItem)
                 ' Each cell's font size is set after its value is written, so every answer cell
                 ' ends up at size 11.
-                iRow = 11 + iColAdd
+                iRow = 11 + iRowShift
                 objSheet.Cells(iRow, "BP") = getHokenResult(szgInputData)
                 objSheet.Cells(iRow, "BP").font.size = 11
                 '(b)健康保険
@@ -57,7 +57,7 @@ Module ModEtcSaga
                 End If
 
                 szgInputData = ModExcel.getItemData(szTemp, szItem)
-                iRow = 14 + iColAdd
+                iRow = 14 + iRowShift
                 objSheet.Cells(iRow, "BP") = getHokenResult(szgInputData)
                 objSheet.Cells(iRow, "BP").font.size = 11
                 '(c)厚生年金保険
@@ -68,7 +68,7 @@ Module ModEtcSaga
                 End If
 
                 szgInputData = ModExcel.getItemData(szTemp, szItem)
-                iRow = 17 + iColAdd
+                iRow = 17 + iRowShift
                 objSheet.Cells(iRow, "BP") = getHokenResult(szgInputData)
                 objSheet.Cells(iRow, "BP").font.size = 11
 
@@ -80,7 +80,7 @@ Module ModEtcSaga
                 End If
 
                 szgInputData = ModExcel.getItemData(szTemp, szItem)
-                iRow = 20 + iColAdd
+                iRow = 20 + iRowShift
                 objSheet.Cells(iRow, "BP") = getHokenResult(szgInputData)
                 objSheet.Cells(iRow, "BP").font.size = 11
 
@@ -92,7 +92,7 @@ Module ModEtcSaga
                 End If
 
                 szgInputData = ModExcel.getItemData(szTemp, szItem)
-                iRow = 23 + iColAdd
+                iRow = 23 + iRowShift
                 objSheet.Cells(iRow, "BP") = getHokenResult(szgInputData)
                 objSheet.Cells(iRow, "BP").font.size = 11
 
@@ -104,11 +104,11 @@ Module ModEtcSaga
                 End If
 
                 szgInputData = ModExcel.getItemData(szTemp, szItem)
-                iRow = 26 + iColAdd
+                iRow = 26 + iRowShift
                 objSheet.Cells(iRow, "BP") = getHokenResult(szgInputData)
                 objSheet.Cells(iRow, "BP").font.size = 11
                 '2.(8)営業年数
-                iRow = 32 + iColAdd
+                iRow = 32 + iRowShift
                 If bgKani Then
                     szItem = "P4_営業年数"
                 Else
@@ -125,7 +125,7 @@ Module ModEtcSaga
 
                 '3.(9)建設業許可の状況
                 '(a) 許可年月日の取得
-                iRow = 32 + iColAdd
+                iRow = 32 + iRowShift
                 Dim bKyoka1Gengo As Boolean = False
                 szgInputData = ModExcel.getItemData(szTemp, "hatuKyoka")
                 ' The era is only handled for a valid date. The Length check keeps Substring(0, 2)
@@ -175,7 +175,7 @@ Module ModEtcSaga
                 '4.(10)経営に関わる重要な事項等
                 '(a)民事再生法等の適用の有無
 
-                iRow = 36 + iColAdd
+                iRow = 36 + iRowShift
                 If bgKani Then
                     szItem = "P4_民事再生法"
                 Else
@@ -242,7 +242,7 @@ Module ModEtcSaga
                 End If
 
                 szgInputData = ModExcel.getItemData(szTemp, szItem)
-                iRow = 42 + iColAdd
+                iRow = 42 + iRowShift
                 objSheet.Cells(iRow, "BP") = getHokenResult(szgInputData)
                 objSheet.Cells(iRow, "BP").font.size = 11
                 '(c)営業停止
@@ -252,7 +252,7 @@ Module ModEtcSaga
                     szItem = "eigyoTeisi"
                 End If
                 szgInputData = ModExcel.getItemData(szTemp, szItem)
-                iRow = 48 + iColAdd
+                iRow = 48 + iRowShift
                 objSheet.Cells(iRow, "BP") = getHokenResult(szgInputData)
                 objSheet.Cells(iRow, "BP").font.size = 11
                 '(d)指示処分
@@ -263,7 +263,7 @@ Module ModEtcSaga
                 End If
 
                 szgInputData = ModExcel.getItemData(szTemp, szItem)
-                iRow = 51 + iColAdd
+                iRow = 51 + iRowShift
                 objSheet.Cells(iRow, "BP") = getHokenResult(szgInputData)
                 objSheet.Cells(iRow, "BP").font.size = 11
                 'Version.10.57 ADD
@@ -275,7 +275,7 @@ Module ModEtcSaga
                 End If
 
                 szgInputData = ModExcel.getItemData(szTemp, szItem)
-                iRow = 57 + iColAdd
+                iRow = 57 + iRowShift
                 ' The audit answer uses its own result mapping rather than getHokenResult.
                 objSheet.Cells(iRow, "BP") = getKansaResult(szgInputData)
                 objSheet.Cells(iRow, "BP").font.size = 11
@@ -288,7 +288,7 @@ Module ModEtcSaga
                 Else
                     szItem = "konin"
                 End If
-                iRow = 60 + iColAdd
+                iRow = 60 + iRowShift
                 szgInputData = ModExcel.getItemData(szTemp, szItem)
                 szgInputData = szgInputData.Replace(",", "")
                 ' The count is right-aligned in 4 characters before it is spread over the cells.
@@ -301,13 +301,13 @@ Module ModEtcSaga
                 Else
                     szItem = "nikyu"
                 End If
-                iRow = 63 + iColAdd
+                iRow = 63 + iRowShift
                 szgInputData = ModExcel.getItemData(szTemp, szItem)
                 szgInputData = szgInputData.Replace(",", "")
                 szgInputData = szgInputData.PadLeft(4, " "c)
                 SetStrColNinzu(objSheet, szgInputData, "BP", iRow)
                 '6.(12)研究開発費
-                iRow = 70 + iColAdd
+                iRow = 70 + iRowShift
                 If bgKani Then
                     szItem = "P4_研究開発費"
                 Else
@@ -341,7 +341,7 @@ Module ModEtcSaga
                 szgInputData = szgInputData.PadLeft(10, " "c)
                 SetStrCol(objSheet, szgInputData, "FF", iRow, 0, 10, 3)
                 '7.(13)建設機械
-                iRow = 77 + iColAdd
+                iRow = 77 + iRowShift
 
 
                 If bgKani Then
@@ -355,7 +355,7 @@ Module ModEtcSaga
                 SetStrCol(objSheet, szgInputData, "BP", iRow, 0, 3, 4)
 
                 '8.(14)国際標準化機構(ISO)による登録・認証の状況
-                iRow = 83 + iColAdd
+                iRow = 83 + iRowShift
 
                 If bgKani Then
                     szItem = "P4_ISO9001"
@@ -366,7 +366,7 @@ Module ModEtcSaga
                 objSheet.Cells(iRow, "BP") = getHokenResult(szgInputData)
                 objSheet.Cells(iRow, "BP").font.size = 11
 
-                iRow = 86 + iColAdd
+                iRow = 86 + iRowShift
 
                 If bgKani Then
                     szItem = "P4_ISO14001"
@@ -377,7 +377,7 @@ Module ModEtcSaga
                 objSheet.Cells(iRow, "BP") = getHokenResult(szgInputData)
                 objSheet.Cells(iRow, "BP").font.size = 11
                 '9.(17)若年技術職員の継続的な育成及び確保
-                iRow = 92 + iColAdd
+                iRow = 92 + iRowShift
 
                 If bgKani Then
                     szItem = "P4_若年技術職員継続的育成"
@@ -445,7 +445,7 @@ Module ModEtcSaga
                 objSheet.Range("FK" & iRow).Font.Underline = xlUnderlineStyleNone
                 'End Version.10.53 直近年度
                 '9.(17)新規若年技術職員の育成及び確保　先々年度
-                iRow = 96 + iColAdd
+                iRow = 96 + iRowShift
                 If bgKani Then
                     szItem = "P4_新規若年技術職員育成"
                 Else
@@ -488,10 +488,10 @@ Module ModEtcSaga
                 objSheet.Range("FK" & iRow).Font.Underline = xlUnderlineStyleNone
                 'End Version.10.53 先々年度
 
-                iColAdd = 0
+                iRowShift = 0
 
                 ' Rows 102 and 106 each hold several figures, in separate column groups.
-                iRow = 102 + iColAdd
+                iRow = 102 + iRowShift
                 '10.その他
                 szItem = "CPDtani"
                 szgInputData = ModExcel.getItemData(szTemp, szItem)
@@ -501,28 +501,28 @@ Module ModEtcSaga
                 szgInputData = szgInputData.PadLeft(8, " "c)
                 SetStrColNum(objSheet, szgInputData, "AK", iRow, 8)
 
-                iRow = 102 + iColAdd
+                iRow = 102 + iRowShift
                 szItem = "CPDeng"
                 szgInputData = ModExcel.getItemData(szTemp, szItem)
                 szgInputData = szgInputData.Replace(",", "")
                 szgInputData = szgInputData.PadLeft(6, " "c)
                 SetStrColNum(objSheet, szgInputData, "DG", iRow, 6)
 
-                iRow = 106 + iColAdd
+                iRow = 106 + iRowShift
                 szItem = "CPDginokoujyo"
                 szgInputData = ModExcel.getItemData(szTemp, szItem)
                 szgInputData = szgInputData.Replace(",", "")
                 szgInputData = szgInputData.PadLeft(6, " "c)
                 SetStrColNum(objSheet, szgInputData, "AK", iRow, 6)
 
-                iRow = 106 + iColAdd
+                iRow = 106 + iRowShift
                 szItem = "CPDginonum"
                 szgInputData = ModExcel.getItemData(szTemp, szItem)
                 szgInputData = szgInputData.Replace(",", "")
                 szgInputData = szgInputData.PadLeft(6, " "c)
                 SetStrColNum(objSheet, szgInputData, "CX", iRow, 6)
 
-                iRow = 106 + iColAdd
+                iRow = 106 + iRowShift
                 szItem = "CPDkojyo"
                 szgInputData = ModExcel.getItemData(szTemp, szItem)
                 szgInputData = szgInputData.Replace(",", "")

@@ -100,7 +100,7 @@ Module ModGinouMeibo
         Dim iAllSheetCount As Integer = 0
         Dim iSheetCount As Integer = 0
         Dim iGroupNoBangou As Integer = 0
-        Dim kensaku As Integer = 0
+        Dim iRowData As Integer = 0
         Dim iCount As Integer = 0
 
         '日付データを日本の日時表現にする
@@ -116,7 +116,7 @@ Module ModGinouMeibo
 
             必要なシート数をコピー(szFnameSjis, objExcel, sheet, iAllSheetCount)
 
-            kensaku = 0
+            iRowData = 0
             Do
                 ' ワークシートを選択する
                 sheet = objExcel.sheets(sTmpNmaeMOto)
@@ -147,12 +147,12 @@ Module ModGinouMeibo
                     iGroupNoBangou = 0
                     Do
                         ' A
-                        szValue = "r" & kensaku & "c0"
+                        szValue = "r" & iRowData & "c0"
                         szValue = getItemData(szFnameSjis, szValue)
                         .Cells(iRow, "B") = szValue
 
                         ' B
-                        szValue = "r" & kensaku & "c1"
+                        szValue = "r" & iRowData & "c1"
                         szValue = getItemData(szFnameSjis, szValue)
                         ' Column C is only written when a value exists, so template content there
                         ' stays in place. The other columns are overwritten even with "".
@@ -161,31 +161,31 @@ Module ModGinouMeibo
                         End If
 
                         ' C
-                        szValue = "r" & kensaku & "c2"
+                        szValue = "r" & iRowData & "c2"
                         szValue = getItemData(szFnameSjis, szValue)
                         .Cells(iRow, "D") = szValue
                         .Range("D" & iRow).HorizontalAlignment = xlLeft
 
                         ' D
-                        szValue = "r" & kensaku & "c3"
+                        szValue = "r" & iRowData & "c3"
                         szValue = getItemData(szFnameSjis, szValue)
                         .Cells(iRow, "E") = szValue
                         .Range("E" & iRow).HorizontalAlignment = xlLeft
 
                         ' E
-                        szValue = "r" & kensaku & "c4"
+                        szValue = "r" & iRowData & "c4"
                         szValue = getItemData(szFnameSjis, szValue)
                         .Cells(iRow, "F") = szValue
                         .Range("F" & iRow).HorizontalAlignment = xlCenter
 
                         ' F
-                        szValue = "r" & kensaku & "c5"
+                        szValue = "r" & iRowData & "c5"
                         szValue = getItemData(szFnameSjis, szValue)
                         .Cells(iRow, "G") = szValue
                         .Range("G" & iRow).HorizontalAlignment = xlCenter
 
                         iRow = iRow + 1
-                        kensaku = kensaku + 1
+                        iRowData = iRowData + 1
                         iGroupNoBangou = iGroupNoBangou + 1
                     Loop While iGroupNoBangou < 18
 

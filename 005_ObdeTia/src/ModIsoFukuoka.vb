@@ -27,9 +27,8 @@ Module ModIsoFukuoka
 
         Dim objSheet As Object = Nothing
         Dim szFileName As String = ""
-        Dim iColNo As Integer = 0
+        Dim iRow As Integer = 0
         Dim k As Integer = 0
-        Dim szWork As String = ""
 
         Dim szTokutei As String = ""
         Dim szKyokaNo As String = ""
@@ -40,7 +39,6 @@ Module ModIsoFukuoka
             objSheet = objExcel.sheets(szgSheetNameOrg)
             '' オートシェイプを削除
             DeleteAddShape(objSheet)
-            szWork = szgSheetNameOrg
 
             szTmp = getItemData(szHeaderText, "tokuHan")
             If szTmp.Length > 0 Then
@@ -58,7 +56,7 @@ Module ModIsoFukuoka
                 szKyokaNo = szTmp
             End If
 
-            objSheet = objExcel.sheets(szWork)
+            objSheet = objExcel.sheets(szgSheetNameOrg)
             szTmp = getItemData(szHeaderText, "KyokaNo")
             If szTmp.Length > 0 Then
                 '' 許可番号
@@ -89,9 +87,8 @@ Module ModIsoFukuoka
                 objSheet.Cells(13, "EP").value = szTmp
             End If
 
-            ' iColNo holds a row here. Machines 0, 1 and 2 go to rows 63, 65 and 67, using keys
-            ' k0c3 to k2c7.
-            iColNo = 63
+            ' Machines 0, 1 and 2 go to rows 63, 65 and 67, using keys k0c3 to k2c7.
+            iRow = 63
             For k = 0 To 2
                 Dim szTmp1 = "k" & CStr(k) & "c3"
                 Dim szTmp2 = "k" & CStr(k) & "c4"
@@ -103,30 +100,30 @@ Module ModIsoFukuoka
                 ' cell stays.
                 If szTmp.Length > 0 Then
                     '' 機械名称
-                    objSheet.Cells(iColNo, "X").value = szTmp
+                    objSheet.Cells(iRow, "X").value = szTmp
                 End If
                 szTmp = getItemData(szHeaderText, szTmp2)
                 If szTmp.Length > 0 Then
                     '' 登録番号
-                    objSheet.Cells(iColNo, "BT").value = szTmp
+                    objSheet.Cells(iRow, "BT").value = szTmp
                 End If
                 szTmp = getItemData(szHeaderText, szTmp3)
                 If szTmp.Length > 0 Then
                     '' 台数
-                    objSheet.Cells(iColNo, "DG").value = szTmp
+                    objSheet.Cells(iRow, "DG").value = szTmp
                 End If
                 szTmp = getItemData(szHeaderText, szTmp4)
                 If szTmp.Length > 0 Then
                     '' 登録年月日
-                    objSheet.Cells(iColNo, "EO").value = szTmp
+                    objSheet.Cells(iRow, "EO").value = szTmp
                 End If
                 szTmp = getItemData(szHeaderText, szTmp5)
                 If szTmp.Length > 0 Then
                     '' 取得年月日
-                    objSheet.Cells(iColNo, "FQ").value = szTmp
+                    objSheet.Cells(iRow, "FQ").value = szTmp
                 End If
                 '次のデータ
-                iColNo = iColNo + 2
+                iRow = iRow + 2
             Next
 
             If bVisible = True Then

@@ -26,9 +26,8 @@ Module ModIsoTohoku
 
         Dim objSheet As Object = Nothing
         Dim szFileName As String = ""
-        Dim iColNo As Integer = 0
+        Dim iRow As Integer = 0
         Dim k As Integer = 0
-        Dim szWork As String = ""
 
         '和暦表示にするために必要
         Dim JpCulture As New System.Globalization.CultureInfo("ja-JP", True)
@@ -40,9 +39,8 @@ Module ModIsoTohoku
             objSheet = objExcel.sheets(szgSheetNameOrg)
             '' オートシェイプを削除
             DeleteAddShape(objSheet)
-            szWork = szgSheetNameOrg
 
-            objSheet = objExcel.sheets(szWork)
+            objSheet = objExcel.sheets(szgSheetNameOrg)
             szTmp = getItemData(szHeaderText, "Kimatubi")
             If szTmp.Length > 0 Then
                 ' CDate throws on text it cannot parse, which ends the run through the generic
@@ -52,9 +50,9 @@ Module ModIsoTohoku
                 objSheet.Cells(5, "D").value = "審査基準日　：　" & JpDate
             End If
 
-            ' iColNo holds a row here. Machines 0, 1 and 2 go to rows 67, 69 and 71, and empty
-            ' items leave template cells as they are.
-            iColNo = 67
+            ' Machines 0, 1 and 2 go to rows 67, 69 and 71, and empty items leave template cells as
+            ' they are.
+            iRow = 67
             For k = 0 To 2
                 Dim szTmp1 = "k" & CStr(k) & "c3"
                 Dim szTmp2 = "k" & CStr(k) & "c4"
@@ -64,30 +62,30 @@ Module ModIsoTohoku
                 szTmp = getItemData(szHeaderText, szTmp1)
                 If szTmp.Length > 0 Then
                     '' 機械名称
-                    objSheet.Cells(iColNo, "W").value = szTmp
+                    objSheet.Cells(iRow, "W").value = szTmp
                 End If
                 szTmp = getItemData(szHeaderText, szTmp2)
                 If szTmp.Length > 0 Then
                     '' 登録番号
-                    objSheet.Cells(iColNo, "BS").value = szTmp
+                    objSheet.Cells(iRow, "BS").value = szTmp
                 End If
                 szTmp = getItemData(szHeaderText, szTmp3)
                 If szTmp.Length > 0 Then
                     '' 台数
-                    objSheet.Cells(iColNo, "DF").value = szTmp
+                    objSheet.Cells(iRow, "DF").value = szTmp
                 End If
                 szTmp = getItemData(szHeaderText, szTmp4)
                 If szTmp.Length > 0 Then
                     '' 登録年月日
-                    objSheet.Cells(iColNo, "EM").value = szTmp
+                    objSheet.Cells(iRow, "EM").value = szTmp
                 End If
                 szTmp = getItemData(szHeaderText, szTmp5)
                 If szTmp.Length > 0 Then
                     '' 取得年月日
-                    objSheet.Cells(iColNo, "FO").value = szTmp
+                    objSheet.Cells(iRow, "FO").value = szTmp
                 End If
                 '次のデータ
-                iColNo = iColNo + 2
+                iRow = iRow + 2
             Next
 
             If bVisible = True Then

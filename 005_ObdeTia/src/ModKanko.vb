@@ -171,8 +171,8 @@ Module ModKanko
 			End Select
 		End If
 		
-		Dim iPActiveEoP As Integer
-		iPActiveEoP = 0
+		Dim iRowShift As Integer
+		iRowShift = 0
 		
 		Try
 			
@@ -202,9 +202,9 @@ Module ModKanko
 			
 			Select Case ModMain.szgTodo
 				Case "広島県"
-					' For 広島県 every row on the form sits one lower, so iPActiveEoP is added to
+					' For 広島県 every row on the form sits one lower, so iRowShift is added to
 					' most row numbers below.
-					iPActiveEoP = 1
+					iRowShift = 1
 			End Select
 			
 			'図形を削除する
@@ -274,29 +274,29 @@ Page_Top:
 				'レポート改良（和暦をスペースなしの文字に変換することで年表記の桁数が増えても表示できるようにする）
 				szData = ModDateCommon.getWarekiNoSpace(szData)
 				If ModExcel.isYukoDate(szData) Then
-					Call SetStrColYearMonth(objWs, szData, 18 + iPActiveEoP, "DE", "DO") '年度開始年月
+					Call SetStrColYearMonth(objWs, szData, 18 + iRowShift, "DE", "DO") '年度開始年月
 				End If
 				
 				szData = ModExcel.getItemData(szgFname, "dtEnd")
 				szData = ModDateCommon.getWarekiNoSpace(szData)
 				If ModExcel.isYukoDate(szData) Then
-					Call SetStrColYearMonth(objWs, szData, 18 + iPActiveEoP, "EE", "EO") '年度終了年月
+					Call SetStrColYearMonth(objWs, szData, 18 + iRowShift, "EE", "EO") '年度終了年月
 				End If
 				
 				szData = ModExcel.getItemData(szgFname, "kankoHeikin")
 				If szData.Length > 0 Then
-					objWs.Cells(18 + iPActiveEoP, "FD") = szData.Substring(0, 1)
+					objWs.Cells(18 + iRowShift, "FD") = szData.Substring(0, 1)
 				End If
 				
 				szData = ModExcel.getItemData(szgFname, "dtStartIzen")
 				szData = ModDateCommon.getWarekiNoSpace(szData)
 				If ModExcel.isYukoDate(szData) Then
-					Call SetStrColYearMonth(objWs, szData, 18 + iPActiveEoP, "AA", "AK") '年度終了年月
+					Call SetStrColYearMonth(objWs, szData, 18 + iRowShift, "AA", "AK") '年度終了年月
 				End If
 				szData = ModExcel.getItemData(szgFname, "dtEndIzen")
 				szData = ModDateCommon.getWarekiNoSpace(szData)
 				If ModExcel.isYukoDate(szData) Then
-					Call SetStrColYearMonth(objWs, szData, 18 + iPActiveEoP, "BA", "BK") '年度終了年月
+					Call SetStrColYearMonth(objWs, szData, 18 + iRowShift, "BA", "BK") '年度終了年月
 				End If
 				
 				szData = ModExcel.getItemData(szgFname, "dtStartPre1")
@@ -348,7 +348,7 @@ Page_Top:
 								szData = dt.ToString("yy年MM月", culture)
 								dt = CDate(szData1)
 								szData1 = dt.ToString("yy年MM月", culture)
-								objWs.Cells(21 + iPActiveEoP, "BA") = szData & "～" & szData1
+								objWs.Cells(21 + iRowShift, "BA") = szData & "～" & szData1
 							End If
 					End Select
 				End If
@@ -398,7 +398,7 @@ Page_Top:
 								szData = dt.ToString("yy年MM月", culture)
 								dt = CDate(szData1)
 								szData1 = dt.ToString("yy年MM月", culture)
-								objWs.Cells(23 + iPActiveEoP, "BA") = szData & "～" & szData1
+								objWs.Cells(23 + iRowShift, "BA") = szData & "～" & szData1
 							End If
 					End Select
 				End If
@@ -440,7 +440,7 @@ Page_Top:
 			' nothing for 関東地方.
 			Select Case szData
 				Case "1"
-					Call drawVE(objWs, "DG" & (84 + iPActiveEoP))
+					Call drawVE(objWs, "DG" & (84 + iRowShift))
 				Case Else
 					Select Case ModMain.szgTodo
 						Case "愛知県"
@@ -490,19 +490,19 @@ Page_Top:
 									' of 4 characters or fewer get a full-width space before 工事.
 									If szData.Length > 20 Then
 										Dim lrowx As Long
-										lrowx = iDataOffset + 5 + iPActiveEoP
+										lrowx = iDataOffset + 5 + iRowShift
 										objWs.Range("B" & CStr(lrowx) & ":U" & CStr(lrowx + 2)).MergeCells = True
 										objWs.Range("B" & CStr(lrowx)).HorizontalAlignment = xlCenter
 										objWs.Cells(lrowx, "B") = szData & "工事"
 										objWs.Range("B" & CStr(lrowx)).WrapText = True
 									Else
 										If szData.Length > 4 Then
-											objWs.Cells(iDataOffset + 7 + iPActiveEoP, "B") = szData & "工事"
+											objWs.Cells(iDataOffset + 7 + iRowShift, "B") = szData & "工事"
 										Else
-											objWs.Cells(iDataOffset + 7 + iPActiveEoP, "B") = szData & "　工事"
+											objWs.Cells(iDataOffset + 7 + iRowShift, "B") = szData & "　工事"
 										End If
 									End If
-									objWs.Cells(iDataOffset + 7 + iPActiveEoP, "B").ShrinkToFit = True
+									objWs.Cells(iDataOffset + 7 + iRowShift, "B").ShrinkToFit = True
 							End Select
 							
 							If ModMain.bgKani Then
@@ -515,7 +515,7 @@ Page_Top:
 							' A code of "" becomes "000". For example, "90" becomes "090", which
 							' is written one digit per cell in K and every 4th column after it.
 							szData = szData.PadLeft(3, "0"c)
-							Call SetStrCol(objWs, szData, "K", iDataOffset + iPActiveEoP, 0, 3, 4)
+							Call SetStrCol(objWs, szData, "K", iDataOffset + iRowShift, 0, 3, 4)
 						End If
 						
 					End If
@@ -535,7 +535,7 @@ Page_Top:
 				' digit lands in its own cell. For example, "12,345" becomes "     12345".
 				szData = szData.Replace(",", "")
 				szData = szData.PadLeft(10, " "c)
-				Call SetStrColKingaku(objWs, szData, "X", iDataOffset + iPActiveEoP) '当年度
+				Call SetStrColKingaku(objWs, szData, "X", iDataOffset + iRowShift) '当年度
 				
 				If ModMain.bgKani Then
 					szData = "k" & CStr(iMei) & "c11"
@@ -545,7 +545,7 @@ Page_Top:
 				szData = ModExcel.getItemData(szgFname, szData)
 				szData = szData.Replace(",", "")
 				szData = szData.PadLeft(10, " "c)
-				Call SetStrColKingaku(objWs, szData, "DB", iDataOffset + iPActiveEoP) '翌年度
+				Call SetStrColKingaku(objWs, szData, "DB", iDataOffset + iRowShift) '翌年度
 				
 				If ModMain.bgKani Then
 					szData = "k" & CStr(iMei) & "c20"
@@ -565,7 +565,7 @@ Page_Top:
 				End If
 				szData = szData.Replace(",", "")
 				szData = szData.PadLeft(10, " "c)
-				Call SetStrColKingaku(objWs, szData, "BM", iDataOffset + iPActiveEoP) '前年度
+				Call SetStrColKingaku(objWs, szData, "BM", iDataOffset + iRowShift) '前年度
 				
 				If ModMain.bgKani Then
 					szData = "k" & CStr(iMei) & "c22"
@@ -575,7 +575,7 @@ Page_Top:
 				szData = ModExcel.getItemData(szgFname, szData)
 				szData = szData.Replace(",", "")
 				szData = szData.PadLeft(10, " "c)
-				Call SetStrColKingaku(objWs, szData, "EQ", iDataOffset + iPActiveEoP) '前々年度
+				Call SetStrColKingaku(objWs, szData, "EQ", iDataOffset + iRowShift) '前々年度
 				
 				'合計,その他は公費をつけない
 				If iDataOffset < 80 Then
@@ -588,7 +588,7 @@ Page_Top:
 						szData = ModExcel.getItemData(szgFname, szData)
 						If szData.Length > 0 Then
 							szData = ModString.dispNum(szData)
-							objWs.Cells(iDataOffset + 4 + iPActiveEoP, "AL") = szData '公費 元請
+							objWs.Cells(iDataOffset + 4 + iRowShift, "AL") = szData '公費 元請
 						End If
 						
 						If ModMain.bgKani Then
@@ -599,7 +599,7 @@ Page_Top:
 						szData = ModExcel.getItemData(szgFname, szData)
 						If szData.Length > 0 Then
 							szData = ModString.dispNum(szData)
-							objWs.Cells(iDataOffset + 6 + iPActiveEoP, "AL") = szData '左記以外 元請
+							objWs.Cells(iDataOffset + 6 + iRowShift, "AL") = szData '左記以外 元請
 						End If
 						
 						If ModMain.bgKani Then
@@ -610,7 +610,7 @@ Page_Top:
 						szData = ModExcel.getItemData(szgFname, szData)
 						If szData.Length > 0 Then
 							szData = ModString.dispNum(szData)
-							objWs.Cells(iDataOffset + 4 + iPActiveEoP, "CA") = szData '公費 前年度
+							objWs.Cells(iDataOffset + 4 + iRowShift, "CA") = szData '公費 前年度
 						End If
 						
 						If ModMain.bgKani Then
@@ -621,7 +621,7 @@ Page_Top:
 						szData = ModExcel.getItemData(szgFname, szData)
 						If szData.Length > 0 Then
 							szData = ModString.dispNum(szData)
-							objWs.Cells(iDataOffset + 6 + iPActiveEoP, "CA") = szData '左記以外 前年度
+							objWs.Cells(iDataOffset + 6 + iRowShift, "CA") = szData '左記以外 前年度
 						End If
 					End If
 				Else
@@ -669,16 +669,16 @@ Exit_Prog:
 	End Sub
 	Private Sub DeleteDaen山形(ByRef sheet As Object)
 		
-		Dim takenz As Object
-		Dim sharz As String
+		Dim objShape As Object
+		Dim szShapeName As String
 		'Shape名の取得
-		sharz = "Oval 10"
+		szShapeName = "Oval 10"
 		
-		For Each takenz In sheet.Shapes
+		For Each objShape In sheet.Shapes
 			
-			If StrComp(takenz.Name, sharz) = 0 Then
+			If StrComp(objShape.Name, szShapeName) = 0 Then
 				
-				takenz.Delete()
+				objShape.Delete()
 				
 			End If
 			
@@ -687,16 +687,16 @@ Exit_Prog:
 	End Sub
 	Private Sub DeleteDaen(ByRef sheet As Object)
 		
-		Dim takenz As Object
-		Dim sharz As String
+		Dim objShape As Object
+		Dim szShapeName As String
 		'Shape名の取得
-		sharz = "円/楕円 1"
+		szShapeName = "円/楕円 1"
 		
-		For Each takenz In sheet.Shapes
+		For Each objShape In sheet.Shapes
 			
-			If StrComp(takenz.Name, sharz) = 0 Then
+			If StrComp(objShape.Name, szShapeName) = 0 Then
 				
-				takenz.Delete()
+				objShape.Delete()
 				
 			End If
 			

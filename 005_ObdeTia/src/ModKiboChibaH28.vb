@@ -54,7 +54,7 @@ Module ModKiboChibaH28
         Dim sheet As Object = Nothing
 
         Dim szItemData As String = ""
-        Dim iColumn As Integer = 0
+        Dim iRow2 As Integer = 0
         Dim iRow As Integer = 0
 
         Dim code As String = ""
@@ -261,7 +261,7 @@ Module ModKiboChibaH28
                 szItemData = getItemData(szFnameSjis, "KNOno0")
                 ' Spaces keep the licence number right-aligned in its six cells, e.g. "1234"
                 ' becomes two spaces followed by 1234.
-                szItemData = szItemData.PadLeft(6, CChar(" "))
+                szItemData = szItemData.PadLeft(6, " "c)
                 Call SetStrCol(sheet, szItemData, "DI", 32, 0, 6, 4)
                 szItemData = getItemData(szFnameSjis, "KNOdate0")
                 Call SetStrColDate(sheet, szItemData, "ES", 32)
@@ -306,7 +306,7 @@ Module ModKiboChibaH28
                         End Select
                     End If
                     szItemData = getItemData(szFnameSjis, "KNOno1")
-                    szItemData = szItemData.PadLeft(6, CChar(" "))
+                    szItemData = szItemData.PadLeft(6, " "c)
                     Call SetStrCol(sheet, szItemData, "DI", 36, 0, 6, 4)
                     szItemData = getItemData(szFnameSjis, "KNOdate1")
                     Call SetStrColDate(sheet, szItemData, "ES", 36)
@@ -328,62 +328,62 @@ Module ModKiboChibaH28
                 ' Commas are removed before padding so each cell gets one digit, e.g. "1,234"
                 ' becomes six spaces followed by 1234.
                 szItemData = szItemData.Replace(",", "")
-                szItemData = szItemData.PadLeft(10, CChar(" "))
+                szItemData = szItemData.PadLeft(10, " "c)
                 Call SetStrColKingaku(sheet, szItemData, "AU", 48)
 
                 szItemData = getItemData(szFnameSjis, "hojin")
                 .Cells(48, "EF") = Left(szItemData, 1)
                 iRow = 51
-                ' The overflow row is passed in iColumn and is three rows below. 商号 text past 20
+                ' The overflow row is passed in iRow2 and is three rows below. 商号 text past 20
                 ' characters continues on row 54, and anything past 40 characters is dropped.
-                iColumn = iRow + 3
+                iRow2 = iRow + 3
                 szItemData = getItemData(szFnameSjis, "corpKana")
                 If bgKani Then
                     szItemData = 商号フリガナを法人種別を取って取得(szItemData)
                 End If
-                SetStrCol(sheet, szItemData, "AU", iRow, iColumn, 20, 7)
+                SetStrCol(sheet, szItemData, "AU", iRow, iRow2, 20, 7)
                 iRow = 57
-                iColumn = iRow + 3
+                iRow2 = iRow + 3
                 szItemData = getItemData(szFnameSjis, "corpName")
                 If bgKani Then
                     szItemData = 商号を略称で取得(szItemData)
                 End If
-                SetStrCol(sheet, szItemData, "AU", iRow, iColumn, 20, 7)
+                SetStrCol(sheet, szItemData, "AU", iRow, iRow2, 20, 7)
 
                 iRow = 63
-                iColumn = 0
+                iRow2 = 0
                 szItemData = getItemData(szFnameSjis, "daiKana")
-                SetStrCol(sheet, szItemData, "AU", iRow, iColumn, 20, 7)
+                SetStrCol(sheet, szItemData, "AU", iRow, iRow2, 20, 7)
 
                 iRow = 66
-                iColumn = 0
+                iRow2 = 0
                 szItemData = getItemData(szFnameSjis, "daiName")
-                SetStrCol(sheet, szItemData, "AU", iRow, iColumn, 10, 7)
+                SetStrCol(sheet, szItemData, "AU", iRow, iRow2, 10, 7)
 
                 iRow = 69
-                iColumn = 0
+                iRow2 = 0
                 szItemData = getItemData(szFnameSjis, "sikucode")
-                SetStrCol(sheet, szItemData, "AU", iRow, iColumn, 5, 4)
+                SetStrCol(sheet, szItemData, "AU", iRow, iRow2, 5, 4)
 
                 iRow = 72
-                iColumn = iRow + 3
+                iRow2 = iRow + 3
                 szItemData = getItemData(szFnameSjis, "adr")
-                SetStrCol(sheet, szItemData, "AU", iRow, iColumn, 20, 7)
+                SetStrCol(sheet, szItemData, "AU", iRow, iRow2, 20, 7)
 
                 iRow = 78
-                iColumn = 0
+                iRow2 = 0
                 szItemData = getItemData(szFnameSjis, "yubin")
-                SetStrCol(sheet, szItemData, "AU", iRow, iColumn, 3, 4)
+                SetStrCol(sheet, szItemData, "AU", iRow, iRow2, 3, 4)
                 ' The first three characters already went to AU. This skips the fourth character,
                 ' so a value in the form 123-4567 puts 4567 under BI. A value shorter than five
                 ' characters leaves BI blank.
                 szItemData = Mid(szItemData, 5)
-                Call SetStrCol(sheet, szItemData, "BI", iRow, iColumn, 4, 4)
+                Call SetStrCol(sheet, szItemData, "BI", iRow, iRow2, 4, 4)
 
                 iRow = 78
-                iColumn = 0
+                iRow2 = 0
                 szItemData = getItemData(szFnameSjis, "tel")
-                SetStrCol(sheet, szItemData, "DF", iRow, iColumn, 13, 4)
+                SetStrCol(sheet, szItemData, "DF", iRow, iRow2, 13, 4)
 
                 '建設業
                 '建設業(0)
@@ -413,7 +413,7 @@ Module ModKiboChibaH28
                 szItemData = szItemData.Replace(",", "")
                 ' An empty value still pads to ten spaces, so the cells are overwritten with
                 ' blanks rather than skipped.
-                szItemData = szItemData.PadLeft(10, CChar(" "))
+                szItemData = szItemData.PadLeft(10, " "c)
                 Call SetStrColKingaku(sheet, szItemData, "AU", 98 + iAdd)
 
                 szItemData = getItemData(szFnameSjis, "jikosihonHeikin")
@@ -428,7 +428,7 @@ Module ModKiboChibaH28
                     szItemData = getItemData(szFnameSjis, "jikosihonKijyun")
                 End If
                 szItemData = szItemData.Replace(",", "")
-                szItemData = szItemData.PadLeft(10, CChar(" "))
+                szItemData = szItemData.PadLeft(10, " "c)
                 Call SetStrCol(sheet, szItemData, "ES", 98 + iAdd, 0, 10, 3)
 
                 If bgKani Then
@@ -437,7 +437,7 @@ Module ModKiboChibaH28
                     szItemData = getItemData(szFnameSjis, "jikosihonPre")
                 End If
                 szItemData = szItemData.Replace(",", "")
-                szItemData = szItemData.PadLeft(10, CChar(" "))
+                szItemData = szItemData.PadLeft(10, " "c)
                 Call SetStrCol(sheet, szItemData, "ES", 102 + iAdd, 0, 10, 3)
 
                 If bgKani Then
@@ -446,30 +446,30 @@ Module ModKiboChibaH28
                     szItemData = getItemData(szFnameSjis, "rieki")
                 End If
                 szItemData = szItemData.Replace(",", "")
-                szItemData = szItemData.PadLeft(10, CChar(" "))
+                szItemData = szItemData.PadLeft(10, " "c)
                 Call SetStrColKingaku(sheet, szItemData, "AU", 108 + iAdd)
 
                 szItemData = getItemData(szFnameSjis, "eigyoRiekiToki")
                 szItemData = szItemData.Replace(",", "")
-                szItemData = szItemData.PadLeft(10, CChar(" "))
+                szItemData = szItemData.PadLeft(10, " "c)
                 Call SetStrCol(sheet, szItemData, "CR", 115 + iAdd, 0, 10, 3)
                 szItemData = getItemData(szFnameSjis, "eigyoRiekiPre")
                 szItemData = szItemData.Replace(",", "")
-                szItemData = szItemData.PadLeft(10, CChar(" "))
+                szItemData = szItemData.PadLeft(10, " "c)
                 Call SetStrCol(sheet, szItemData, "ES", 115 + iAdd, 0, 10, 3)
 
                 szItemData = getItemData(szFnameSjis, "genkaToki")
                 szItemData = szItemData.Replace(",", "")
-                szItemData = szItemData.PadLeft(10, CChar(" "))
+                szItemData = szItemData.PadLeft(10, " "c)
                 Call SetStrCol(sheet, szItemData, "CR", 119 + iAdd, 0, 10, 3)
                 szItemData = getItemData(szFnameSjis, "genkaPre")
                 szItemData = szItemData.Replace(",", "")
-                szItemData = szItemData.PadLeft(10, CChar(" "))
+                szItemData = szItemData.PadLeft(10, " "c)
                 Call SetStrCol(sheet, szItemData, "ES", 119 + iAdd, 0, 10, 3)
 
                 szItemData = getItemData(szFnameSjis, "shokuin")
                 szItemData = szItemData.Replace(",", "")
-                szItemData = szItemData.PadLeft(6, CChar(" "))
+                szItemData = szItemData.PadLeft(6, " "c)
                 Call SetStrColNinzu(sheet, szItemData, "AU", 126 + iAdd)
 
                 szItemData = getItemData(szFnameSjis, "bunsekiNo")

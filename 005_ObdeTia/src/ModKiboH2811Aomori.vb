@@ -64,7 +64,7 @@ Module ModKiboH2811Aomori
         Dim szdata As String = ""
         Dim iYoRow As Integer = 0
         Dim iYoRow2 As Integer = 0
-        Dim szShpName As String = ""
+        Dim szItemName As String = ""
         Dim i As Integer = 0
         Dim szSheetName As String = "様式第二十五号の十一"
 
@@ -78,8 +78,7 @@ Module ModKiboH2811Aomori
 
             ModExcel.DeleteAddShape(sheet)
 
-            Dim tmpsheet As Object = sheet
-            With tmpsheet
+            With sheet
 
                 Dim cInfoCal As New CultureInfo("ja-JP", True)
                 cInfoCal.DateTimeFormat.Calendar = New JapaneseCalendar()
@@ -87,7 +86,7 @@ Module ModKiboH2811Aomori
 
                 '申請年月日
                 szdata = ModExcel.getItemData(szFnameSjis, "date")
-                Dim minus As Integer
+                Dim iRowShift As Integer
                 .Cells(9, "B") = ModDateCommon.getWareki(szdata, 1)
 
                 '申請区分
@@ -388,13 +387,13 @@ Module ModKiboH2811Aomori
                 建設業ExOut(sheet, szFnameSjis, 1, 87)
 
                 ' Offset added to every financial row below; it is 11 for 広島県 and 0 otherwise.
-                minus = 0
+                iRowShift = 0
 
                 Select Case szgTodo
                     Case "広島県"
                         sheet.cells(102, "DG").Value = ModMain.szgCorp
 
-                        minus = 11
+                        iRowShift = 11
                         Exit Select
                     Case "三重県"
                         sheet.cells(92, "DH").Value = ModMain.szgCorp
@@ -403,93 +402,93 @@ Module ModKiboH2811Aomori
 
                 '自己資本額
                 If bgKani Then
-                    szShpName = "P3_自己資本額"
+                    szItemName = "P3_自己資本額"
                 Else
-                    szShpName = "jikosihon"
+                    szItemName = "jikosihon"
                 End If
 
                 ' The key name depends on bgKani; both keys supply the same cell.
-                szdata = ModExcel.getItemData(szFnameSjis, szShpName)
+                szdata = ModExcel.getItemData(szFnameSjis, szItemName)
                 szdata = szdata.Replace(",", "")
                 szdata = szdata.PadLeft(10, " ")
-                SetStrColKingaku(sheet, szdata, "AT", 98 + minus)
+                SetStrColKingaku(sheet, szdata, "AT", 98 + iRowShift)
 
                 '自己資本額平均
                 szdata = ModExcel.getItemData(szFnameSjis, "jikosihonHeikin")
                 If szdata.Length > 0 Then
-                    sheet.cells(98 + minus, "CV").Value = szdata.Substring(0, 1)
+                    sheet.cells(98 + iRowShift, "CV").Value = szdata.Substring(0, 1)
                 End If
 
                 '自己資本額決算期当期
                 If bgKani Then
-                    szShpName = "P1_自己資本当期"
+                    szItemName = "P1_自己資本当期"
                 Else
-                    szShpName = "jikosihonKijyun"
+                    szItemName = "jikosihonKijyun"
                 End If
-                szdata = ModExcel.getItemData(szFnameSjis, szShpName)
+                szdata = ModExcel.getItemData(szFnameSjis, szItemName)
                 szdata = szdata.Replace(",", "")
                 szdata = szdata.PadLeft(10, " ")
                 ' Ten boxes three columns apart, right-aligned by the space padding.
-                SetStrCol(sheet, szdata, "ER", 98 + minus, 0, 10, 3)
+                SetStrCol(sheet, szdata, "ER", 98 + iRowShift, 0, 10, 3)
 
                 '自己資本額決算期前期
                 If bgKani Then
-                    szShpName = "P1_自己資本前期"
+                    szItemName = "P1_自己資本前期"
                 Else
-                    szShpName = "jikosihonPre"
+                    szItemName = "jikosihonPre"
                 End If
 
-                szdata = ModExcel.getItemData(szFnameSjis, szShpName)
+                szdata = ModExcel.getItemData(szFnameSjis, szItemName)
                 szdata = szdata.Replace(",", "")
                 szdata = szdata.PadLeft(10, " ")
-                SetStrCol(sheet, szdata, "ER", 102 + minus, 0, 10, 3)
+                SetStrCol(sheet, szdata, "ER", 102 + iRowShift, 0, 10, 3)
 
                 '利益額
                 If bgKani Then
-                    szShpName = "P3_利益額"
+                    szItemName = "P3_利益額"
                 Else
-                    szShpName = "rieki"
+                    szItemName = "rieki"
                 End If
-                szdata = ModExcel.getItemData(szFnameSjis, szShpName)
+                szdata = ModExcel.getItemData(szFnameSjis, szItemName)
                 szdata = szdata.Replace(",", "")
                 szdata = szdata.PadLeft(10, " ")
-                SetStrColKingaku(sheet, szdata, "AT", 108 + minus)
+                SetStrColKingaku(sheet, szdata, "AT", 108 + iRowShift)
 
                 '経常利益当期
                 szdata = ModExcel.getItemData(szFnameSjis, "eigyoRiekiToki")
                 szdata = szdata.Replace(",", "")
                 szdata = szdata.PadLeft(10, " ")
-                SetStrCol(sheet, szdata, "CQ", 115 + minus, 0, 10, 3)
+                SetStrCol(sheet, szdata, "CQ", 115 + iRowShift, 0, 10, 3)
 
                 '経常利益前期
                 szdata = ModExcel.getItemData(szFnameSjis, "eigyoRiekiPre")
                 szdata = szdata.Replace(",", "")
                 szdata = szdata.PadLeft(10, " ")
-                SetStrCol(sheet, szdata, "ER", 115 + minus, 0, 10, 3)
+                SetStrCol(sheet, szdata, "ER", 115 + iRowShift, 0, 10, 3)
 
                 '減価償却額当期
                 szdata = ModExcel.getItemData(szFnameSjis, "genkaToki")
                 szdata = szdata.Replace(",", "")
                 szdata = szdata.PadLeft(10, " ")
-                SetStrCol(sheet, szdata, "CQ", 119 + minus, 0, 10, 3)
+                SetStrCol(sheet, szdata, "CQ", 119 + iRowShift, 0, 10, 3)
 
                 '減価償却額前期
                 szdata = ModExcel.getItemData(szFnameSjis, "genkaPre")
                 szdata = szdata.Replace(",", "")
                 szdata = szdata.PadLeft(10, " ")
-                SetStrCol(sheet, szdata, "ER", 119 + minus, 0, 10, 3)
+                SetStrCol(sheet, szdata, "ER", 119 + iRowShift, 0, 10, 3)
 
                 '技術職員数
                 szdata = ModExcel.getItemData(szFnameSjis, "shokuin")
                 szdata = szdata.Replace(",", "")
                 szdata = szdata.PadLeft(6, " ")
-                SetStrColNinzu(sheet, szdata, "AT", 126 + minus)
+                SetStrColNinzu(sheet, szdata, "AT", 126 + iRowShift)
 
                 '分析番号
                 szdata = ModExcel.getItemData(szFnameSjis, "bunsekiNo")
                 szdata = szdata.Replace(",", "")
                 szdata = szdata.PadLeft(6, "0")
-                SetStrCol(sheet, szdata, "AT", 132 + minus, 0, 6, 4)
+                SetStrCol(sheet, szdata, "AT", 132 + iRowShift, 0, 6, 4)
 
                 '分析機関(発注機関)名(ここは２行)
                 szdata = ModExcel.getItemData(szFnameSjis, "bunsekiName")
@@ -497,9 +496,9 @@ Module ModKiboH2811Aomori
                     Case Else
                         ' Merged across two rows so the name can wrap; the value goes into the
                         ' top-left cell CG.
-                        .range("CG" + CStr(132 + minus) + ":GB" + CStr(133 + minus)).Merge()
+                        .range("CG" + CStr(132 + iRowShift) + ":GB" + CStr(133 + iRowShift)).Merge()
                 End Select
-                .cells(132 + minus, "CG").Value = szdata
+                .cells(132 + iRowShift, "CG").Value = szdata
 
                 '通知番号
                 szdata = ModExcel.getItemData(szFnameSjis, "tuchiNo")
@@ -509,7 +508,7 @@ Module ModKiboH2811Aomori
                         ' there; keep this assignment ahead of that use.
                         i = 151
                         If szdata.Length > 0 Then
-                            .cells(i + minus, "A").Value = "第　" & szdata & "　号"
+                            .cells(i + iRowShift, "A").Value = "第　" & szdata & "　号"
                         End If
                 End Select
 
@@ -518,21 +517,21 @@ Module ModKiboH2811Aomori
 
                 ' An invalid date leaves the date cell blank.
                 If ModExcel.isYukoDate(szdata) Then
-                    .cells(i + minus, "CP").Value = ModDateCommon.getWareki(szdata, 1)
+                    .cells(i + iRowShift, "CP").Value = ModDateCommon.getWareki(szdata, 1)
                 End If
 
                 '最新の審 ※審査時点の日付
                 szdata = ModExcel.getItemData(szFnameSjis, "saisin")
-                .range("A" + CStr(153 + minus) + ":CO" + CStr(157 + minus)).Merge()
+                .range("A" + CStr(153 + iRowShift) + ":CO" + CStr(157 + iRowShift)).Merge()
                 ' "<br>" in the saved text becomes a line break inside the merged cell.
-                .cells(153 + minus, "A").Value = szdata.Replace("<br>", vbNewLine)
-                .range("A" + CStr(153 + minus)).HorizontalAlignment = xlCenter
+                .cells(153 + iRowShift, "A").Value = szdata.Replace("<br>", vbNewLine)
+                .range("A" + CStr(153 + iRowShift)).HorizontalAlignment = xlCenter
 
                 '最新の審査欄参考日付
                 szdata = ModExcel.getItemData(szFnameSjis, "saisinRiyu")
-                .range("CP" + CStr(153 + minus) + ":GD" + CStr(157 + minus)).Merge()
-                .cells(153 + minus, "CP").Value = szdata.Replace("<br>", vbNewLine)
-                .range("CP" + CStr(153 + minus)).HorizontalAlignment = xlCenter
+                .range("CP" + CStr(153 + iRowShift) + ":GD" + CStr(157 + iRowShift)).Merge()
+                .cells(153 + iRowShift, "CP").Value = szdata.Replace("<br>", vbNewLine)
+                .range("CP" + CStr(153 + iRowShift)).HorizontalAlignment = xlCenter
 
                 ' The only difference is the FAX cell: Aomori uses V174, the others Y172.
                 Select Case szgTodo

@@ -84,7 +84,7 @@ Module ModKiboH2811Hokkaido
                 Dim culti As New CultureInfo("ja-JP", True)
                 culti.DateTimeFormat.Calendar = New JapaneseCalendar
                 Dim dt1 As Date = Now()
-                Dim iReti As Integer
+                Dim iRowShift As Integer
                 Select Case szgTodo
                     Case "神奈川県"
                         ' Removes the connector shapes that the Kanagawa template carries under
@@ -352,13 +352,13 @@ Label_KANI_SKIP:
                 建設業ExOut(sheet, szFsrc, 0, 83)
                 建設業ExOut(sheet, szFsrc, 1, 86)
 
-                ' Every row from 98 onward adds iReti, so only Hiroshima's values land 11 rows
+                ' Every row from 98 onward adds iRowShift, so only Hiroshima's values land 11 rows
                 ' lower. All other prefectures use 0.
-                iReti = 0
+                iRowShift = 0
                 Select Case szgTodo
                     Case "広島県"
                         .cells(98 + 4, "DG").Value = szgCorp
-                        iReti = 11
+                        iRowShift = 11
                     Case "三重県"
                         .cells(92, "DH").Value = szgCorp
                 End Select
@@ -371,11 +371,11 @@ Label_KANI_SKIP:
                 szFvalue = getItemData(szFsrc, szFieldName)
                 szFvalue = szFvalue.Replace(",", "")
                 szFvalue = szFvalue.PadLeft(10, " ")
-                SetStrColKingaku(sheet, szFvalue, "AT", 98 + iReti)
+                SetStrColKingaku(sheet, szFvalue, "AT", 98 + iRowShift)
 
                 szFvalue = getItemData(szFsrc, "jikosihonHeikin")
                 If szFvalue.Length > 0 Then
-                    .cells(98 + iReti, "CV").Value = szFvalue.Substring(0, 1)
+                    .cells(98 + iRowShift, "CV").Value = szFvalue.Substring(0, 1)
                 End If
 
                 If bgKani Then
@@ -386,9 +386,9 @@ Label_KANI_SKIP:
                 szFvalue = getItemData(szFsrc, szFieldName)
                 szFvalue = szFvalue.Replace(",", "")
                 szFvalue = szFvalue.PadLeft(10, " ")
-                ' The current period goes in row 98+iReti and the previous period four rows below
+                ' The current period goes in row 98+iRowShift and the previous period four rows below
                 ' it, each as 10 boxes 3 columns apart.
-                SetStrCol(sheet, szFvalue, "ER", 98 + iReti, 0, 10, 3)
+                SetStrCol(sheet, szFvalue, "ER", 98 + iRowShift, 0, 10, 3)
                 If bgKani Then
                     szFieldName = "P1_自己資本前期"
                 Else
@@ -397,7 +397,7 @@ Label_KANI_SKIP:
                 szFvalue = getItemData(szFsrc, szFieldName)
                 szFvalue = szFvalue.Replace(",", "")
                 szFvalue = szFvalue.PadLeft(10, " ")
-                SetStrCol(sheet, szFvalue, "ER", 98 + 4 + iReti, 0, 10, 3)
+                SetStrCol(sheet, szFvalue, "ER", 98 + 4 + iRowShift, 0, 10, 3)
 
                 If bgKani Then
                     szFieldName = "P3_利益額"
@@ -407,36 +407,36 @@ Label_KANI_SKIP:
                 szFvalue = getItemData(szFsrc, szFieldName)
                 szFvalue = szFvalue.Replace(",", "")
                 szFvalue = szFvalue.PadLeft(10, " ")
-                SetStrColKingaku(sheet, szFvalue, "AT", 108 + iReti)
+                SetStrColKingaku(sheet, szFvalue, "AT", 108 + iRowShift)
 
                 szFvalue = getItemData(szFsrc, "eigyoRiekiToki")
                 szFvalue = szFvalue.Replace(",", "")
                 szFvalue = szFvalue.PadLeft(10, " ")
                 ' Current-period figures start at CQ and previous-period figures at ER on the same
                 ' row.
-                SetStrCol(sheet, szFvalue, "CQ", 108 + 7 + iReti, 0, 10, 3)
+                SetStrCol(sheet, szFvalue, "CQ", 108 + 7 + iRowShift, 0, 10, 3)
                 szFvalue = getItemData(szFsrc, "eigyoRiekiPre")
                 szFvalue = szFvalue.Replace(",", "")
                 szFvalue = szFvalue.PadLeft(10, " ")
-                SetStrCol(sheet, szFvalue, "ER", 108 + 7 + iReti, 0, 10, 3)
+                SetStrCol(sheet, szFvalue, "ER", 108 + 7 + iRowShift, 0, 10, 3)
                 szFvalue = getItemData(szFsrc, "genkaToki")
                 szFvalue = szFvalue.Replace(",", "")
                 szFvalue = szFvalue.PadLeft(10, " ")
-                SetStrCol(sheet, szFvalue, "CQ", 108 + 11 + iReti, 0, 10, 3)
+                SetStrCol(sheet, szFvalue, "CQ", 108 + 11 + iRowShift, 0, 10, 3)
                 szFvalue = getItemData(szFsrc, "genkaPre")
                 szFvalue = szFvalue.Replace(",", "")
                 szFvalue = szFvalue.PadLeft(10, " ")
-                SetStrCol(sheet, szFvalue, "ER", 108 + 11 + iReti, 0, 10, 3)
+                SetStrCol(sheet, szFvalue, "ER", 108 + 11 + iRowShift, 0, 10, 3)
 
                 szFvalue = getItemData(szFsrc, "shokuin")
                 szFvalue = szFvalue.Replace(",", "")
                 szFvalue = szFvalue.PadLeft(6, " ")
-                SetStrColNinzu(sheet, szFvalue, "AT", 108 + 18 + iReti)
+                SetStrColNinzu(sheet, szFvalue, "AT", 108 + 18 + iRowShift)
 
                 szFvalue = getItemData(szFsrc, "bunsekiNo")
                 szFvalue = szFvalue.Replace(",", "")
                 szFvalue = szFvalue.PadLeft(6, "0")
-                SetStrCol(sheet, szFvalue, "AT", 108 + 24 + iReti, 0, 6, 4)
+                SetStrCol(sheet, szFvalue, "AT", 108 + 24 + iRowShift, 0, 6, 4)
                 szFvalue = getItemData(szFsrc, "bunsekiName")
                 Select Case szgTodo
                     Case "愛知県"
@@ -446,8 +446,8 @@ Label_KANI_SKIP:
                     Case Else
                         ' The two-row range is merged before the value is written, so a long name
                         ' spans both rows.
-                        .range("CG" & (108 + 24 + iReti) & ":GB" & (108 + 25 + iReti)).Merge()
-                        .cells(108 + 24 + iReti, "CG").Value = szFvalue
+                        .range("CG" & (108 + 24 + iRowShift) & ":GB" & (108 + 25 + iRowShift)).Merge()
+                        .cells(108 + 24 + iRowShift, "CG").Value = szFvalue
                 End Select
 
 
@@ -456,22 +456,22 @@ Label_KANI_SKIP:
                     Case Else
                         iTuchiRow = 151  '通知番号
                         If szFvalue.Length > 0 Then
-                            .cells(iTuchiRow + 0 + iReti, "A").Value = "第　" & szFvalue & "　号"
+                            .cells(iTuchiRow + 0 + iRowShift, "A").Value = "第　" & szFvalue & "　号"
                         End If
                         szFvalue = getItemData(szFsrc, "tuchiDate")
                         If isYukoDate(szFvalue) Then
-                            .cells(iTuchiRow + 0 + iReti, "CP").Value = szFvalue
+                            .cells(iTuchiRow + 0 + iRowShift, "CP").Value = szFvalue
                         End If
                         szFvalue = getItemData(szFsrc, "saisin")
                         ' Each area is merged before writing. <br> becomes a line break.
-                        .range("A" & (153 + iReti) & ":CO" & (157 + iReti)).Merge()
-                        .cells(153 + iReti, "A").Value = szFvalue.Replace("<br>", vbNewLine)
-                        .range("A" & (153 + iReti)).HorizontalAlignment = xlCenter
+                        .range("A" & (153 + iRowShift) & ":CO" & (157 + iRowShift)).Merge()
+                        .cells(153 + iRowShift, "A").Value = szFvalue.Replace("<br>", vbNewLine)
+                        .range("A" & (153 + iRowShift)).HorizontalAlignment = xlCenter
 
                         szFvalue = getItemData(szFsrc, "saisinRiyu")
-                        .range("CP" & (153 + iReti) & ":GD" & (157 + iReti)).Merge()
-                        .cells(153 + iReti, "CP").Value = szFvalue.Replace("<br>", vbNewLine)
-                        .range("CP" & (153 + iReti)).HorizontalAlignment = xlCenter
+                        .range("CP" & (153 + iRowShift) & ":GD" & (157 + iRowShift)).Merge()
+                        .cells(153 + iRowShift, "CP").Value = szFvalue.Replace("<br>", vbNewLine)
+                        .range("CP" & (153 + iRowShift)).HorizontalAlignment = xlCenter
                 End Select
 
 
@@ -562,13 +562,13 @@ Label_KANI_SKIP:
     Private Sub 建設業ExOut(ByRef sheet As Object, ByVal szFnameSjis As String, ByVal row As Integer, ByVal exRow As Integer)
         Dim i As Integer = 0
         Dim szFvalue As String = ""
-        Dim szVerArr As String = ""
+        Dim szItemName As String = ""
         Dim szCol As String = ""
         Dim szColStart As String = "AT"
         With sheet
             For i = 0 To 28
-                szVerArr = "r" & Trim(row) & "c" & Trim(i)
-                szFvalue = getItemData(szFnameSjis, szVerArr)
+                szItemName = "r" & Trim(row) & "c" & Trim(i)
+                szFvalue = getItemData(szFnameSjis, szItemName)
                 szCol = GetSzCol(szColStart, i * 4)
                 If szFvalue.Length > 0 Then
                     .cells(exRow, szCol).Value = szFvalue.Substring(0, 1)
@@ -647,7 +647,7 @@ Label_KANI_SKIP:
     ''' </summary>
     Private Sub SetStrColDate審査基準日(ByRef sheet As Object, ByVal szStr As String, ByVal iRow As Long)
         '"R6年08月06日"
-        Dim holi As Integer = 0
+        Dim iPos As Integer = 0
         Dim szNen As String = ""
         Dim szTuki As String = ""
         Dim szHi As String = ""
@@ -661,24 +661,24 @@ Label_KANI_SKIP:
         szStr = szStr.Replace("平成", "")
         szStr = szStr.Replace("令和", "")
         szStr = Trim(szStr)
-        holi = InStr(szStr, "年")
-        If holi > 0 Then
-            szNen = szStr.Substring(0, holi - 1)
+        iPos = InStr(szStr, "年")
+        If iPos > 0 Then
+            szNen = szStr.Substring(0, iPos - 1)
             szNen = Trim(szNen)
             szNen = szNen.PadLeft(2, "0")
-            szStr = szStr.Substring(holi)
+            szStr = szStr.Substring(iPos)
         End If
-        holi = InStr(szStr, "月")
-        If holi > 0 Then
-            szTuki = szStr.Substring(0, holi - 1)
+        iPos = InStr(szStr, "月")
+        If iPos > 0 Then
+            szTuki = szStr.Substring(0, iPos - 1)
             szTuki = szTuki.PadLeft(2, "0")
-            szStr = szStr.Substring(holi)
+            szStr = szStr.Substring(iPos)
         End If
-        holi = InStr(szStr, "日")
-        If holi > 0 Then
-            szHi = szStr.Substring(0, holi - 1)
+        iPos = InStr(szStr, "日")
+        If iPos > 0 Then
+            szHi = szStr.Substring(0, iPos - 1)
             szHi = szHi.PadLeft(2, "0")
-            szStr = szStr.Substring(holi)
+            szStr = szStr.Substring(iPos)
         End If
         SetStrCol(sheet, szNen, "BA", iRow, 0, 2, 4)
         SetStrCol(sheet, szTuki, "BL", iRow, 0, 2, 4)
@@ -689,7 +689,7 @@ Label_KANI_SKIP:
     ''' </summary>
     Private Sub SetStrColDate(ByRef sheet As Object, ByVal szStr As String, ByVal szCol As String, ByVal iRow As Long)
         '"R6年08月06日"
-        Dim holi As Integer = 0
+        Dim iPos As Integer = 0
         Dim szNen As String = ""
         Dim szTuki As String = ""
         Dim szHi As String = ""
@@ -703,24 +703,24 @@ Label_KANI_SKIP:
         szStr = szStr.Replace("平成", "")
         szStr = szStr.Replace("令和", "")
         szStr = Trim(szStr)
-        holi = InStr(szStr, "年")
-        If holi > 0 Then
-            szNen = szStr.Substring(0, holi - 1)
+        iPos = InStr(szStr, "年")
+        If iPos > 0 Then
+            szNen = szStr.Substring(0, iPos - 1)
             szNen = Trim(szNen)
             szNen = szNen.PadLeft(2, "0")
-            szStr = szStr.Substring(holi)
+            szStr = szStr.Substring(iPos)
         End If
-        holi = InStr(szStr, "月")
-        If holi > 0 Then
-            szTuki = szStr.Substring(0, holi - 1)
+        iPos = InStr(szStr, "月")
+        If iPos > 0 Then
+            szTuki = szStr.Substring(0, iPos - 1)
             szTuki = szTuki.PadLeft(2, "0")
-            szStr = szStr.Substring(holi)
+            szStr = szStr.Substring(iPos)
         End If
-        holi = InStr(szStr, "日")
-        If holi > 0 Then
-            szHi = szStr.Substring(0, holi - 1)
+        iPos = InStr(szStr, "日")
+        If iPos > 0 Then
+            szHi = szStr.Substring(0, iPos - 1)
             szHi = szHi.PadLeft(2, "0")
-            szStr = szStr.Substring(holi)
+            szStr = szStr.Substring(iPos)
         End If
         SetStrCol(sheet, szNen, "ER", iRow, 0, 2, 4)
         SetStrCol(sheet, szTuki, "FC", iRow, 0, 2, 4)

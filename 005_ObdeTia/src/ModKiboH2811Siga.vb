@@ -54,7 +54,7 @@ Module ModKiboH2811Siga
     ''' </summary>
     Sub FenvovexKeieiKiboH2811SigaExOut(ByRef objExcel As Object, ByVal bVisible As Boolean)
         Dim szFnameSjisTmp As String = GetTmpFolder()
-        Dim szCorpSikucode As String
+        Dim szItemName As String
         Dim szItemData As String
 
         AppendBackslash(szFnameSjisTmp)
@@ -376,16 +376,16 @@ Module ModKiboH2811Siga
                 Call 建設業ExOut(objSheet, szFnameSjisTmp, 0, 84)   '84行目にstr表記
                 Call 建設業ExOut(objSheet, szFnameSjisTmp, 1, 87)   '87行目にstr表記
 
-                Dim iKogoshaNum As Integer = 0
+                Dim iRowShift As Integer = 0
 
                 'ここで行がバラバラの場合ファンクション分けを行う必要がある
                 Select Case szgTodo
                     Case "広島県"
                         .cells(102, "DG").Value = szgCorp
                         ' Hiroshima's form has 11 extra rows, so every financial and notice row
-                        ' from 99 to 159 below is shifted by iKogoshaNum. The contact rows 170 and
+                        ' from 99 to 159 below is shifted by iRowShift. The contact rows 170 and
                         ' 172, and the Aichi and Nara rows for bunsekiName, are not shifted.
-                        iKogoshaNum = 11
+                        iRowShift = 11
                     Case "三重県"
                         .cells(93, "DH").Value = szgCorp
                 End Select
@@ -393,79 +393,79 @@ Module ModKiboH2811Siga
                 ' In the bgKani mode, the financial figures are read from the P-prefixed keys
                 ' instead of the normal ones. The boxes they go into are the same.
                 If bgKani Then
-                    szCorpSikucode = "P3_自己資本額"
+                    szItemName = "P3_自己資本額"
                 Else
-                    szCorpSikucode = "jikosihon"
+                    szItemName = "jikosihon"
                 End If
 
-                szItemData = ModExcel.getItemData(szFnameSjisTmp, szCorpSikucode)
+                szItemData = ModExcel.getItemData(szFnameSjisTmp, szItemName)
                 szItemData = szItemData.Replace(",", "")
                 szItemData = szItemData.PadLeft(10, " ")
-                Call SetStrColKingaku(objSheet, szItemData, "AU", 99 + iKogoshaNum)
+                Call SetStrColKingaku(objSheet, szItemData, "AU", 99 + iRowShift)
 
                 szItemData = ModExcel.getItemData(szFnameSjisTmp, "jikosihonHeikin")
                 If szItemData.Length > 0 Then
-                    .cells(99 + iKogoshaNum, "CW").Value = szItemData.Substring(0, 1)
+                    .cells(99 + iRowShift, "CW").Value = szItemData.Substring(0, 1)
                 End If
 
 
                 If bgKani Then
-                    szCorpSikucode = "P1_自己資本当期"
+                    szItemName = "P1_自己資本当期"
                 Else
-                    szCorpSikucode = "jikosihonKijyun"
+                    szItemName = "jikosihonKijyun"
                 End If
 
-                szItemData = ModExcel.getItemData(szFnameSjisTmp, szCorpSikucode)
+                szItemData = ModExcel.getItemData(szFnameSjisTmp, szItemName)
                 szItemData = szItemData.Replace(",", "")
                 szItemData = szItemData.PadLeft(10, " ")
-                Call SetStrCol(objSheet, szItemData, "ES", 99 + iKogoshaNum, 0, 10, 3)
+                Call SetStrCol(objSheet, szItemData, "ES", 99 + iRowShift, 0, 10, 3)
 
                 If bgKani Then
-                    szCorpSikucode = "P1_自己資本前期"
+                    szItemName = "P1_自己資本前期"
                 Else
-                    szCorpSikucode = "jikosihonPre"
+                    szItemName = "jikosihonPre"
                 End If
 
-                szItemData = ModExcel.getItemData(szFnameSjisTmp, szCorpSikucode)
+                szItemData = ModExcel.getItemData(szFnameSjisTmp, szItemName)
                 szItemData = szItemData.Replace(",", "")
                 szItemData = szItemData.PadLeft(10, " ")
-                Call SetStrCol(objSheet, szItemData, "ES", 103 + iKogoshaNum, 0, 10, 3)
+                Call SetStrCol(objSheet, szItemData, "ES", 103 + iRowShift, 0, 10, 3)
 
                 If bgKani Then
-                    szCorpSikucode = "P3_利益額"
+                    szItemName = "P3_利益額"
                 Else
-                    szCorpSikucode = "rieki"
+                    szItemName = "rieki"
                 End If
 
-                szItemData = ModExcel.getItemData(szFnameSjisTmp, szCorpSikucode)
+                szItemData = ModExcel.getItemData(szFnameSjisTmp, szItemName)
                 szItemData = szItemData.Replace(",", "")
                 szItemData = szItemData.PadLeft(10, " ")
-                Call SetStrColKingaku(objSheet, szItemData, "AU", 109 + iKogoshaNum)
+                Call SetStrColKingaku(objSheet, szItemData, "AU", 109 + iRowShift)
                 szItemData = ModExcel.getItemData(szFnameSjisTmp, "eigyoRiekiToki")
                 szItemData = szItemData.Replace(",", "")
                 szItemData = szItemData.PadLeft(10, " ")
-                Call SetStrCol(objSheet, szItemData, "CR", 116 + iKogoshaNum, 0, 10, 3)
+                Call SetStrCol(objSheet, szItemData, "CR", 116 + iRowShift, 0, 10, 3)
                 szItemData = ModExcel.getItemData(szFnameSjisTmp, "eigyoRiekiPre")
                 szItemData = szItemData.Replace(",", "")
                 szItemData = szItemData.PadLeft(10, " ")
-                Call SetStrCol(objSheet, szItemData, "ES", 116 + iKogoshaNum, 0, 10, 3)
+                Call SetStrCol(objSheet, szItemData, "ES", 116 + iRowShift, 0, 10, 3)
                 szItemData = ModExcel.getItemData(szFnameSjisTmp, "genkaToki")
                 szItemData = szItemData.Replace(",", "")
                 szItemData = szItemData.PadLeft(10, " ")
-                Call SetStrCol(objSheet, szItemData, "CR", 120 + iKogoshaNum, 0, 10, 3)
+                Call SetStrCol(objSheet, szItemData, "CR", 120 + iRowShift, 0, 10, 3)
                 szItemData = ModExcel.getItemData(szFnameSjisTmp, "genkaPre")
                 szItemData = szItemData.Replace(",", "")
                 szItemData = szItemData.PadLeft(10, " ")
-                Call SetStrCol(objSheet, szItemData, "ES", 120 + iKogoshaNum, 0, 10, 3)
+                Call SetStrCol(objSheet, szItemData, "ES", 120 + iRowShift, 0, 10, 3)
                 szItemData = ModExcel.getItemData(szFnameSjisTmp, "shokuin")
                 szItemData = szItemData.Replace(",", "")
                 szItemData = szItemData.PadLeft(6, " ")
-                Call SetStrColNinzu(objSheet, szItemData, "AU", 127 + iKogoshaNum)
+                Call SetStrColNinzu(objSheet, szItemData, "AU", 127 + iRowShift)
 
                 szItemData = ModExcel.getItemData(szFnameSjisTmp, "bunsekiNo")
                 szItemData = szItemData.Replace(",", "")
                 szItemData = szItemData.PadLeft(6, "0")
-                Call SetStrCol(objSheet, szItemData, "AU", 133 + iKogoshaNum, 0, 6, 4)
+                Call SetStrCol(objSheet, szItemData, "AU", 133 + iRowShift, 0, 6, 4)
 
                 szItemData = ModExcel.getItemData(szFnameSjisTmp, "bunsekiName")
 
@@ -483,9 +483,9 @@ Module ModKiboH2811Siga
 
                         ' Merging first lets the long name span columns CG to GB over two rows.
                         ' The value is written into the top-left cell of the merged area.
-                        .range("CG" & CStr(133 + iKogoshaNum) & ":GB" & CStr(134 + iKogoshaNum)).Merge()
+                        .range("CG" & CStr(133 + iRowShift) & ":GB" & CStr(134 + iRowShift)).Merge()
 
-                        .cells(133 + iKogoshaNum, "CG").Value = szItemData
+                        .cells(133 + iRowShift, "CG").Value = szItemData
 
 
                 End Select
@@ -500,28 +500,28 @@ Module ModKiboH2811Siga
                 End Select
 
                 If szItemData.Length > 0 Then
-                    .cells(iWork + iKogoshaNum, "B").Value() = "第　" & szItemData & "　号"
+                    .cells(iWork + iRowShift, "B").Value() = "第　" & szItemData & "　号"
                 End If
 
                 szItemData = ModExcel.getItemData(szFnameSjisTmp, "tuchiDate")
                 ' The notice date is written only when isYukoDate accepts it. The notice number
                 ' above is written only when it is not empty, wrapped as 第 … 号.
                 If isYukoDate(szItemData) Then
-                    .cells(iWork + iKogoshaNum, "CQ").Value() = szItemData
+                    .cells(iWork + iRowShift, "CQ").Value() = szItemData
                 End If
                 szItemData = ModExcel.getItemData(szFnameSjisTmp, "saisin")
 
                 ' <br> markers from the data file become line breaks inside the five-row merged
                 ' block.
-                .range("B" & CStr(155 + iKogoshaNum) & ":CP" & CStr(159 + iKogoshaNum)).Merge()
-                .cells(155 + iKogoshaNum, "B").Value = szItemData.Replace("<br>", vbNewLine)   '改行
-                .range("B" & CStr(155 + iKogoshaNum)).HorizontalAlignment = xlCenter '中央
+                .range("B" & CStr(155 + iRowShift) & ":CP" & CStr(159 + iRowShift)).Merge()
+                .cells(155 + iRowShift, "B").Value = szItemData.Replace("<br>", vbNewLine)   '改行
+                .range("B" & CStr(155 + iRowShift)).HorizontalAlignment = xlCenter '中央
 
                 szItemData = ModExcel.getItemData(szFnameSjisTmp, "saisinRiyu")
 
-                .range("CQ" & CStr(155 + iKogoshaNum) & ":GE" & CStr(159 + iKogoshaNum)).Merge()
-                .cells(155 + iKogoshaNum, "CQ").Value = szItemData.Replace("<br>", vbNewLine)   '改行
-                .range("CQ" & CStr(155 + iKogoshaNum)).HorizontalAlignment = xlCenter '中央
+                .range("CQ" & CStr(155 + iRowShift) & ":GE" & CStr(159 + iRowShift)).Merge()
+                .cells(155 + iRowShift, "CQ").Value = szItemData.Replace("<br>", vbNewLine)   '改行
+                .range("CQ" & CStr(155 + iRowShift)).HorizontalAlignment = xlCenter '中央
 
                 Select Case szgTodo
 

@@ -67,7 +67,7 @@ Module ModKiboH2811Tokushima
         Dim szText As String = ""
         Dim iRow As Integer = 0   '行数（デフォルトは国交省：今見出し)
 
-        Dim KNOicirank123 As String = ""
+        Dim szItemName As String = ""
 
         Dim iGyo As Integer = 0
 
@@ -388,11 +388,11 @@ Module ModKiboH2811Tokushima
                 End Select
 
                 If bgKani Then
-                    KNOicirank123 = "P3_自己資本額"
+                    szItemName = "P3_自己資本額"
                 Else
-                    KNOicirank123 = "jikosihon"
+                    szItemName = "jikosihon"
                 End If
-                szText = getItemData(szFnameSjis, KNOicirank123)
+                szText = getItemData(szFnameSjis, szItemName)
                 szText = szText.Replace(",", "")
                 ' Commas are removed and the value is right-aligned in ten characters. For example
                 ' "1,234" becomes six spaces followed by "1234".
@@ -407,11 +407,11 @@ Module ModKiboH2811Tokushima
                 End If
 
                 If bgKani Then
-                    KNOicirank123 = "P1_自己資本当期"
+                    szItemName = "P1_自己資本当期"
                 Else
-                    KNOicirank123 = "jikosihonKijyun"
+                    szItemName = "jikosihonKijyun"
                 End If
-                szText = getItemData(szFnameSjis, KNOicirank123)
+                szText = getItemData(szFnameSjis, szItemName)
                 szText = szText.Replace(",", "")
                 szText = szText.PadLeft(10, " ")
                 ' This is ten single-character cells three columns apart, unlike the wider amount
@@ -419,21 +419,21 @@ Module ModKiboH2811Tokushima
                 Call SetStrCol(sheet, szText, "ER", 99 + k, 0, 10, 3)
 
                 If bgKani Then
-                    KNOicirank123 = "P1_自己資本前期"
+                    szItemName = "P1_自己資本前期"
                 Else
-                    KNOicirank123 = "jikosihonPre"
+                    szItemName = "jikosihonPre"
                 End If
-                szText = getItemData(szFnameSjis, KNOicirank123)
+                szText = getItemData(szFnameSjis, szItemName)
                 szText = szText.Replace(",", "")
                 szText = szText.PadLeft(10, " ")
                 Call SetStrCol(sheet, szText, "ER", 103 + k, 0, 10, 3)
 
                 If bgKani Then
-                    KNOicirank123 = "P3_利益額"
+                    szItemName = "P3_利益額"
                 Else
-                    KNOicirank123 = "rieki"
+                    szItemName = "rieki"
                 End If
-                szText = getItemData(szFnameSjis, KNOicirank123)
+                szText = getItemData(szFnameSjis, szItemName)
                 szText = szText.Replace(",", "")
                 szText = szText.PadLeft(10, " ")
                 Call SetStrColKingaku(sheet, szText, "AT", 109 + k)
@@ -579,13 +579,13 @@ Module ModKiboH2811Tokushima
         Dim szData As String = ""
         Dim szItem As String = ""
         Dim szCol As String = ""
-        Dim sheet26nokibou As String = "AT"
+        Dim szStartCol As String = "AT"
 
         With sheet
             For col = 0 To 28
                 szItem = "r" & Trim(row) & "c" & Trim(col)
                 szData = getItemData(szFnameSjis, szItem)
-                szCol = GetSzCol(sheet26nokibou, col * 4)
+                szCol = GetSzCol(szStartCol, col * 4)
                 If szData.Length > 0 Then
                     .cells(exRow, szCol).Value = szData.Substring(0, 1)
                 End If

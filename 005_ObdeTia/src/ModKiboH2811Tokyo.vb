@@ -71,37 +71,37 @@ Module ModKiboH2811Tokyo
         Dim jRow As Integer = 0
         Dim szKey As String = ""
         Dim kRow As Integer = 0
-        Dim shCode As String = "様式第二十五号の十一"
+        Dim szSheetName As String = "様式第二十五号の十一"
         ' The value must equal the template's sheet name character for character;
-        ' objExcel.sheets(shCode) fails on any mismatch. The 中部地方 name ends in a full-width space
+        ' objExcel.sheets(szSheetName) fails on any mismatch. The 中部地方 name ends in a full-width space
         ' that has to stay.
         Select Case szgTodo
             Case "国交省", "近畿地方", "四国地方", "北海道", "山形県"
-                shCode = "経審申請書"
+                szSheetName = "経審申請書"
             Case "福島県", "新潟県", "石川県", "長野県", "兵庫県"
-                shCode = "経審申請書"
+                szSheetName = "経審申請書"
             Case "徳島県", "香川県", "長崎県"
-                shCode = "経審申請書"
+                szSheetName = "経審申請書"
             Case "中部地方"
-                shCode = "経審申請書（新）　"
+                szSheetName = "経審申請書（新）　"
             Case "宮城県"
-                shCode = "経審申請書★"
+                szSheetName = "経審申請書★"
             Case "茨城県"
-                shCode = "経審申請書(H28.6.1～)"
+                szSheetName = "経審申請書(H28.6.1～)"
             Case "静岡県"
-                shCode = "経審申請書（11月1日から）"
+                szSheetName = "経審申請書（11月1日から）"
             Case "京都府"
-                shCode = "経審申請書（H28.11.1から）"
+                szSheetName = "経審申請書（H28.11.1から）"
             Case "和歌山県", "九州地方", "大分県"
-                shCode = "申請書"
+                szSheetName = "申請書"
             Case "鳥取県"
-                shCode = "20001帳票"
+                szSheetName = "20001帳票"
             Case "鹿児島県"
-                shCode = "経審申請書（新様式）"
+                szSheetName = "経審申請書（新様式）"
         End Select
         'シートを選択して得る
         Try
-            xlSheet = objExcel.sheets(shCode)
+            xlSheet = objExcel.sheets(szSheetName)
 
             DeleteAddShape(xlSheet)
 

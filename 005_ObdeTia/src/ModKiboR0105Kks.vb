@@ -43,12 +43,12 @@ Module ModKiboR0105Kks
             MsgBox("ファイルがありません（" & szFNameSjis & "）", MsgBoxStyle.Information, "エクセル出力")
             Exit Sub
         End If
-        Dim wb As Object = Nothing
-        Dim szKey As String = ""
+        Dim objSheet As Object = Nothing
+        Dim szItemData As String = ""
         Dim lRow As Integer = 0
         Dim lCol As Integer = 0
         Dim szTmp As String = ""
-        Dim col As Integer = 0
+        Dim lRow2 As Integer = 0
         ' Prefectures not listed in the Select keep this default sheet name.
         Dim szSheetName As String = "様式第二十五号の十一"
 
@@ -80,10 +80,10 @@ Module ModKiboR0105Kks
         Try
             ' A template without this sheet name raises here, so nothing is written and only the
             ' generic message appears.
-            wb = objExcel.sheets(szSheetName)
+            objSheet = objExcel.sheets(szSheetName)
             ' 鹿児島県 skips DeleteAddShape.
-            If szgTodo <> "鹿児島県" Then DeleteAddShape(wb)
-            Dim sheet As Object = wb
+            If szgTodo <> "鹿児島県" Then DeleteAddShape(objSheet)
+            Dim sheet As Object = objSheet
 
             If szgTodo = "山形県" Then sheet.select()
 
@@ -96,31 +96,31 @@ Module ModKiboR0105Kks
                 Delete打消線神奈川(sheet)
             End If
 
-            szKey = GetItemData(szFNameSjis, "date")
+            szItemData = GetItemData(szFNameSjis, "date")
             '  建設の部
             If szgTodo = "愛知県" Then
-                If IsDate(szKey) = True Then
-                    Dim dtime As Date = CDate(szKey)
-                    dtime = CDate(szKey)
+                If IsDate(szItemData) = True Then
+                    Dim dtime As Date = CDate(szItemData)
+                    dtime = CDate(szItemData)
                     lRow = 9
                     sheet.Cells(lRow, "ED") = dtime.ToString("yy", myCulture)
                     sheet.Cells(lRow, "EO") = dtime.ToString("MM", myCulture)
                     sheet.Cells(lRow, "EZ") = dtime.ToString("dd", myCulture)
                 End If
             Else
-                If IsDate(szKey) = True Then
+                If IsDate(szItemData) = True Then
                     ' Text format keeps Excel from turning the era date string back into a date
                     ' value.
                     sheet.Range("B9").NumberFormatLocal = "@"
-                    sheet.Cells(9, "B") = getWareki(szKey, 1)
+                    sheet.Cells(9, "B") = getWareki(szItemData, 1)
                 End If
             End If
             If szgTodo <> "鹿児島県" Then
-                szKey = GetItemData(szFNameSjis, "sinseiKubun")
-                If szKey.Length > 0 Then
+                szItemData = GetItemData(szFNameSjis, "sinseiKubun")
+                If szItemData.Length > 0 Then
                     ' Only the first character decides which rows are struck through. Values other
                     ' than 1-5 strike nothing.
-                    Select Case szKey.Substring(0, 1)
+                    Select Case szItemData.Substring(0, 1)
                         Case "1"
                             Add二重線(sheet, "BQ6", "DT6")
                             Add二重線(sheet, "A12", "CQ12")
@@ -146,17 +146,17 @@ Module ModKiboR0105Kks
                 End If
             End If
 
-            szKey = GetItemData(szFNameSjis, "sinKubun")
+            szItemData = GetItemData(szFNameSjis, "sinKubun")
             Select Case szgTodo
                 Case "新潟県", "鹿児島県", "愛知県"
                 Case Else
                     ' Of rows 20 (regional bureau), 21 and 22 (governor), the two that do not
                     ' apply are struck. Any other value strikes none.
-                    If szKey <> "地方整備局長" Then
-                        If szKey = "北海道開発局長" Then
+                    If szItemData <> "地方整備局長" Then
+                        If szItemData = "北海道開発局長" Then
                             Add二重線(sheet, "P20", "AI20")
                             Add二重線(sheet, "P22", "AI22")
-                        ElseIf szKey = "知事" Then
+                        ElseIf szItemData = "知事" Then
                             Add二重線(sheet, "P20", "AI20")
                             Add二重線(sheet, "P21", "AI21")
                         End If
@@ -165,63 +165,63 @@ Module ModKiboR0105Kks
                         Add二重線(sheet, "P22", "AI22")
                     End If
             End Select
-            szKey = GetItemData(szFNameSjis, "sinSei")
+            szItemData = GetItemData(szFNameSjis, "sinSei")
             Select Case szgTodo
                 Case "新潟県", "愛知県"
                 Case "静岡県"
-                    sheet.Cells(20, "T") = szKey & "地方整備局長"
+                    sheet.Cells(20, "T") = szItemData & "地方整備局長"
                 Case Else
-                    sheet.Cells(20, "B") = szKey & "地方整備局長"
+                    sheet.Cells(20, "B") = szItemData & "地方整備局長"
             End Select
-            szKey = GetItemData(szFNameSjis, "sinTiji")
+            szItemData = GetItemData(szFNameSjis, "sinTiji")
             Select Case szgTodo
                 Case "新潟県", "愛知県"
                 Case "宮城県"
-                    sheet.Cells(22, "A") = szKey & "　知事"
+                    sheet.Cells(22, "A") = szItemData & "　知事"
                 Case "静岡県"
                 Case Else
-                    sheet.Cells(22, "B") = szKey & "　知事"
+                    sheet.Cells(22, "B") = szItemData & "　知事"
             End Select
             Select Case szgTodo
                 Case "滋賀県"
                 Case "三重県"
-                    szKey = GetItemData(szFNameSjis, "dairiAdr")
-                    sheet.Cells(16, "DG") = szKey
-                    szKey = GetItemData(szFNameSjis, "dairiName")
-                    sheet.Cells(17, "DG") = szKey
+                    szItemData = GetItemData(szFNameSjis, "dairiAdr")
+                    sheet.Cells(16, "DG") = szItemData
+                    szItemData = GetItemData(szFNameSjis, "dairiName")
+                    sheet.Cells(17, "DG") = szItemData
                     sheet.Cells(17, "DG").HorizontalAlignment = xlLeft
                 Case Else
-                    szKey = GetItemData(szFNameSjis, "dairiAdr")
-                    sheet.Cells(17, "DG") = szKey
-                    szKey = GetItemData(szFNameSjis, "dairiName")
-                    sheet.Cells(18, "DG") = szKey
+                    szItemData = GetItemData(szFNameSjis, "dairiAdr")
+                    sheet.Cells(17, "DG") = szItemData
+                    szItemData = GetItemData(szFNameSjis, "dairiName")
+                    sheet.Cells(18, "DG") = szItemData
             End Select
             Select Case szgTodo
                 Case "広島県"
-                    szKey = GetItemData(szFNameSjis, "sinAdr")
-                    sheet.Cells(19, "DG") = szKey
-                    szKey = GetItemData(szFNameSjis, "sinCorp")
+                    szItemData = GetItemData(szFNameSjis, "sinAdr")
+                    sheet.Cells(19, "DG") = szItemData
+                    szItemData = GetItemData(szFNameSjis, "sinCorp")
                     ' 広島県 puts company and representative in one cell, separated by a line break.
-                    szKey &= vbCrLf & GetItemData(szFNameSjis, "sinDaiName")
-                    sheet.Cells(21, "DG") = szKey
+                    szItemData &= vbCrLf & GetItemData(szFNameSjis, "sinDaiName")
+                    sheet.Cells(21, "DG") = szItemData
                 Case Else
-                    szKey = GetItemData(szFNameSjis, "sinAdr")
-                    sheet.Cells(20, "DG") = szKey
-                    szKey = GetItemData(szFNameSjis, "sinCorp")
-                    sheet.Cells(21, "DG") = szKey
-                    szKey = GetItemData(szFNameSjis, "sinDaiName")
-                    sheet.Cells(22, "DG") = szKey
+                    szItemData = GetItemData(szFNameSjis, "sinAdr")
+                    sheet.Cells(20, "DG") = szItemData
+                    szItemData = GetItemData(szFNameSjis, "sinCorp")
+                    sheet.Cells(21, "DG") = szItemData
+                    szItemData = GetItemData(szFNameSjis, "sinDaiName")
+                    sheet.Cells(22, "DG") = szItemData
                     sheet.Cells(22, "DG").HorizontalAlignment = xlLeft
             End Select
-            szKey = GetItemData(szFNameSjis, "KNOcode0")
+            szItemData = GetItemData(szFNameSjis, "KNOcode0")
             ' One digit per cell, 4 columns apart from BI. E.g. "5" becomes "05".
-            szKey = szKey.PadLeft(2, "0")
-            SetStrCol(sheet, szKey, "BI", 32, 0, 2, 4)
-            szKey = GetItemData(szFNameSjis, "KNOkubun0")
+            szItemData = szItemData.PadLeft(2, "0")
+            SetStrCol(sheet, szItemData, "BI", 32, 0, 2, 4)
+            szItemData = GetItemData(szFNameSjis, "KNOkubun0")
             Select Case szgTodo
                 Case "新潟県", "鹿児島県", "京都府"
                 Case Else
-                    szTmp = getStrLeft(szKey, 2)
+                    szTmp = getStrLeft(szItemData, 2)
                     ' 国土(交通大臣) strikes row 33 and 知事 strikes row 32. Any other value strikes
                     ' neither.
                     If szTmp <> "国土" Then
@@ -232,54 +232,54 @@ Module ModKiboR0105Kks
                         Add二重線(sheet, "BR33", "CG33")
                     End If
             End Select
-            szKey = GetItemData(szFNameSjis, "KNOtiji0")
+            szItemData = GetItemData(szFNameSjis, "KNOtiji0")
             Select Case szgTodo
                 Case Else
                     ' Written for every prefecture, so an empty value still leaves "知事".
-                    sheet.Cells(33, "BR") = szKey & "知事"
+                    sheet.Cells(33, "BR") = szItemData & "知事"
             End Select
-            szKey = GetItemData(szFNameSjis, "KNOtoku0")
+            szItemData = GetItemData(szFNameSjis, "KNOtoku0")
             Select Case szgTodo
                 Case "新潟県", "鹿児島県", "京都府"
                 Case Else
                     ' 特 strikes row 32 and 般 strikes row 33. Any other value strikes neither.
-                    If szKey <> "般" Then
-                        If szKey = "特" Then
+                    If szItemData <> "般" Then
+                        If szItemData = "特" Then
                             Add二重線(sheet, "CQ32", "CS32")
                         End If
                     Else
                         Add二重線(sheet, "CQ33", "CS33")
                     End If
             End Select
-            szKey = GetItemData(szFNameSjis, "KNOsen0")
-            szKey = szKey.PadLeft(2, "0")
+            szItemData = GetItemData(szFNameSjis, "KNOsen0")
+            szItemData = szItemData.PadLeft(2, "0")
             Select Case szgTodo
                 Case "愛知県"
-                    sheet.range("CV32") = szKey.Substring(0, 1)
-                    sheet.range("CZ32") = szKey.Substring(1, 1)
+                    sheet.range("CV32") = szItemData.Substring(0, 1)
+                    sheet.range("CZ32") = szItemData.Substring(1, 1)
                 Case Else
                     ' Except for 愛知県, the template must hold text boxes with exactly these names.
                     ' A missing one raises and stops the fill.
-                    sheet.Shapes("Rectangle 1").TextFrame.Characters.Text = szKey.Substring(0, 1)
-                    sheet.Shapes("Rectangle 2").TextFrame.Characters.Text = szKey.Substring(1, 1)
+                    sheet.Shapes("Rectangle 1").TextFrame.Characters.Text = szItemData.Substring(0, 1)
+                    sheet.Shapes("Rectangle 2").TextFrame.Characters.Text = szItemData.Substring(1, 1)
             End Select
-            szKey = GetItemData(szFNameSjis, "KNOno0")
+            szItemData = GetItemData(szFNameSjis, "KNOno0")
             ' Space padding right-aligns the number in the 6 cells. E.g. "1234" leaves the first
             ' two cells blank. Only the first 6 characters are written.
-            szKey = szKey.PadLeft(6, " ")
-            SetStrCol(sheet, szKey, "DI", 32, 0, 6, 4)
-            szKey = GetItemData(szFNameSjis, "KNOdate0")
-            SetStrColDate(sheet, szKey, 32)
+            szItemData = szItemData.PadLeft(6, " ")
+            SetStrCol(sheet, szItemData, "DI", 32, 0, 6, 4)
+            szItemData = GetItemData(szFNameSjis, "KNOdate0")
+            SetStrColDate(sheet, szItemData, 32)
 
             ' In simplified mode (bgKani) the second permit block, rows 36-37, is left untouched.
             If bgKani = False Then
-                szKey = GetItemData(szFNameSjis, "KNOcode1")
-                If szKey.Length > 0 Then
-                    szKey = szKey.PadLeft(2, "0")
-                    SetStrCol(sheet, szKey, "BI", 36, 0, 2, 4)
+                szItemData = GetItemData(szFNameSjis, "KNOcode1")
+                If szItemData.Length > 0 Then
+                    szItemData = szItemData.PadLeft(2, "0")
+                    SetStrCol(sheet, szItemData, "BI", 36, 0, 2, 4)
                 End If
-                szKey = GetItemData(szFNameSjis, "KNOkubun1")
-                szTmp = getStrLeft(szKey, 2)
+                szItemData = GetItemData(szFNameSjis, "KNOkubun1")
+                szTmp = getStrLeft(szItemData, 2)
                 If szTmp <> "国土" Then
                     If szTmp = "知事" Then
                         Add二重線(sheet, "BR36", "CG36")
@@ -287,102 +287,102 @@ Module ModKiboR0105Kks
                 Else
                     Add二重線(sheet, "BR37", "CG37")
                 End If
-                szKey = GetItemData(szFNameSjis, "KNOtiji1")
-                sheet.Cells(37, "BR") = szKey & "知事"
-                szKey = GetItemData(szFNameSjis, "KNOtoku1")
-                If szKey <> "般" Then
-                    If szKey = "特" Then
+                szItemData = GetItemData(szFNameSjis, "KNOtiji1")
+                sheet.Cells(37, "BR") = szItemData & "知事"
+                szItemData = GetItemData(szFNameSjis, "KNOtoku1")
+                If szItemData <> "般" Then
+                    If szItemData = "特" Then
                         Add二重線(sheet, "CQ36", "CS36")
                     End If
                 Else
                     Add二重線(sheet, "CQ37", "CS37")
                 End If
-                szKey = GetItemData(szFNameSjis, "KNOsen1")
-                If szKey.Length > 0 Then
-                    szKey = szKey.PadLeft(2, "0")
+                szItemData = GetItemData(szFNameSjis, "KNOsen1")
+                If szItemData.Length > 0 Then
+                    szItemData = szItemData.PadLeft(2, "0")
                     Select Case szgTodo
                         Case "愛知県"
-                            sheet.range("CV36") = szKey.Substring(0, 1)
-                            sheet.range("CZ36") = szKey.Substring(1, 1)
+                            sheet.range("CV36") = szItemData.Substring(0, 1)
+                            sheet.range("CZ36") = szItemData.Substring(1, 1)
                         Case Else
-                            sheet.Shapes("Rectangle 3").TextFrame.Characters.Text = szKey.Substring(0, 1)
-                            sheet.Shapes("Rectangle 4").TextFrame.Characters.Text = szKey.Substring(1, 1)
+                            sheet.Shapes("Rectangle 3").TextFrame.Characters.Text = szItemData.Substring(0, 1)
+                            sheet.Shapes("Rectangle 4").TextFrame.Characters.Text = szItemData.Substring(1, 1)
                     End Select
                 End If
-                szKey = GetItemData(szFNameSjis, "KNOno1")
-                szKey = szKey.PadLeft(6, " ")
-                SetStrCol(sheet, szKey, "DI", 36, 0, 6, 4)
-                szKey = GetItemData(szFNameSjis, "KNOdate1")
-                SetStrColDate(sheet, szKey, 36)
+                szItemData = GetItemData(szFNameSjis, "KNOno1")
+                szItemData = szItemData.PadLeft(6, " ")
+                SetStrCol(sheet, szItemData, "DI", 36, 0, 6, 4)
+                szItemData = GetItemData(szFNameSjis, "KNOdate1")
+                SetStrColDate(sheet, szItemData, 36)
             End If
-            szKey = GetItemData(szFNameSjis, "sinDate")
-            SetStrColDate審査基準日(sheet, szKey, 39)
-            szKey = GetItemData(szFNameSjis, "sinseiKubun")
+            szItemData = GetItemData(szFNameSjis, "sinDate")
+            SetStrColDate審査基準日(sheet, szItemData, 39)
+            szItemData = GetItemData(szFNameSjis, "sinseiKubun")
             ' An empty value leaves the cell blank.
-            sheet.Cells(42, "AU") = Left(szKey, 1)
-            szKey = GetItemData(szFNameSjis, "shoriKubun1")
-            SetStrCol(sheet, szKey, "AU", 45, 0, 2, 4)
-            szKey = GetItemData(szFNameSjis, "shoriKubun2")
-            SetStrCol(sheet, szKey, "BE", 45, 0, 2, 4)
-            szKey = GetItemData(szFNameSjis, "hojin")
-            sheet.Cells(49, "AU") = Left(szKey, 1)
-            szKey = GetItemData(szFNameSjis, "sihonkin")
-            szKey = szKey.Replace(",", "")
+            sheet.Cells(42, "AU") = Left(szItemData, 1)
+            szItemData = GetItemData(szFNameSjis, "shoriKubun1")
+            SetStrCol(sheet, szItemData, "AU", 45, 0, 2, 4)
+            szItemData = GetItemData(szFNameSjis, "shoriKubun2")
+            SetStrCol(sheet, szItemData, "BE", 45, 0, 2, 4)
+            szItemData = GetItemData(szFNameSjis, "hojin")
+            sheet.Cells(49, "AU") = Left(szItemData, 1)
+            szItemData = GetItemData(szFNameSjis, "sihonkin")
+            szItemData = szItemData.Replace(",", "")
             ' Pads to 10 so the digits end in the last of the 10 cells. E.g. "5000" leaves six
             ' padding characters, then 5, 0, 0, 0.
-            szKey = szKey.PadLeft(10, " ")
-            SetStrColKingaku(sheet, szKey, "BP", 49)
-            szKey = GetItemData(szFNameSjis, "hojinNo")
+            szItemData = szItemData.PadLeft(10, " ")
+            SetStrColKingaku(sheet, szItemData, "BP", 49)
+            szItemData = GetItemData(szFNameSjis, "hojinNo")
             ' The 13 digits start at DT and step 4 columns, so the 13th lands at DT + 48 = FP;
             ' merging FP49:FR50 first puts that last digit in the merged cell's top-left.
             sheet.range("FP49:FR50").Merge()
-            SetStrCol(sheet, szKey, "DT", 49, 0, 13, 4)
+            SetStrCol(sheet, szItemData, "DT", 49, 0, 13, 4)
 
-            ' col is passed as the second row: characters 1-20 go to row 52 and 21-40 to row 55.
+            ' lRow2 is passed as the second row: characters 1-20 go to row 52 and 21-40 to row 55.
             ' Anything past 40 is not written. A 0 means one row only.
-            lRow = 52 : col = 55
-            szKey = GetItemData(szFNameSjis, "corpKana")
-            If bgKani = True Then szKey = 商号フリガナを法人種別を取って取得(szKey)
-            SetStrCol(sheet, szKey, "AU", lRow, col, 20, 7)
-            lRow = 58 : col = 61
-            szKey = GetItemData(szFNameSjis, "corpName")
-            If bgKani = True Then szKey = 商号を略称で取得(szKey)
-            SetStrCol(sheet, szKey, "AU", lRow, col, 20, 7)
-            lRow = 64 : col = 0
-            szKey = GetItemData(szFNameSjis, "daiKana")
-            SetStrCol(sheet, szKey, "AU", lRow, col, 20, 7)
-            lRow = 67 : col = 0
-            szKey = GetItemData(szFNameSjis, "daiName")
-            SetStrCol(sheet, szKey, "AU", lRow, col, 10, 7)
-            lRow = 70 : col = 0
-            szKey = GetItemData(szFNameSjis, "sikucode")
-            SetStrCol(sheet, szKey, "AU", lRow, col, 5, 4)
-            lRow = 73 : col = 76
-            szKey = GetItemData(szFNameSjis, "adr")
-            SetStrCol(sheet, szKey, "AU", lRow, col, 20, 7)
-            lRow = 79 : col = 0
-            szKey = GetItemData(szFNameSjis, "yubin")
-            SetStrCol(sheet, szKey, "AU", lRow, col, 3, 4)
+            lRow = 52 : lRow2 = 55
+            szItemData = GetItemData(szFNameSjis, "corpKana")
+            If bgKani = True Then szItemData = 商号フリガナを法人種別を取って取得(szItemData)
+            SetStrCol(sheet, szItemData, "AU", lRow, lRow2, 20, 7)
+            lRow = 58 : lRow2 = 61
+            szItemData = GetItemData(szFNameSjis, "corpName")
+            If bgKani = True Then szItemData = 商号を略称で取得(szItemData)
+            SetStrCol(sheet, szItemData, "AU", lRow, lRow2, 20, 7)
+            lRow = 64 : lRow2 = 0
+            szItemData = GetItemData(szFNameSjis, "daiKana")
+            SetStrCol(sheet, szItemData, "AU", lRow, lRow2, 20, 7)
+            lRow = 67 : lRow2 = 0
+            szItemData = GetItemData(szFNameSjis, "daiName")
+            SetStrCol(sheet, szItemData, "AU", lRow, lRow2, 10, 7)
+            lRow = 70 : lRow2 = 0
+            szItemData = GetItemData(szFNameSjis, "sikucode")
+            SetStrCol(sheet, szItemData, "AU", lRow, lRow2, 5, 4)
+            lRow = 73 : lRow2 = 76
+            szItemData = GetItemData(szFNameSjis, "adr")
+            SetStrCol(sheet, szItemData, "AU", lRow, lRow2, 20, 7)
+            lRow = 79 : lRow2 = 0
+            szItemData = GetItemData(szFNameSjis, "yubin")
+            SetStrCol(sheet, szItemData, "AU", lRow, lRow2, 3, 4)
             ' Expects the postal code as 3 digits, a separator, then 4 digits. Characters from
             ' the fifth go to BI; a shorter value leaves BI blank.
-            szKey = Mid(szKey, 5)
-            SetStrCol(sheet, szKey, "BI", lRow, col, 4, 4)
-            lRow = 79 : col = 0
-            szKey = GetItemData(szFNameSjis, "tel")
-            SetStrCol(sheet, szKey, "DF", lRow, col, 13, 4)
+            szItemData = Mid(szItemData, 5)
+            SetStrCol(sheet, szItemData, "BI", lRow, lRow2, 4, 4)
+            lRow = 79 : lRow2 = 0
+            szItemData = GetItemData(szFNameSjis, "tel")
+            SetStrCol(sheet, szItemData, "DF", lRow, lRow2, 13, 4)
 
             Call 建設業ExOut(sheet, szFNameSjis, 0, 84)
             Call 建設業ExOut(sheet, szFNameSjis, 1, 87)
             ' Row shift for templates whose lower half sits at other rows: 青森県 -1 and 広島県 +10, all
             ' others 0. It applies from row 99 down, except the fixed 愛知県 and 奈良県 cells and the
             ' row 170 contact block.
-            Dim iPlus106 As Integer = 0
+            Dim iRowShift As Integer = 0
             Select Case szgTodo
                 Case "青森県"
-                    iPlus106 = -1
+                    iRowShift = -1
                 Case "広島県"
                     sheet.cells(101, "DN").Value = szgCorp
-                    iPlus106 = 10
+                    iRowShift = 10
                 Case "三重県"
                     sheet.cells(93, "DH").Value = szgCorp
                 Case Else
@@ -394,153 +394,153 @@ Module ModKiboR0105Kks
             Else
                 szTmp = "jikosihon"
             End If
-            szKey = GetItemData(szFNameSjis, szTmp)
+            szItemData = GetItemData(szFNameSjis, szTmp)
 
-            szKey = szKey.Replace(",", "")
-            szKey = szKey.PadLeft(10, " ")
-            SetStrColKingaku(sheet, szKey, "AU", 99 + iPlus106)
-            szKey = GetItemData(szFNameSjis, "jikosihonHeikin")
-            If szKey.Length > 0 Then
-                sheet.cells(99 + iPlus106, "CW").Value = (szKey.Substring(0, 1))
+            szItemData = szItemData.Replace(",", "")
+            szItemData = szItemData.PadLeft(10, " ")
+            SetStrColKingaku(sheet, szItemData, "AU", 99 + iRowShift)
+            szItemData = GetItemData(szFNameSjis, "jikosihonHeikin")
+            If szItemData.Length > 0 Then
+                sheet.cells(99 + iRowShift, "CW").Value = (szItemData.Substring(0, 1))
             End If
             If bgKani Then
                 szTmp = "P1_自己資本当期"
             Else
                 szTmp = "jikosihonKijyun"
             End If
-            szKey = GetItemData(szFNameSjis, szTmp)
-            szKey = szKey.Replace(",", "")
-            szKey = szKey.PadLeft(10, " ")
+            szItemData = GetItemData(szFNameSjis, szTmp)
+            szItemData = szItemData.Replace(",", "")
+            szItemData = szItemData.PadLeft(10, " ")
             ' These 10-character amounts step 3 columns per character, not 4.
-            SetStrCol(sheet, szKey, "ES", 99 + iPlus106, 0, 10, 3)
+            SetStrCol(sheet, szItemData, "ES", 99 + iRowShift, 0, 10, 3)
             If bgKani Then
                 szTmp = "P1_自己資本前期"
             Else
                 szTmp = "jikosihonPre"
             End If
-            szKey = GetItemData(szFNameSjis, szTmp)
-            szKey = szKey.Replace(",", "")
-            szKey = szKey.PadLeft(10, " ")
-            SetStrCol(sheet, szKey, "ES", 103 + iPlus106, 0, 10, 3)
+            szItemData = GetItemData(szFNameSjis, szTmp)
+            szItemData = szItemData.Replace(",", "")
+            szItemData = szItemData.PadLeft(10, " ")
+            SetStrCol(sheet, szItemData, "ES", 103 + iRowShift, 0, 10, 3)
             If bgKani Then
                 szTmp = "P3_利益額"
             Else
                 szTmp = "rieki"
             End If
-            szKey = GetItemData(szFNameSjis, szTmp)
-            szKey = szKey.Replace(",", "")
-            szKey = szKey.PadLeft(10, " ")
-            SetStrColKingaku(sheet, szKey, "AU", 109 + iPlus106)
-            szKey = GetItemData(szFNameSjis, "eigyoRiekiToki")
-            szKey = szKey.Replace(",", "")
-            szKey = szKey.PadLeft(10, " ")
-            SetStrCol(sheet, szKey, "CR", 116 + iPlus106, 0, 10, 3)
-            szKey = GetItemData(szFNameSjis, "eigyoRiekiPre")
-            szKey = szKey.Replace(",", "")
-            szKey = szKey.PadLeft(10, " ")
-            SetStrCol(sheet, szKey, "ES", 116 + iPlus106, 0, 10, 3)
-            szKey = GetItemData(szFNameSjis, "genkaToki")
-            szKey = szKey.Replace(",", "")
-            szKey = szKey.PadLeft(10, " ")
-            SetStrCol(sheet, szKey, "CR", 120 + iPlus106, 0, 10, 3)
-            szKey = GetItemData(szFNameSjis, "genkaPre")
-            szKey = szKey.Replace(",", "")
-            szKey = szKey.PadLeft(10, " ")
-            SetStrCol(sheet, szKey, "ES", 120 + iPlus106, 0, 10, 3)
-            szKey = GetItemData(szFNameSjis, "shokuin")
-            szKey = szKey.Replace(",", "")
-            szKey = szKey.PadLeft(6, " ")
-            SetStrColNinzu(sheet, szKey, "AU", 127 + iPlus106)
-            szKey = GetItemData(szFNameSjis, "bunsekiNo")
-            szKey = szKey.Replace(",", "")
+            szItemData = GetItemData(szFNameSjis, szTmp)
+            szItemData = szItemData.Replace(",", "")
+            szItemData = szItemData.PadLeft(10, " ")
+            SetStrColKingaku(sheet, szItemData, "AU", 109 + iRowShift)
+            szItemData = GetItemData(szFNameSjis, "eigyoRiekiToki")
+            szItemData = szItemData.Replace(",", "")
+            szItemData = szItemData.PadLeft(10, " ")
+            SetStrCol(sheet, szItemData, "CR", 116 + iRowShift, 0, 10, 3)
+            szItemData = GetItemData(szFNameSjis, "eigyoRiekiPre")
+            szItemData = szItemData.Replace(",", "")
+            szItemData = szItemData.PadLeft(10, " ")
+            SetStrCol(sheet, szItemData, "ES", 116 + iRowShift, 0, 10, 3)
+            szItemData = GetItemData(szFNameSjis, "genkaToki")
+            szItemData = szItemData.Replace(",", "")
+            szItemData = szItemData.PadLeft(10, " ")
+            SetStrCol(sheet, szItemData, "CR", 120 + iRowShift, 0, 10, 3)
+            szItemData = GetItemData(szFNameSjis, "genkaPre")
+            szItemData = szItemData.Replace(",", "")
+            szItemData = szItemData.PadLeft(10, " ")
+            SetStrCol(sheet, szItemData, "ES", 120 + iRowShift, 0, 10, 3)
+            szItemData = GetItemData(szFNameSjis, "shokuin")
+            szItemData = szItemData.Replace(",", "")
+            szItemData = szItemData.PadLeft(6, " ")
+            SetStrColNinzu(sheet, szItemData, "AU", 127 + iRowShift)
+            szItemData = GetItemData(szFNameSjis, "bunsekiNo")
+            szItemData = szItemData.Replace(",", "")
             ' Zero padding keeps the 6-digit code's leading zeros.
-            szKey = szKey.PadLeft(6, "0")
-            SetStrCol(sheet, szKey, "AU", 133 + iPlus106, 0, 6, 4)
-            szKey = GetItemData(szFNameSjis, "bunsekiName")
+            szItemData = szItemData.PadLeft(6, "0")
+            SetStrCol(sheet, szItemData, "AU", 133 + iRowShift, 0, 6, 4)
+            szItemData = GetItemData(szFNameSjis, "bunsekiName")
             Select Case szgTodo
                 Case "愛知県"
-                    sheet.cells(133, "CD").Value = szKey
+                    sheet.cells(133, "CD").Value = szItemData
                 Case "奈良県"
-                    sheet.cells(132, "CD").Value = szKey
+                    sheet.cells(132, "CD").Value = szItemData
                 Case Else
                     ' The two-row merge must come before the write so the value lands in the
                     ' merged area's top-left.
-                    sheet.range("CG" & (133 + iPlus106) & ":GB" & (134 + iPlus106)).Merge()
-                    sheet.cells(133 + iPlus106, "CG").Value = szKey
+                    sheet.range("CG" & (133 + iRowShift) & ":GB" & (134 + iRowShift)).Merge()
+                    sheet.cells(133 + iRowShift, "CG").Value = szItemData
             End Select
 
             lRow = 153
-            szKey = GetItemData(szFNameSjis, "tuchiNo")
-            If szKey.Length > 0 Then
+            szItemData = GetItemData(szFNameSjis, "tuchiNo")
+            If szItemData.Length > 0 Then
                 Select Case szgTodo
                     Case "愛知県"
-                        sheet.cells(153, "AL").Value = szKey
+                        sheet.cells(153, "AL").Value = szItemData
                     Case Else
-                        sheet.cells(lRow + iPlus106, "B").Value = "第　" & szKey & "　号"
+                        sheet.cells(lRow + iRowShift, "B").Value = "第　" & szItemData & "　号"
                 End Select
             End If
-            szKey = GetItemData(szFNameSjis, "tuchiDate")
-            If IsDate(szKey) = True Then
+            szItemData = GetItemData(szFNameSjis, "tuchiDate")
+            If IsDate(szItemData) = True Then
                 Select Case szgTodo
                     Case "愛知県"
-                        Dim dtime As Date = CDate(szKey)
-                        dtime = CDate(szKey)
+                        Dim dtime As Date = CDate(szItemData)
+                        dtime = CDate(szItemData)
                         lRow = 153
                         sheet.Cells(lRow, "DY") = dtime.ToString("yy", myCulture)
                         sheet.Cells(lRow, "EJ") = dtime.ToString("MM", myCulture)
                         sheet.Cells(lRow, "EU") = dtime.ToString("dd", myCulture)
                     Case Else
-                        sheet.cells(lRow + iPlus106, "CQ").Value = getWareki(szKey, 1)
+                        sheet.cells(lRow + iRowShift, "CQ").Value = getWareki(szItemData, 1)
                 End Select
             End If
-            szKey = GetItemData(szFNameSjis, "saisin")
+            szItemData = GetItemData(szFNameSjis, "saisin")
             ' "<br>" in the text becomes a line break inside the merged, centered area.
-            sheet.range("B" & (155 + iPlus106) & ":CP" & (159 + iPlus106)).Merge()
-            sheet.cells(155 + iPlus106, "B").Value = szKey.Replace("<br>", vbCrLf)
-            sheet.range("B" & (155 + iPlus106)).HorizontalAlignment = xlCenter
-            szKey = GetItemData(szFNameSjis, "saisinRiyu")
-            sheet.range("CQ" & (155 + iPlus106) & ":GE" & (159 + iPlus106)).Merge()
-            sheet.cells(155 + iPlus106, "CQ").Value = szKey.Replace("<br>", vbCrLf)
-            sheet.range("CQ" & (155 + iPlus106)).HorizontalAlignment = xlCenter
+            sheet.range("B" & (155 + iRowShift) & ":CP" & (159 + iRowShift)).Merge()
+            sheet.cells(155 + iRowShift, "B").Value = szItemData.Replace("<br>", vbCrLf)
+            sheet.range("B" & (155 + iRowShift)).HorizontalAlignment = xlCenter
+            szItemData = GetItemData(szFNameSjis, "saisinRiyu")
+            sheet.range("CQ" & (155 + iRowShift) & ":GE" & (159 + iRowShift)).Merge()
+            sheet.cells(155 + iRowShift, "CQ").Value = szItemData.Replace("<br>", vbCrLf)
+            sheet.range("CQ" & (155 + iRowShift)).HorizontalAlignment = xlCenter
 
             Select Case szgTodo
                 Case "広島県"
-                    szKey = GetItemData(szFNameSjis, "tantoBusho")
-                    sheet.cells(176, "K").Value = szKey
-                    szKey = GetItemData(szFNameSjis, "tantoName")
-                    sheet.cells(176, "BU").Value = szKey
-                    szKey = GetItemData(szFNameSjis, "tantoTel")
-                    sheet.cells(176, "EK").Value = szKey
-                    szKey = GetItemData(szFNameSjis, "tantoFax")
-                    sheet.cells(178, "U").Value = (szKey)
+                    szItemData = GetItemData(szFNameSjis, "tantoBusho")
+                    sheet.cells(176, "K").Value = szItemData
+                    szItemData = GetItemData(szFNameSjis, "tantoName")
+                    sheet.cells(176, "BU").Value = szItemData
+                    szItemData = GetItemData(szFNameSjis, "tantoTel")
+                    sheet.cells(176, "EK").Value = szItemData
+                    szItemData = GetItemData(szFNameSjis, "tantoFax")
+                    sheet.cells(178, "U").Value = (szItemData)
                 Case "愛知県"
-                    szKey = GetItemData(szFNameSjis, "tantoBusho")
-                    sheet.cells(170, "L").Value = szKey
-                    szKey = GetItemData(szFNameSjis, "tantoName")
-                    sheet.cells(170, "BV").Value = szKey
-                    szKey = GetItemData(szFNameSjis, "tantoTel")
-                    sheet.cells(170, "EL").Value = szKey
-                    szKey = GetItemData(szFNameSjis, "tantoFax")
-                    sheet.cells(172, "W").Value = (szKey)
+                    szItemData = GetItemData(szFNameSjis, "tantoBusho")
+                    sheet.cells(170, "L").Value = szItemData
+                    szItemData = GetItemData(szFNameSjis, "tantoName")
+                    sheet.cells(170, "BV").Value = szItemData
+                    szItemData = GetItemData(szFNameSjis, "tantoTel")
+                    sheet.cells(170, "EL").Value = szItemData
+                    szItemData = GetItemData(szFNameSjis, "tantoFax")
+                    sheet.cells(172, "W").Value = (szItemData)
                 Case Else
-                    szKey = GetItemData(szFNameSjis, "tantoBusho")
+                    szItemData = GetItemData(szFNameSjis, "tantoBusho")
                     sheet.range("O170:BF170").Merge()
-                    sheet.cells(170, "O").Value = (szKey)
-                    szKey = GetItemData(szFNameSjis, "tantoName")
+                    sheet.cells(170, "O").Value = (szItemData)
+                    szItemData = GetItemData(szFNameSjis, "tantoName")
                     sheet.range("CC170:DQ170").Merge()
-                    sheet.cells(170, "CC").Value = (szKey)
-                    szKey = GetItemData(szFNameSjis, "tantoTel")
+                    sheet.cells(170, "CC").Value = (szItemData)
+                    szItemData = GetItemData(szFNameSjis, "tantoTel")
                     sheet.range("EN170:GC170").Merge()
-                    sheet.cells(170, "EN").Value = (szKey)
-                    szKey = GetItemData(szFNameSjis, "tantoFax")
+                    sheet.cells(170, "EN").Value = (szItemData)
+                    szItemData = GetItemData(szFNameSjis, "tantoFax")
                     sheet.range("Y172:BF172").Merge()
-                    sheet.cells(172, "Y").Value = (szKey)
+                    sheet.cells(172, "Y").Value = (szItemData)
             End Select
 
-            ' This only drops the local reference. wb still refers to the same sheet below.
+            ' This only drops the local reference. objSheet still refers to the same sheet below.
             sheet = Nothing
             If bVisible Then
-                wb.activate()
+                objSheet.activate()
                 objExcel.visible = True
             End If
         Catch ex As Exception
@@ -585,19 +585,19 @@ Module ModKiboR0105Kks
 
     Private Sub 建設業ExOut(ByRef sheet As Object, ByVal szFnameSjis As String, ByVal row As Integer, ByVal exRow As Integer)
         Dim col As Integer = 0
-        Dim szKey As String = ""
-        Dim szRange As String = ""
+        Dim szItemData As String = ""
+        Dim szItemName As String = ""
         Dim szCol As String = "AU"
 
         With sheet
             For col = 0 To 28
                 ' Keys look like "r0c3". Row 0 goes to sheet row 84 and row 1 to row 87 (see the
                 ' callers).
-                szRange = "r" & Trim(row) & "c" & Trim(col)
-                szKey = GetItemData(szFnameSjis, szRange)
+                szItemName = "r" & Trim(row) & "c" & Trim(col)
+                szItemData = GetItemData(szFnameSjis, szItemName)
                 szCol = GetSzCol("AU", col * 4)
-                If szKey.Length > 0 Then
-                    .cells(exRow, szCol).Value = (szKey.Substring(0, 1))
+                If szItemData.Length > 0 Then
+                    .cells(exRow, szCol).Value = (szItemData.Substring(0, 1))
                 End If
             Next
         End With
@@ -791,8 +791,8 @@ Module ModKiboR0105Kks
         Dim y1 As Integer = 0
         Dim x2 As Integer = 0
         Dim h2 As Integer = 0 'Height
-        Dim ow As Integer = 0
-        Dim oh As Integer = 0
+        Dim iStartX As Integer = 0
+        Dim iEndX As Integer = 0
         Dim oy1 As Integer = 0
         Dim oy2 As Integer = 0
 
@@ -803,18 +803,18 @@ Module ModKiboR0105Kks
             h2 = .Range(szRange1).Height
         End With
 
-        ow = x1
+        iStartX = x1
         ' x2 already holds the width from szRange1's left edge to szRange2's right edge, so x1 +
         ' x2 is that right edge.
-        oh = x1 + x2
+        iEndX = x1 + x2
         ' Both strike lines sit in the row of szRange1 only, 4 points apart around its middle;
         ' e.g. Top 100 and Height 12 give y = 104 and 108. The row of szRange2 only sets the right
         ' end.
         oy1 = y1 + h2 / 2 - 2
         oy2 = y1 + h2 / 2 + 2
 
-        drawLineExe(sheet, ow, oy1, oh, oy1)
-        drawLineExe(sheet, ow, oy2, oh, oy2)
+        drawLineExe(sheet, iStartX, oy1, iEndX, oy1)
+        drawLineExe(sheet, iStartX, oy2, iEndX, oy2)
 
     End Sub
 

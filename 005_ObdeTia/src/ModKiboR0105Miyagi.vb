@@ -13,7 +13,7 @@ Module ModKiboR0105Miyagi
         Dim k As Integer
         Dim i As Integer
         Dim j As Integer
-        Dim shtdata As String
+        Dim szItemName As String
 
         szFname = GetTmpFolder()
         AppendBackslash(szFname)
@@ -29,7 +29,7 @@ Module ModKiboR0105Miyagi
         szItemdata = ""
         k = 0
         i = 0
-        shtdata = ""
+        szItemName = ""
 
         j = 0
         Dim szSheetname As String
@@ -423,11 +423,11 @@ Module ModKiboR0105Miyagi
                 End Select
 
                 If bgKani Then
-                    shtdata = "P3_自己資本額"
+                    szItemName = "P3_自己資本額"
                 Else
-                    shtdata = "jikosihon"
+                    szItemName = "jikosihon"
                 End If
-                szItemdata = getItemData(szFnameSjis, shtdata)
+                szItemdata = getItemData(szFnameSjis, szItemName)
 
                 szItemdata = szItemdata.Replace(",", "")
                 szItemdata = szItemdata.PadLeft(10, " ")
@@ -440,11 +440,11 @@ Module ModKiboR0105Miyagi
                     .cells(98 + ksub, "CV").Value = szItemdata.Substring(0, 1)
                 End If
                 If bgKani Then
-                    shtdata = "P1_自己資本当期"
+                    szItemName = "P1_自己資本当期"
                 Else
-                    shtdata = "jikosihonKijyun"
+                    szItemName = "jikosihonKijyun"
                 End If
-                szItemdata = getItemData(szFnameSjis, shtdata)
+                szItemdata = getItemData(szFnameSjis, szItemName)
 
                 szItemdata = szItemdata.Replace(",", "")
                 szItemdata = szItemdata.PadLeft(10, " ")
@@ -454,11 +454,11 @@ Module ModKiboR0105Miyagi
 
                 '   前期
                 If bgKani Then
-                    shtdata = "P1_自己資本前期"
+                    szItemName = "P1_自己資本前期"
                 Else
-                    shtdata = "jikosihonPre"
+                    szItemName = "jikosihonPre"
                 End If
-                szItemdata = getItemData(szFnameSjis, shtdata)
+                szItemdata = getItemData(szFnameSjis, szItemName)
 
                 szItemdata = szItemdata.Replace(",", "")
                 szItemdata = szItemdata.PadLeft(10, " ")
@@ -466,11 +466,11 @@ Module ModKiboR0105Miyagi
 
                 '利益額
                 If bgKani Then
-                    shtdata = "P3_利益額"
+                    szItemName = "P3_利益額"
                 Else
-                    shtdata = "rieki"
+                    szItemName = "rieki"
                 End If
-                szItemdata = getItemData(szFnameSjis, shtdata)
+                szItemdata = getItemData(szFnameSjis, szItemName)
 
                 szItemdata = szItemdata.Replace(",", "")
                 szItemdata = szItemdata.PadLeft(10, " ")
@@ -679,10 +679,8 @@ NEXT_COMP:
         Dim szItemname As String
         Dim col As String
         Dim szCol As String
-        Dim sheetR8 As Object
-        sheetR8 = sheet
         szCol = "AT"
-        With sheetR8
+        With sheet
             k = 0
             Do
                 szItemname = "r" & Trim(row) & "c" & Trim(k)

@@ -4,11 +4,11 @@ Module ModXmlZaiChuki
     ''' is read purely by position, so the calls below must match the row order of its file.
     ''' </summary>
     Public Function makeZaiChukiXmlFile() As Boolean
-        Dim typecd As String = GetTmpFolder()
-        AppendBackslash(typecd)
-        Dim srcChuki1 As String = typecd & "SinRow1.txt"
-        Dim srcChuki2 As String = typecd & "SinRow2.txt"
-        Dim srcChuki3 As String = typecd & "SinRow3.txt"
+        Dim szTmpFolder As String = GetTmpFolder()
+        AppendBackslash(szTmpFolder)
+        Dim srcChuki1 As String = szTmpFolder & "SinRow1.txt"
+        Dim srcChuki2 As String = szTmpFolder & "SinRow2.txt"
+        Dim srcChuki3 As String = szTmpFolder & "SinRow3.txt"
 
         Dim tergetFile As String = ModMain.szgXmlFname
 

@@ -5,10 +5,10 @@ Module ModXmlZaiHendo
     ''' rows.
     ''' </summary>
     Public Function makeZaiHendoXmlFile() As Boolean
-        Dim typecd As String = GetTmpFolder()
-        AppendBackslash(typecd)
-        Dim srcHeader As String = typecd & "SinPage.txt"
-        Dim srcBody As String = typecd & "SinRow.txt"
+        Dim szTmpFolder As String = GetTmpFolder()
+        AppendBackslash(szTmpFolder)
+        Dim srcHeader As String = szTmpFolder & "SinPage.txt"
+        Dim srcBody As String = szTmpFolder & "SinRow.txt"
 
         Dim tergetFile As String = ModMain.szgXmlFname
 

@@ -212,8 +212,8 @@ Module ModXmlZaiHouTai
 
         Dim szTmpPath As String = ObdeTia.ModFolder.GetTmpFolder
         ObdeTia.ModFolder.AppendBackslash(szTmpPath)
-        Dim szHyokaKanzanPath As String = szTmpPath & "SinRowJKS.txt" ' 入力元ファイルパス
-        Dim sr As New System.IO.StreamReader(szHyokaKanzanPath, System.Text.Encoding.GetEncoding("shift_jis"))
+        Dim szKabunusiSihonPath As String = szTmpPath & "SinRowJKS.txt" ' 入力元ファイルパス
+        Dim sr As New System.IO.StreamReader(szKabunusiSihonPath, System.Text.Encoding.GetEncoding("shift_jis"))
         Try
         ' Used only as once-flags: the first 準備金 row and the first 積立金 row are written, and later
         ' rows with the same key are dropped entirely.

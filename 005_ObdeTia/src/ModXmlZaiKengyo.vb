@@ -32,7 +32,7 @@ Module ModXmlZaiKengyo
             xw.WriteStartElement("兼業事業売上原価報告書")
 
             ' 法人内容出力
-            Call kanseiExport(xw, sr2)
+            Call kengyoExport(xw, sr2)
 
             xw.WriteEndElement() ' </兼業事業売上原価報告書>
 
@@ -50,7 +50,7 @@ Module ModXmlZaiKengyo
     End Function
 
     ' 兼業事業売上原価の出力を追加
-    Private Function kanseiExport(ByRef xw As Xml.XmlWriter, ByRef srRow As System.IO.StreamReader) As Boolean
+    Private Function kengyoExport(ByRef xw As Xml.XmlWriter, ByRef srRow As System.IO.StreamReader) As Boolean
         ' Only the keys listed below are written, each under a fixed name with a section prefix.
         ' With no Case Else, any other key is dropped, including subtotal rows and the
         ' 兼業事業売上原価内訳当期製品製造原価 heading.

@@ -265,11 +265,11 @@ Module ModZaiHouSon
         Dim buff As String = srRow.ReadLine
         Dim arry As String() = buff.Split(","c)
 
-        Dim skhdrowc As String = ""
+        Dim buffTarC As String = ""
 
-        skhdrowc = arry(0)
+        buffTarC = arry(0)
 
-        If skhdrowc = "経常損益営業損益販売費等保険料" Then
+        If buffTarC = "経常損益営業損益販売費等保険料" Then
 
             szTitle = arry(2)
             szVal = arry(3)
@@ -280,7 +280,7 @@ Module ModZaiHouSon
             If addRowExport(xw, srRowAdd) Then
 
             End If
-        ElseIf skhdrowc = "経常損益営業損益販売費等販売費等　小計" Then
+        ElseIf buffTarC = "経常損益営業損益販売費等販売費等　小計" Then
 
             ' The subtotal key also contains a full-width space before 小計.
             szTitle = "販売費及び一般管理費合計"

@@ -503,7 +503,7 @@ Module ModEtcH28Tokushima
                 ' For an empty value nothing is written, so the cells keep their previous
                 ' contents.
                 If szStr.Length >= i Then
-                    szTokenStr = CStr(szStr.Substring(i, 1))
+                    szTokenStr = szStr.Substring(i, 1)
                 Else
                     szTokenStr = ""
                 End If

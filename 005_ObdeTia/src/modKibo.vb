@@ -130,10 +130,10 @@ Module ModKibo
                 End Select
                 '申請者（あて先）
                 szData = getItemData(szFnameSjis, "sinSei")
-                '2017/9/24 パラメータチェックのタスク 0006023
+                '2017/9/24 パラメータチェック
                 .Cells(20, "A") = szData & "地方整備局長"
                 szData = getItemData(szFnameSjis, "sinTiji")
-                '2017/9/24 パラメータチェックのタスク 0006023
+                '2017/9/24 パラメータチェック
                 .Cells(22, "O") = szData & "知事"
 
                 '申請者(本店所在地)
