@@ -33,7 +33,7 @@ Module ModKiboR0501Kyoto
             ' is shown at the end.
             Select Case szgTodo
                 Case Else
-                    Call FenvovexKeieiKiboR0105KksExOut(objExcel, True)
+                    Call FenvovexKeieiKiboR0501KyotoExOut(objExcel, True)
             End Select
 
         Catch ex As Exception
@@ -41,7 +41,7 @@ Module ModKiboR0501Kyoto
         End Try
     End Sub
 
-    Public Sub FenvovexKeieiKiboR0105KksExOut(ByRef objExcel As Object, ByVal bVisible As Boolean)
+    Public Sub FenvovexKeieiKiboR0501KyotoExOut(ByRef objExcel As Object, ByVal bVisible As Boolean)
         ' All values are read by key from tempSjis.txt in the temp folder. Without that file
         ' nothing is written to the workbook.
         Dim szFnameSjis As String = ModFolder.GetTmpFolder()
@@ -638,15 +638,15 @@ Module ModKiboR0501Kyoto
         Dim vData As String = ""
         Dim CrntItem As String = ""
         Dim CrntCol As String = ""
-        Dim CrntRow As String = ""
+        Dim szBaseCol As String = ""
 
-        CrntRow = "AU"
+        szBaseCol = "AU"
 
         With sheet
             For iCol = 0 To 28
                 CrntItem = "r" & Trim(row) & "c" & Trim(iCol)
                 vData = ModExcel.getItemData(szFnameSjis, CrntItem)
-                CrntCol = ModExcel.GetSzCol(CrntRow, iCol * 4)
+                CrntCol = ModExcel.GetSzCol(szBaseCol, iCol * 4)
                 If vData.Length > 0 Then
                     .cells(exRow, CrntCol).Value = vData.Substring(0, 1)
                 End If

@@ -16,8 +16,8 @@ Module ModKikaiFukui
 
 
         Dim objSheet As Object = Nothing
-        Dim szFilne As String = ""
-        Dim szFilne2 As String = ""
+        Dim szItem As String = ""
+        Dim szItem2 As String = ""
 
         Dim iRow As Integer = 0
         Dim iSheetNo As Integer = 0
@@ -44,15 +44,15 @@ Module ModKikaiFukui
                     .Range("B7:I21").ShrinkToFit = True
 
                     '許可番号
-                    szFilne = getItemData(szFnameSjis, "KyokaNo")
-                    If szFilne.Length > 0 Then
-                        .Cells(3, "I") = szFilne
+                    szItem = getItemData(szFnameSjis, "KyokaNo")
+                    If szItem.Length > 0 Then
+                        .Cells(3, "I") = szItem
                     End If
 
                     '法人等の名称
-                    szFilne = getItemData(szFnameSjis, "corp")
-                    If szFilne.Length > 0 Then
-                        .Cells(4, "I") = szFilne
+                    szItem = getItemData(szFnameSjis, "corp")
+                    If szItem.Length > 0 Then
+                        .Cells(4, "I") = szItem
                     End If
 
                     iRow = 7
@@ -62,39 +62,39 @@ Module ModKikaiFukui
                         iKey = iSheetNo * 15 + iColNo
 
                         '製造番号
-                        szFilne = "k" & iKey & "c1"
-                        szFilne = getItemData(szFnameSjis, szFilne)
-                        If szFilne.Length > 0 Then
-                            .Cells(iRow, "C") = szFilne
+                        szItem = "k" & iKey & "c1"
+                        szItem = getItemData(szFnameSjis, szItem)
+                        If szItem.Length > 0 Then
+                            .Cells(iRow, "C") = szItem
                         End If
 
                         '名称
-                        szFilne = "k" & iKey & "c6"
-                        szFilne = getItemData(szFnameSjis, szFilne)
-                        If szFilne.Length > 0 Then
-                            .Cells(iRow, "D") = szFilne
+                        szItem = "k" & iKey & "c6"
+                        szItem = getItemData(szFnameSjis, szItem)
+                        If szItem.Length > 0 Then
+                            .Cells(iRow, "D") = szItem
                         End If
 
                         '型式
-                        szFilne = "k" & iKey & "c7"
-                        szFilne = getItemData(szFnameSjis, szFilne)
-                        If szFilne.Length > 0 Then
-                            .Cells(iRow, "E") = szFilne
+                        szItem = "k" & iKey & "c7"
+                        szItem = getItemData(szFnameSjis, szItem)
+                        If szItem.Length > 0 Then
+                            .Cells(iRow, "E") = szItem
                         End If
 
                         '最大積載量
-                        szFilne = "k" & iKey & "c8"
-                        szFilne = getItemData(szFnameSjis, szFilne)
-                        If szFilne.Length > 0 Then
-                            .Cells(iRow, "F") = szFilne
+                        szItem = "k" & iKey & "c8"
+                        szItem = getItemData(szFnameSjis, szItem)
+                        If szItem.Length > 0 Then
+                            .Cells(iRow, "F") = szItem
                         End If
 
                         '所有リース区分
-                        szFilne = "k" & iKey & "c15"
-                        szFilne = getItemData(szFnameSjis, szFilne)
+                        szItem = "k" & iKey & "c15"
+                        szItem = getItemData(szFnameSjis, szItem)
                         ' Values other than these two draw no circle and leave the cell as
                         ' printed.
-                        Select Case szFilne
+                        Select Case szItem
                             Case "所有"
                                 drawCricleShoyu(objSheet, "G" & iRow, 0)
                             Case "リース"
@@ -102,22 +102,22 @@ Module ModKikaiFukui
                         End Select
 
                         '設置場所
-                        szFilne = "k" & iKey & "c17"
-                        szFilne = getItemData(szFnameSjis, szFilne)
-                        szFilne2 = "k" & iKey & "c18"
-                        szFilne2 = getItemData(szFnameSjis, szFilne2)
+                        szItem = "k" & iKey & "c17"
+                        szItem = getItemData(szFnameSjis, szItem)
+                        szItem2 = "k" & iKey & "c18"
+                        szItem2 = getItemData(szFnameSjis, szItem2)
                         ' If only the end location is given, nothing is written; if only the start
                         ' is given, the range is left open.
-                        If szFilne.Length > 0 And szFilne2.Length > 0 Then
-                            .Cells(iRow, "H") = szFilne & "　～　" & szFilne2
-                        ElseIf szFilne.Length > 0 And szFilne2.Length = 0 Then
-                            .Cells(iRow, "H") = szFilne & "　～　"
+                        If szItem.Length > 0 And szItem2.Length > 0 Then
+                            .Cells(iRow, "H") = szItem & "　～　" & szItem2
+                        ElseIf szItem.Length > 0 And szItem2.Length = 0 Then
+                            .Cells(iRow, "H") = szItem & "　～　"
                         End If
 
                         '更新記録
-                        szFilne = "k" & iKey & "c19"
-                        szFilne = getItemData(szFnameSjis, szFilne)
-                        Select Case szFilne
+                        szItem = "k" & iKey & "c19"
+                        szItem = getItemData(szFnameSjis, szItem)
+                        Select Case szItem
                             Case "有"
                                 drawCricleKosinUmu(objSheet, "I" & iRow, 0)
                             Case "無"

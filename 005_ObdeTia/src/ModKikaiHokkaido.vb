@@ -28,10 +28,10 @@ Module ModKikaiHokkaido
         Dim iRow As Integer = 0
         Dim iSheet As Integer = 0
         Dim iItemNum As Integer = 0
-        Dim iMaxItemNum As Integer = 0
+        Dim iNumSheet As Integer = 0
         Dim sheetName As String = ""
-        Dim enUS = New System.Globalization.CultureInfo("ja-JP", False)
-        enUS.DateTimeFormat.Calendar = New System.Globalization.JapaneseCalendar
+        Dim cultureJp = New System.Globalization.CultureInfo("ja-JP", False)
+        cultureJp.DateTimeFormat.Calendar = New System.Globalization.JapaneseCalendar
 
         Try
             CopySheet = objExcel.sheets(szgSheetNameOrg)
@@ -40,7 +40,7 @@ Module ModKikaiHokkaido
             DeleteAddShape(CopySheet)
 
             '必要なシート数をカウント
-            必要なシート数をコピー(szFnameSjis, objExcel, CopySheet, iMaxItemNum)
+            必要なシート数をコピー(szFnameSjis, objExcel, CopySheet, iNumSheet)
 
             sheetName = szgSheetNameOrg
             iSheet = 0
@@ -112,9 +112,9 @@ Module ModKikaiHokkaido
 
                 iSheet = iSheet + 1
 
-                ' iMaxItemNum holds the sheet count, not an item count. With no items it is 0, yet
-                ' the template sheet is still filled once before this exit.
-                If iSheet >= iMaxItemNum Then
+                ' With no items iNumSheet is 0, yet the template sheet is still filled once before
+                ' this exit.
+                If iSheet >= iNumSheet Then
                     Exit Do
                 Else
                     sheetName = getSheetName(iSheet)
@@ -393,16 +393,16 @@ Module ModKikaiHokkaido
         Dim iItemNum As Integer = 0
         Dim iSheet As Integer = 0
         Dim iCopySheetNum As Integer = 0
-        Dim iSearchNum As String = ""
+        Dim szKey As String = ""
         Dim sheetName As String = ""
 
         iItemNum = 0
         iItemNum = 0
         Do While (True)
-            iSearchNum = "k" & iItemNum & "c1"
+            szKey = "k" & iItemNum & "c1"
             ' Counting stops at the first missing "c1" key, so items must be numbered from k0
             ' without a gap; the sheet count covers only the items before that gap.
-            If existItemData(szFnameSjis, iSearchNum) = False Then
+            If existItemData(szFnameSjis, szKey) = False Then
                 Exit Do
             End If
 

@@ -213,15 +213,13 @@ Module ModKikaiHokkaidoKaihatukyoku
 
     Private Sub drawCircleExe(ByRef sheet As Object, ByVal x1 As Integer, ByVal y1 As Integer, _
                                  ByVal iWidth As Integer, ByVal iHeight As Integer)
-        Dim drawShape As Object
         Dim shp As Object
         ' When bgPrintImage is False, no circle of any kind is drawn.
         If bgPrintImage = False Then Exit Sub
 
         With sheet
             ' Full fill transparency keeps the cell text visible through it.
-            drawShape = .Shapes.AddShape(msoShapeOval, x1, y1, iWidth, iHeight)
-            shp = drawShape
+            shp = .Shapes.AddShape(msoShapeOval, x1, y1, iWidth, iHeight)
             shp.Line.ForeColor.RGB = RGB(0, 0, 0)
             shp.Fill.Transparency = 1
             ' Str puts a leading space before positive numbers, which Trim removes. The counter is

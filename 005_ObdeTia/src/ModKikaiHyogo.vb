@@ -1,4 +1,4 @@
-Module ModKikaiSyvitro
+Module ModKikaiHyogo
 
     Const szgSheetNameOrg As String = "一覧"
 
@@ -12,7 +12,7 @@ Module ModKikaiSyvitro
         Dim iCol As Integer
         Dim i As Integer
         Dim iTemp As Integer
-        Dim iKana As Integer
+        Dim iItemNo As Integer
         Dim iNumSheet As Integer
         Dim szSheetName As String        'エクセル sheet 名漢字
 
@@ -29,7 +29,7 @@ Module ModKikaiSyvitro
         szDate0 = ""
         iRow = 0
         iCol = 0
-        iKana = 0
+        iItemNo = 0
         iTemp = 0
         szSheetName = ""
 
@@ -93,50 +93,50 @@ Module ModKikaiSyvitro
                 For iTemp = 0 To 14
                     ' Item index across sheets. The third row (iTemp 2) on the second sheet (i 1)
                     ' is item 17, written to row 11.
-                    iKana = i * 15 + iTemp
+                    iItemNo = i * 15 + iTemp
 
-                    szStr = "k" + CStr(iKana) + "c1"
+                    szStr = "k" + CStr(iItemNo) + "c1"
                     szStr = getItemData(szFnameSjisIn, szStr)
                     If szStr.Length > 0 Then
                         sheet.Cells(iRow, "C") = szStr
                     End If
-                    szStr = "k" + CStr(iKana) + "c2"
+                    szStr = "k" + CStr(iItemNo) + "c2"
                     szStr = getItemData(szFnameSjisIn, szStr)
                     If szStr.Length > 0 Then
                         sheet.Cells(iRow, "D") = szStr
                     End If
-                    szStr = "k" + CStr(iKana) + "c3"
+                    szStr = "k" + CStr(iItemNo) + "c3"
                     szStr = getItemData(szFnameSjisIn, szStr)
                     If szStr.Length > 0 Then
                         sheet.Cells(iRow, "E") = szStr
                     End If
-                    szStr = "k" + CStr(iKana) + "c4"
+                    szStr = "k" + CStr(iItemNo) + "c4"
                     szStr = getItemData(szFnameSjisIn, szStr)
                     If szStr.Length > 0 Then
                         sheet.Cells(iRow, "F") = szStr
                     End If
-                    szStr = "k" + CStr(iKana) + "c5"
+                    szStr = "k" + CStr(iItemNo) + "c5"
                     szStr = getItemData(szFnameSjisIn, szStr)
                     If szStr.Length > 0 Then
                         sheet.Cells(iRow, "H") = szStr
                     End If
 
-                    szStr = "k" + CStr(iKana) + "c6"
+                    szStr = "k" + CStr(iItemNo) + "c6"
                     szStr = getItemData(szFnameSjisIn, szStr)
                     If szStr.Length > 0 Then
                         sheet.Cells(iRow, "I") = szStr
                     End If
-                    szStr = "k" + CStr(iKana) + "c7"
+                    szStr = "k" + CStr(iItemNo) + "c7"
                     szStr = getItemData(szFnameSjisIn, szStr)
                     If szStr.Length > 0 Then
                         sheet.Cells(iRow, "J") = szStr
                     End If
-                    szStr = "k" + CStr(iKana) + "c8"
+                    szStr = "k" + CStr(iItemNo) + "c8"
                     szStr = getItemData(szFnameSjisIn, szStr)
                     If szStr.Length > 0 Then
                         sheet.Cells(iRow, "K") = szStr
                     End If
-                    szStr = "k" + CStr(iKana) + "c15"
+                    szStr = "k" + CStr(iItemNo) + "c15"
                     szStr = getItemData(szFnameSjisIn, szStr)
 
                     If szStr.Length > 0 Then
@@ -145,9 +145,9 @@ Module ModKikaiSyvitro
 
                     Dim szLeft As String
                     Dim szRight As String
-                    szLeft = "k" + CStr(iKana) + "c17"
+                    szLeft = "k" + CStr(iItemNo) + "c17"
                     szLeft = getItemData(szFnameSjisIn, szLeft)
-                    szRight = "k" + CStr(iKana) + "c18"
+                    szRight = "k" + CStr(iItemNo) + "c18"
                     szRight = getItemData(szFnameSjisIn, szRight)
                     ' c17 and c18 are joined as a range. When only c18 has a value, nothing is
                     ' written.
@@ -157,17 +157,17 @@ Module ModKikaiSyvitro
                         sheet.Cells(iRow, "M") = szLeft
                     End If
 
-                    szStr = "k" + CStr(iKana) + "c19"
+                    szStr = "k" + CStr(iItemNo) + "c19"
                     szStr = getItemData(szFnameSjisIn, szStr)
                     If szStr.Length > 0 Then
                         sheet.Cells(iRow, "N") = szStr
                     End If
-                    szStr = "k" + CStr(iKana) + "c20"
+                    szStr = "k" + CStr(iItemNo) + "c20"
                     szStr = getItemData(szFnameSjisIn, szStr)
                     If szStr.Length > 0 Then
                         sheet.Cells(iRow, "O") = szStr
                     End If
-                    szStr = "k" + CStr(iKana) + "c21"
+                    szStr = "k" + CStr(iItemNo) + "c21"
                     szStr = getItemData(szFnameSjisIn, szStr)
                     If szStr.Length > 0 Then
                         sheet.Cells(iRow, "P") = szStr

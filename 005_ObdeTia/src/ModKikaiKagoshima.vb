@@ -420,7 +420,7 @@ Module ModKikaiKagoshima
     Private Sub 必要なシート数をコピー(ByVal szFnameSjis As String, ByRef objExcel As Object, ByRef sheet As Object, ByRef iNumSheet As Integer)
         Dim i As Integer = 0
         Dim iIndex As Integer = 0
-        Dim iNumKoteihi As Integer = 0
+        Dim iSheetNum As Integer = 0
         Dim szData As String = ""
         Dim szSheetNamePrev As String = ""
 
@@ -440,14 +440,14 @@ Module ModKikaiKagoshima
         ' CInt rounds to the nearest even integer, so it can fall short of the needed sheet count.
         ' The check below corrects that, giving the ceiling of i / 15: 37 items → CInt gives 2, 30
         ' < 37 → 3 sheets; 38 items → 3 directly.
-        iNumKoteihi = CInt(i / 15)
-        If iNumKoteihi * 15 < i Then
+        iSheetNum = CInt(i / 15)
+        If iSheetNum * 15 < i Then
             ' 端数がある場合
-            iNumKoteihi = iNumKoteihi + 1
+            iSheetNum = iSheetNum + 1
         End If
 
         ' =========================================================================
-        For iIndex = 2 To iNumKoteihi
+        For iIndex = 2 To iSheetNum
             ' Each copy is placed after the current sheet, and sheet is then moved to the newest
             ' copy, so the copies stay in numeric order.
             sheet.Copy(after:=sheet)
@@ -458,7 +458,7 @@ Module ModKikaiKagoshima
             sheet = objExcel.sheets(szSheetNamePrev)
         Next iIndex
 
-        iNumSheet = iNumKoteihi
+        iNumSheet = iSheetNum
     End Sub
 
     Private Function getSheetName(ByVal iSheetNo As Integer) As String

@@ -36,11 +36,11 @@ Module ModKikaiKinkiSeiyaku
 
             With objSheet
 
-                Dim sXX_H As String = ""
+                Dim szAdr As String = ""
                 Dim szCorpName As String = ""
                 Dim szDaiName As String = ""
 
-                sXX_H = ModExcel.getItemData(sTmpFileName, "adr")        'アドレスバインダー
+                szAdr = ModExcel.getItemData(sTmpFileName, "adr")        'アドレスバインダー
                 szCorpName = ModExcel.getItemData(sTmpFileName, "corp")
                 szDaiName = ModExcel.getItemData(sTmpFileName, "daiName")
                 ' Empty values leave the template's cells unchanged rather than blanking them.

@@ -5,14 +5,14 @@ Module ModKikaiTochigi
         Dim sheet As Object
         Dim FNameSjis As String
         Dim Adr As String
-        Dim Gaisya As String
+        Dim szItem As String
         Dim iRow As Integer
         Dim iCount As Integer
         Dim j As Integer
         Dim k As Integer
         Dim iNumSheet As Integer
 
-        Dim T22c5 As String
+        Dim szItem2 As String
         Dim T22c6 As String
 
         'テンポラリフォルダ
@@ -26,14 +26,14 @@ Module ModKikaiTochigi
         End If
 
         FNameSjis = TmpFname
-        Gaisya = ""
+        szItem = ""
         T22c6 = ""
         iRow = 0
         iCount = 0
         j = 0
         k = 0
 
-        Dim szSheetNo As String = ""
+        Dim szSheetName As String = ""
 
 
         Try
@@ -43,27 +43,27 @@ Module ModKikaiTochigi
             DeleteAddShape(sheet)
 
             必要なシート数をコピー(FNameSjis, objExcel, sheet, iNumSheet)
-            szSheetNo = szgSheetNameOrg
+            szSheetName = szgSheetNameOrg
             k = 0
             Do
-                sheet = objExcel.sheets(szSheetNo)
+                sheet = objExcel.sheets(szSheetName)
                 With sheet
                     Adr = getItemData(FNameSjis, "adr")
                     ' Empty values skip the write and leave the template cell as it is.
                     If Adr.Length > 0 Then
                         .Cells(2, "AK") = Adr
                     End If
-                    Gaisya = getItemData(FNameSjis, "corp")
-                    If Gaisya.Length > 0 Then
-                        .Cells(3, "AK") = Gaisya
+                    szItem = getItemData(FNameSjis, "corp")
+                    If szItem.Length > 0 Then
+                        .Cells(3, "AK") = szItem
                     End If
-                    Gaisya = getItemData(FNameSjis, "daiName")
-                    If Gaisya.Length > 0 Then
-                        .Cells(4, "AK") = Gaisya
+                    szItem = getItemData(FNameSjis, "daiName")
+                    If szItem.Length > 0 Then
+                        .Cells(4, "AK") = szItem
                     End If
-                    Gaisya = getItemData(FNameSjis, "Kimatubi")
-                    If Gaisya.Length > 0 Then
-                        .Cells(6, "AK") = Gaisya
+                    szItem = getItemData(FNameSjis, "Kimatubi")
+                    If szItem.Length > 0 Then
+                        .Cells(6, "AK") = szItem
                     End If
 
                     ' Each item takes two rows, so row j starts at 9 + 2j and the last one starts
@@ -72,41 +72,41 @@ Module ModKikaiTochigi
                     For j = 0 To 14
                         ' Item number runs across sheets: sheet index 2, row 4 gives item 34.
                         iCount = k * 15 + j
-                        Gaisya = "k" & iCount & "c1"
-                        Gaisya = getItemData(FNameSjis, Gaisya)
-                        If Gaisya.Length > 0 Then
-                            .Cells(iRow, "C") = Gaisya
+                        szItem = "k" & iCount & "c1"
+                        szItem = getItemData(FNameSjis, szItem)
+                        If szItem.Length > 0 Then
+                            .Cells(iRow, "C") = szItem
                         End If
-                        Gaisya = "k" & iCount & "c2"
-                        Gaisya = getItemData(FNameSjis, Gaisya)
-                        If Gaisya.Length > 0 Then
-                            .Cells(iRow, "I") = Gaisya
+                        szItem = "k" & iCount & "c2"
+                        szItem = getItemData(FNameSjis, szItem)
+                        If szItem.Length > 0 Then
+                            .Cells(iRow, "I") = szItem
                         End If
-                        Gaisya = "k" & iCount & "c6"
-                        Gaisya = getItemData(FNameSjis, Gaisya)
-                        If Gaisya.Length > 0 Then
-                            .Cells(iRow, "O") = Gaisya
+                        szItem = "k" & iCount & "c6"
+                        szItem = getItemData(FNameSjis, szItem)
+                        If szItem.Length > 0 Then
+                            .Cells(iRow, "O") = szItem
                         End If
-                        Gaisya = "k" & iCount & "c7"
-                        Gaisya = getItemData(FNameSjis, Gaisya)
-                        If Gaisya.Length > 0 Then
-                            .Cells(iRow, "S") = Gaisya
+                        szItem = "k" & iCount & "c7"
+                        szItem = getItemData(FNameSjis, szItem)
+                        If szItem.Length > 0 Then
+                            .Cells(iRow, "S") = szItem
                         End If
-                        Gaisya = "k" & iCount & "c10"
-                        Gaisya = getItemData(FNameSjis, Gaisya)
-                        If Gaisya.Length > 0 Then
-                            .Cells(iRow, "W") = Gaisya
+                        szItem = "k" & iCount & "c10"
+                        szItem = getItemData(FNameSjis, szItem)
+                        If szItem.Length > 0 Then
+                            .Cells(iRow, "W") = szItem
                         End If
 
-                        Gaisya = "k" & iCount & "c15"
-                        Gaisya = getItemData(FNameSjis, Gaisya)
-                        Select Case Gaisya
+                        szItem = "k" & iCount & "c15"
+                        szItem = getItemData(FNameSjis, szItem)
+                        Select Case szItem
                             Case "所有"
                                 .Cells(iRow, "AA") = "○"
-                                Gaisya = "k" & iCount & "c17"
-                                Gaisya = getItemData(FNameSjis, Gaisya)
-                                If Gaisya.Length > 0 Then
-                                    .Cells(iRow, "AE") = Gaisya
+                                szItem = "k" & iCount & "c17"
+                                szItem = getItemData(FNameSjis, szItem)
+                                If szItem.Length > 0 Then
+                                    .Cells(iRow, "AE") = szItem
                                 End If
 
 
@@ -115,22 +115,22 @@ Module ModKikaiTochigi
                                 ' Leased items are marked on the second row of the pair and owned
                                 ' items on the first. Any other c15 value leaves both unmarked.
                                 .Cells(iRow + 1, "AA") = "○"
-                                Gaisya = "k" & iCount & "c17"
-                                Gaisya = getItemData(FNameSjis, Gaisya)
-                                T22c5 = "k" & iCount & "c18"
-                                T22c5 = getItemData(FNameSjis, T22c5)
+                                szItem = "k" & iCount & "c17"
+                                szItem = getItemData(FNameSjis, szItem)
+                                szItem2 = "k" & iCount & "c18"
+                                szItem2 = getItemData(FNameSjis, szItem2)
                                 ' The lease period is written only when both start and end are
                                 ' present.
-                                If Gaisya.Length > 0 And T22c5.Length > 0 Then
-                                    .Cells(iRow + 1, "AI") = Gaisya & "～" & T22c5
+                                If szItem.Length > 0 And szItem2.Length > 0 Then
+                                    .Cells(iRow + 1, "AI") = szItem & "～" & szItem2
                                 End If
                         End Select
 
 
-                        Gaisya = "k" & iCount & "c20"
-                        Gaisya = getItemData(FNameSjis, Gaisya)
-                        If Gaisya.Length > 0 Then
-                            .Cells(iRow, "AU") = Gaisya
+                        szItem = "k" & iCount & "c20"
+                        szItem = getItemData(FNameSjis, szItem)
+                        If szItem.Length > 0 Then
+                            .Cells(iRow, "AU") = szItem
                         End If
                         iRow += 2
                     Next
@@ -142,7 +142,7 @@ Module ModKikaiTochigi
                     Exit Do
                 Else
 
-                    szSheetNo = getSheetName(k)
+                    szSheetName = getSheetName(k)
                 End If
             Loop
 
@@ -363,7 +363,7 @@ Module ModKikaiTochigi
     Private Sub 必要なシート数をコピー(ByVal szFnameSjis As String, ByRef objExcel As Object, ByRef sheet As Object, ByRef iNumSheet As Integer)
         Dim j As Integer = 0
         Dim k As Integer = 0
-        Dim TabCol As String = ""
+        Dim szKey As String = ""
         Dim SheetName As String = ""
 
         j = 0
@@ -371,8 +371,8 @@ Module ModKikaiTochigi
         ' Counts items by probing k0c1, k1c1, … until the first missing key. A gap stops the
         ' count, so items after it are never written.
         Do
-            TabCol = "k" & j & "c1"
-            If existItemData(szFnameSjis, TabCol) = False Then
+            szKey = "k" & j & "c1"
+            If existItemData(szFnameSjis, szKey) = False Then
                 Exit Do
             End If
             j += 1

@@ -169,7 +169,7 @@ Module ModKikaiTottori
             obj.Fill.Transparency = 1
             ' The name uses the counter plus one and the counter is then increased, so each shape
             ' drawn in turn gets the next number.
-            obj.Name = "KCSHAPE" & Trim(Str(igKousinShpNum + 1)) '###089
+            obj.Name = "KCSHAPE" & Trim(Str(igKousinShpNum + 1))
             obj.Line.Visible = True
             obj = Nothing
             igKousinShpNum = igKousinShpNum + 1
@@ -257,7 +257,7 @@ Module ModKikaiTottori
             '年
             szStr = Trim(szStr)
             szStr = szStr.Replace("平成", "")
-            szStr = szStr.Replace("令和", "") '###090
+            szStr = szStr.Replace("令和", "")
             szStr = Trim(szStr)
 
             iIdx = InStr(szStr, "年")

@@ -19,7 +19,7 @@ Module ModKikaiYamagata
         Dim sheet As Object = Nothing
         Dim workStr As String = ""
         Dim workstrNen As String = ""
-        Dim iyear As Integer = 0
+        Dim iItemNo As Integer = 0
         Dim icount As Integer = 0
         Dim chousa As Integer = 0
         Dim szSheetName As String = ""
@@ -69,33 +69,33 @@ Module ModKikaiYamagata
             For iCount2 = 0 To 14
                 ' icount stays 0 here, so only keys k0 to k14 are read. For icount 1 and iCount2
                 ' 3, the key index would be 18.
-                iyear = icount * 15 + iCount2
+                iItemNo = icount * 15 + iCount2
                 'ナンバー
-                workStr = "k" & iyear & "c1"
+                workStr = "k" & iItemNo & "c1"
                 workStr = ModExcel.getItemData(szFnameSjis, workStr)
                 If workStr.Length > 0 Then
                     sheet.Cells(row, "C") = workStr
                 End If
                 '走行距離
-                workStr = "k" & iyear & "c6"
+                workStr = "k" & iItemNo & "c6"
                 workStr = ModExcel.getItemData(szFnameSjis, workStr)
                 If workStr.Length > 0 Then
                     sheet.Cells(row, "I") = workStr
                 End If
                 '定員
-                workStr = "k" & iyear & "c7"
+                workStr = "k" & iItemNo & "c7"
                 workStr = ModExcel.getItemData(szFnameSjis, workStr)
                 If workStr.Length > 0 Then
                     sheet.Cells(row, "L") = workStr
                 End If
                 'リース料金
-                workStr = "k" & iyear & "c9"
+                workStr = "k" & iItemNo & "c9"
                 workStr = ModExcel.getItemData(szFnameSjis, workStr)
                 If workStr.Length > 0 Then
                     sheet.Cells(row, "R") = workStr
                 End If
                 '所有権
-                workStr = "k" & iyear & "c15"
+                workStr = "k" & iItemNo & "c15"
                 workStr = ModExcel.getItemData(szFnameSjis, workStr)
                 Select Case workStr
                     Case "所有"
@@ -108,13 +108,13 @@ Module ModKikaiYamagata
 
                 End Select
                 '初年度登録年月
-                workStr = "k" & iyear & "c17"
+                workStr = "k" & iItemNo & "c17"
                 workStr = ModExcel.getItemData(szFnameSjis, workStr)
                 If workStr.Length > 0 Then
                     sheet.Cells(row, "X") = workStr
                 End If
                 '年　加入期間
-                workstrNen = "k" & iyear & "c18"
+                workstrNen = "k" & iItemNo & "c18"
                 workstrNen = ModExcel.getItemData(szFnameSjis, workstrNen)
                 If workstrNen.Length > 0 Then
                     ' The second row of the pair holds the period in parentheses under the
@@ -122,7 +122,7 @@ Module ModKikaiYamagata
                     sheet.Cells(row + 1, "X") = "(～" & workstrNen & ")"
                 End If
                 '参照型式
-                workStr = "k" & iyear & "c20"
+                workStr = "k" & iItemNo & "c20"
                 workStr = ModExcel.getItemData(szFnameSjis, workStr)
                 If workStr.Length > 0 Then
                     sheet.Cells(row, "AH") = workStr
@@ -153,15 +153,15 @@ Module ModKikaiYamagata
         If bgPrintImage Then
             ' An oval of 13 by 13 points, 14 points right of the cell's left edge.
             ' Nothing is drawn unless bgPrintImage is set.
-            Dim objCI As Object = sheet.Shapes.AddShape(msoShapeOval, x1 + 14, y1, 13, 13)
-            objCI.Line.ForeColor.RGB = RGB(0, 0, 0)
-            objCI.Fill.Transparency = 1     '透明
+            Dim shp As Object = sheet.Shapes.AddShape(msoShapeOval, x1 + 14, y1, 13, 13)
+            shp.Line.ForeColor.RGB = RGB(0, 0, 0)
+            shp.Fill.Transparency = 1     '透明
             ' Str puts a leading space before positive numbers, so Trim is needed. The counter is
             ' raised after naming, so names run KCSHAPE1, KCSHAPE2, and so on.
-            objCI.Name = "KCSHAPE" & Trim(Str(igKousinShpNum + 1))
-            objCI.Line.Visible = True
+            shp.Name = "KCSHAPE" & Trim(Str(igKousinShpNum + 1))
+            shp.Line.Visible = True
 
-            objCI = Nothing
+            shp = Nothing
             igKousinShpNum = igKousinShpNum + 1
         End If
     End Sub

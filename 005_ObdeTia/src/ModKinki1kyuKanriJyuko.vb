@@ -12,7 +12,6 @@ Module ModKinki1kyuKanriJyuko
         Dim szDstFname As String
 
         Dim objExcel As Object
-        Dim objBooks As Object
         Dim objSheets As Object
         Dim objSheet As Object
 
@@ -39,9 +38,8 @@ Module ModKinki1kyuKanriJyuko
 
         Try
             objExcel = CreateObject("Excel.Application")
-            objBooks = objExcel.workbooks
             ' The copy is opened, so the template file itself is never changed.
-            objBooks.open(szgDstFullPath)
+            objExcel.workbooks.open(szgDstFullPath)
             Call ExOut(objExcel, True)
         Catch ex As Exception
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")

@@ -54,22 +54,21 @@ Module ModKinkiKeirisiMeibo
         Dim sheet As Object
         sheet = Nothing
 
-        Dim tbl_width As String
-        tbl_width = ""
+        Dim szItem As String
+        szItem = ""
         Dim iCurPos As Integer
         Dim iNumSheet As Integer
         Dim iCurSheet As Integer
-        Dim izCol As Integer
+        Dim iItemNo As Integer
         iCurPos = 0
         iNumSheet = 0
         iCurSheet = 0
-        izCol = 0
+        iItemNo = 0
 
         '承認・用紙用の和暦計算
         Dim cultureJpYearBef As New System.Globalization.CultureInfo("ja-JP", False)
-        Dim dtf As System.Globalization.DateTimeFormatInfo = cultureJpYearBef.DateTimeFormat
         '和暦表記に変更
-        dtf.Calendar = New System.Globalization.JapaneseCalendar()
+        cultureJpYearBef.DateTimeFormat.Calendar = New System.Globalization.JapaneseCalendar()
 
         Try
             'シートはコピーしておく
@@ -85,38 +84,38 @@ Module ModKinkiKeirisiMeibo
                 ' Rows 7 to 21 hold the 15 entries, the same block as B7:F21.
                 iCurPos = 7
                 For i As Integer = 0 To 14
-                    izCol = i + iCurSheet * 15  '１シート目の時は0～14. ２シート目は15～29。3シート目は30～44
-                    tbl_width = "k" & izCol & "c" & "0"
-                    tbl_width = getItemData(szFnameTemp, tbl_width)
-                    If tbl_width.Length > 0 Then
+                    iItemNo = i + iCurSheet * 15  '１シート目の時は0～14. ２シート目は15～29。3シート目は30～44
+                    szItem = "k" & iItemNo & "c" & "0"
+                    szItem = getItemData(szFnameTemp, szItem)
+                    If szItem.Length > 0 Then
                         sheet.Cells(iCurPos, "B").HorizontalAlignment = xlCenter
-                        sheet.Cells(iCurPos, "B") = tbl_width
+                        sheet.Cells(iCurPos, "B") = szItem
                     End If
 
-                    tbl_width = "k" & izCol & "c" & "1"
-                    tbl_width = getItemData(szFnameTemp, tbl_width)
-                    If tbl_width.Length > 0 Then
+                    szItem = "k" & iItemNo & "c" & "1"
+                    szItem = getItemData(szFnameTemp, szItem)
+                    If szItem.Length > 0 Then
                         sheet.Cells(iCurPos, "C").HorizontalAlignment = xlCenter
-                        sheet.Cells(iCurPos, "C") = tbl_width
+                        sheet.Cells(iCurPos, "C") = szItem
                     End If
 
-                    tbl_width = "k" & izCol & "c" & "2"
-                    tbl_width = getItemData(szFnameTemp, tbl_width)
+                    szItem = "k" & iItemNo & "c" & "2"
+                    szItem = getItemData(szFnameTemp, szItem)
                     ' Column D is always written, so an empty value clears the template cell. The
                     ' other columns keep the template content when the value is empty.
-                    sheet.Cells(iCurPos, "D") = tbl_width
+                    sheet.Cells(iCurPos, "D") = szItem
 
-                    tbl_width = "k" & izCol & "c" & "3"
-                    tbl_width = getItemData(szFnameTemp, tbl_width)
-                    If tbl_width.Length > 0 Then
+                    szItem = "k" & iItemNo & "c" & "3"
+                    szItem = getItemData(szFnameTemp, szItem)
+                    If szItem.Length > 0 Then
                         sheet.Cells(iCurPos, "E").HorizontalAlignment = xlCenter
-                        sheet.Cells(iCurPos, "E") = tbl_width
+                        sheet.Cells(iCurPos, "E") = szItem
                     End If
 
-                    tbl_width = "k" & izCol & "c" & "4"
-                    tbl_width = getItemData(szFnameTemp, tbl_width)
-                    If tbl_width.Length > 0 Then
-                        sheet.Cells(iCurPos, "F") = tbl_width
+                    szItem = "k" & iItemNo & "c" & "4"
+                    szItem = getItemData(szFnameTemp, szItem)
+                    If szItem.Length > 0 Then
+                        sheet.Cells(iCurPos, "F") = szItem
                     End If
 
                     'xlsxの場合

@@ -44,7 +44,7 @@ Module ModKojiKeirekiHokkaido
     End Sub
     Private Sub 工事経歴書ExOut(ByRef objExcel As Object, ByVal bVisible As Boolean)
         Dim sztmpFilename As String = ""
-        Dim szExcelTmpFname As String = szgSheetNameOrg
+        Dim szSheetName As String = szgSheetNameOrg
         Dim obj = Nothing
         Dim szStr As String = ""
         Dim szKonKingaku As String = ""
@@ -77,7 +77,7 @@ Module ModKojiKeirekiHokkaido
         Try
 
             'sheetを順に取得
-            obj = objExcel.sheets(szExcelTmpFname)
+            obj = objExcel.sheets(szSheetName)
             ' This runs before the template is copied, so whatever it changes on the template is
             ' carried into every copied page.
             ModExcel.DeleteAddShape(obj)
@@ -86,7 +86,7 @@ Module ModKojiKeirekiHokkaido
             'sheetを順に取得
             Do
 
-                obj = objExcel.sheets(szExcelTmpFname)
+                obj = objExcel.sheets(szSheetName)
                 With obj
                     iRow = 13
                     '工事の種類　2017/02/08
@@ -267,7 +267,7 @@ Module ModKojiKeirekiHokkaido
                     ' When iSheetNum is 0, the first page is still filled once before the loop
                     ' exits.
                     If iSheetNo >= iSheetNum Then Exit Do
-                    szExcelTmpFname = getSheetName(iSheetNo)
+                    szSheetName = getSheetName(iSheetNo)
                 End With
             Loop
             ' The grand totals go onto obj, which is still the last page because the loop exits

@@ -73,8 +73,8 @@ Module ModKojiKeirekiMiyagi
         Dim sz元請 As String = ""
         Dim iKensu As Integer = 0
         Dim dbKingaku As Decimal = 0
-        Dim dbKingakuUci As Decimal = 0
         Dim dbKingakuMoto As Decimal = 0
+        Dim dbKingakuUci As Decimal = 0
         Dim dbKingakuMotoUci As Decimal = 0
 
         Try
@@ -144,8 +144,8 @@ Module ModKojiKeirekiMiyagi
 
                 iKensu = 0
                 dbKingaku = 0
-                dbKingakuUci = 0
                 dbKingakuMoto = 0
+                dbKingakuUci = 0
                 dbKingakuMotoUci = 0
                 '13行のデータをシートに出力します。
                 For iX As Integer = 0 To 12
@@ -238,14 +238,14 @@ Module ModKojiKeirekiMiyagi
                             ' Only an exact "元請" adds to the second total. Any other text,
                             ' including an empty one, counts toward the overall total only.
                             If StrComp(sz元請, "元請") = 0 Then
-                                dbKingakuUci = dbKingakuUci + nz(szStr2)
+                                dbKingakuMoto = dbKingakuMoto + nz(szStr2)
                             End If
                         ElseIf szStr.Length > 0 Then
                             objSheet.Cells(iY_From, "I") = dispNum(szStr) & "千円"
                             iKensu = iKensu + 1
                             dbKingaku = dbKingaku + nz(szStr)
                             If StrComp(sz元請, "元請") = 0 Then
-                                dbKingakuUci = dbKingakuUci + nz(szStr)
+                                dbKingakuMoto = dbKingakuMoto + nz(szStr)
                             End If
                         End If
 
@@ -255,13 +255,13 @@ Module ModKojiKeirekiMiyagi
                         szStr2 = getItemData(szSjisTmp, szStr2)
                         If szStr.Length > 0 And szStr2.Length > 0 Then
                             objSheet.Cells(iY_From, "J") = "(" & dispNum(szStr2) & ")" & vbCrLf & dispNum(szStr) & "千円"
-                            dbKingakuMoto = dbKingakuMoto + nz(szStr2)
+                            dbKingakuUci = dbKingakuUci + nz(szStr2)
                             If StrComp(sz元請, "元請") = 0 Then
                                 dbKingakuMotoUci = dbKingakuMotoUci + nz(szStr2)
                             End If
                         ElseIf szStr.Length > 0 Then
                             objSheet.Cells(iY_From, "J") = dispNum(szStr) & "千円"
-                            dbKingakuMoto = dbKingakuMoto + nz(szStr)
+                            dbKingakuUci = dbKingakuUci + nz(szStr)
                             If StrComp(sz元請, "元請") = 0 Then
                                 dbKingakuMotoUci = dbKingakuMotoUci + nz(szStr)
                             End If
@@ -291,8 +291,8 @@ Module ModKojiKeirekiMiyagi
                 iY_From = 26
                 objSheet.Cells(iY_From, "H") = dispNum(iKensu) & " 件"
                 objSheet.Cells(iY_From, "I") = dispNum(dbKingaku) & "千円"
-                objSheet.Cells(iY_From, "J") = dispNum(dbKingakuMoto) & "千円"
-                objSheet.Cells(iY_From + 1, "K") = dispNum(dbKingakuUci) & "千円"
+                objSheet.Cells(iY_From, "J") = dispNum(dbKingakuUci) & "千円"
+                objSheet.Cells(iY_From + 1, "K") = dispNum(dbKingakuMoto) & "千円"
                 objSheet.Cells(iY_From + 1, "L") = dispNum(dbKingakuMotoUci) & "千円"
 
                 iSheetNo = iSheetNo + 1
@@ -430,13 +430,13 @@ Module ModKojiKeirekiMiyagi
     End Sub
 
     Private Sub drawCircleExe(ByRef sheet As Object, ByVal x1 As Integer, ByVal y1 As Integer, ByVal iWidth As Integer, ByVal iHeight As Integer)
-        Dim objLine As Object = Nothing
+        Dim objShp As Object = Nothing
         ' When bgPrintImage is off, nothing is drawn and the shape counter is unchanged.
         If bgPrintImage Then
             With sheet.Shapes
-                objLine = .AddShape(msoShapeOval, x1, y1, iWidth, iHeight)
+                objShp = .AddShape(msoShapeOval, x1, y1, iWidth, iHeight)
             End With
-            With objLine
+            With objShp
                 .Line.ForeColor.RGB = RGB(0, 0, 0)
                 ' A fully transparent fill keeps the cell text under the circle readable.
                 .Fill.Transparency = 1 'とうめいに設定

@@ -1,4 +1,4 @@
-Module ModKojikeirekiSyvitro
+Module ModKojikeirekiHyogo
 
     '兵庫県指定の様式
     '補助的に（国交省OKPと同一）
@@ -140,9 +140,7 @@ Module ModKojikeirekiSyvitro
                     .Range("A5:L5").MergeCells = False
 
                     .Range("A5:L5").Font.Underline = False
-                    ' Borders(9) and style 1 are the XlEdgeBottom and xlContinuous values declared
-                    ' above.
-                    .Range("A5:E5").Borders(9).LineStyle = 1
+                    .Range("A5:E5").Borders(XlEdgeBottom).LineStyle = xlContinuous
 
                     .Range("A5").Value = "（建設工事の種類）"
                     .Range("E5").Value = "工事"

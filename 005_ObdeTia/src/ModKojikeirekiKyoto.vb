@@ -61,7 +61,7 @@ Module ModKojikeirekiKyoto
 
 
         Dim iRow As Integer
-        Dim iCol As Integer
+        Dim iItemNo As Integer
 
         Dim szFNameSjis As String
 
@@ -84,10 +84,10 @@ Module ModKojikeirekiKyoto
         Dim szYosanTaniShu As String
         Dim iGokeiJoho As Integer
 
-        Dim TotalUchiGaiku As Decimal
-        Dim TotalYosanTaniShu As Decimal
-        Dim TotalUchiMotoUke As Decimal
-        Dim TotalYosanTaniShuUchi As Decimal
+        Dim TotalKingaku As Decimal
+        Dim TotalKingakuUci As Decimal
+        Dim TotalKingakuMoto As Decimal
+        Dim TotalKingakuMotoUci As Decimal
 
 
         szFNameSjis = GetTmpFolder()
@@ -176,31 +176,31 @@ Module ModKojikeirekiKyoto
                     ' The totals are reset for each sheet, so row 26 shows that sheet's subtotal
                     ' only.
                     iGokeiJoho = 0
-                    TotalUchiGaiku = 0
-                    TotalYosanTaniShu = 0
-                    TotalUchiMotoUke = 0
-                    TotalYosanTaniShuUchi = 0
+                    TotalKingaku = 0
+                    TotalKingakuUci = 0
+                    TotalKingakuMoto = 0
+                    TotalKingakuMotoUci = 0
 
                     For i As Integer = 0 To 12
                         ' Sheet k holds jobs 13k to 13k+12. For example, on the second sheet
                         ' (iSheetNumCnt = 1), i = 0 reads job 13.
-                        iCol = CInt(i + iSheetNumCnt * 13)
+                        iItemNo = i + iSheetNumCnt * 13
 
                         '建設工事の種類
-                        szBuf = "r" & CStr(iCol) & "c4"
+                        szBuf = "r" & CStr(iItemNo) & "c4"
                         szBuf = getItemData(szFNameSjis, szBuf)
                         ' Only jobs whose c4 is "-1" are written. A skipped job still uses its
                         ' row, because r_occ advances anyway.
                         If szBuf = "-1" Then
                             '工事名称
-                            szBuf = "r" & CStr(iCol) & "c5"
+                            szBuf = "r" & CStr(iItemNo) & "c5"
                             szBuf = getItemData(szFNameSjis, szBuf)
                             If szBuf.Length > 0 Then
                                 .Cells(r_occ, "A") = szBuf.Replace("<br>", vbCrLf)
                             End If
 
                             '請け負った立場
-                            szBuf = "r" & CStr(iCol) & "c7"
+                            szBuf = "r" & CStr(iItemNo) & "c7"
                             szTachiba = getItemData(szFNameSjis, szBuf)
                             If szTachiba.Length > 0 Then
                                 .Cells(r_occ, "B") = szTachiba
@@ -208,7 +208,7 @@ Module ModKojikeirekiKyoto
                             End If
 
                             'シェア
-                            szBuf = "r" & CStr(iCol) & "c9"
+                            szBuf = "r" & CStr(iItemNo) & "c9"
                             szBuf = getItemData(szFNameSjis, szBuf)
                             If StrComp(szBuf, "-1") = 0 Then
                                 .Cells(r_occ, "C") = "JV"
@@ -216,14 +216,14 @@ Module ModKojikeirekiKyoto
                             End If
 
                             '施工場所
-                            szBuf = "r" & CStr(iCol) & "c12"
+                            szBuf = "r" & CStr(iItemNo) & "c12"
                             szBuf = getItemData(szFNameSjis, szBuf)
                             If szBuf.Length > 0 Then
                                 .Cells(r_occ, "D") = szBuf.Replace("<br>", vbCrLf)
                             End If
 
                             '発注者
-                            szBuf = "r" & CStr(iCol) & "c14"
+                            szBuf = "r" & CStr(iItemNo) & "c14"
                             szBuf = getItemData(szFNameSjis, szBuf)
                             If szBuf.Length > 0 Then
                                 .Cells(r_occ, "E") = szBuf.Replace("<br>", vbCrLf)
@@ -231,7 +231,7 @@ Module ModKojikeirekiKyoto
                             End If
 
                             '種別
-                            szBuf = "r" & CStr(iCol) & "c16"
+                            szBuf = "r" & CStr(iItemNo) & "c16"
                             szBuf = getItemData(szFNameSjis, szBuf)
                             If szBuf.Length > 0 Then
                                 .Cells(r_occ, "F") = szBuf.Replace("<br>", vbCrLf)
@@ -239,7 +239,7 @@ Module ModKojikeirekiKyoto
                             End If
 
                             '特定建設業
-                            szBuf = "r" & CStr(iCol) & "c18"
+                            szBuf = "r" & CStr(iItemNo) & "c18"
                             szBuf = getItemData(szFNameSjis, szBuf)
                             If StrComp(szBuf, "-1") = 0 Then
                                 .Cells(r_occ, "G") = "レ"
@@ -247,7 +247,7 @@ Module ModKojikeirekiKyoto
                             End If
 
                             '一般建設業
-                            szBuf = "r" & CStr(iCol) & "c19"
+                            szBuf = "r" & CStr(iItemNo) & "c19"
                             szBuf = getItemData(szFNameSjis, szBuf)
                             If StrComp(szBuf, "-1") = 0 Then
                                 .Cells(r_occ, "H") = "レ"
@@ -255,9 +255,9 @@ Module ModKojikeirekiKyoto
                             End If
 
                             '請負金額 内
-                            szBuf = "r" & CStr(iCol) & "c20"
+                            szBuf = "r" & CStr(iItemNo) & "c20"
                             szBuf = getItemData(szFNameSjis, szBuf)
-                            szBuf2 = "r" & CStr(iCol) & "c23"
+                            szBuf2 = "r" & CStr(iItemNo) & "c23"
                             szBuf2 = getItemData(szFNameSjis, szBuf2)
                             ' When both amounts exist, c23 is shown in parentheses above c20, and
                             ' only c23 is added to the totals. Otherwise c20 is shown and added.
@@ -266,34 +266,34 @@ Module ModKojikeirekiKyoto
                                 ' The count includes only jobs that have an amount, not every
                                 ' flagged job.
                                 iGokeiJoho = iGokeiJoho + 1
-                                TotalUchiGaiku = TotalUchiGaiku + nz(szBuf2)
+                                TotalKingaku = TotalKingaku + nz(szBuf2)
                                 ' Only jobs whose role is exactly "元請" add to this total.
-                                If StrComp(szTachiba, "元請") = 0 Then TotalUchiMotoUke = TotalUchiMotoUke + nz(szBuf2)
+                                If StrComp(szTachiba, "元請") = 0 Then TotalKingakuMoto = TotalKingakuMoto + nz(szBuf2)
                             ElseIf szBuf.Length > 0 Then
                                 .Cells(r_occ, "I") = dispNum(szBuf) & "千円"
                                 iGokeiJoho = iGokeiJoho + 1
-                                TotalUchiGaiku = TotalUchiGaiku + nz(szBuf)
-                                If StrComp(szTachiba, "元請") = 0 Then TotalUchiMotoUke = TotalUchiMotoUke + nz(szBuf)
+                                TotalKingaku = TotalKingaku + nz(szBuf)
+                                If StrComp(szTachiba, "元請") = 0 Then TotalKingakuMoto = TotalKingakuMoto + nz(szBuf)
                             End If
                             '請負金額 元
-                            szBuf = "r" & CStr(iCol) & "c26"
+                            szBuf = "r" & CStr(iItemNo) & "c26"
                             szBuf = getItemData(szFNameSjis, szBuf)
-                            szBuf2 = "r" & CStr(iCol) & "c29"
+                            szBuf2 = "r" & CStr(iItemNo) & "c29"
                             szBuf2 = getItemData(szFNameSjis, szBuf2)
                             If szBuf.Length > 0 And szBuf2.Length > 0 Then
                                 .Cells(r_occ, "J") = "(" & dispNum(szBuf2) & ")" & vbCrLf & dispNum(szBuf) & "千円"
-                                TotalYosanTaniShu = TotalYosanTaniShu + nz(szBuf2)
-                                If StrComp(szTachiba, "元請") = 0 Then TotalYosanTaniShuUchi = TotalYosanTaniShuUchi + nz(szBuf2)
+                                TotalKingakuUci = TotalKingakuUci + nz(szBuf2)
+                                If StrComp(szTachiba, "元請") = 0 Then TotalKingakuMotoUci = TotalKingakuMotoUci + nz(szBuf2)
                             ElseIf szBuf.Length > 0 Then
                                 .Cells(r_occ, "J") = dispNum(szBuf) & "千円"
-                                TotalYosanTaniShu = TotalYosanTaniShu + nz(szBuf)
-                                If StrComp(szTachiba, "元請") = 0 Then TotalYosanTaniShuUchi = TotalYosanTaniShuUchi + nz(szBuf)
+                                TotalKingakuUci = TotalKingakuUci + nz(szBuf)
+                                If StrComp(szTachiba, "元請") = 0 Then TotalKingakuMotoUci = TotalKingakuMotoUci + nz(szBuf)
                             End If
 
                             '工期
-                            szBuf = "r" & CStr(iCol) & "c32"
+                            szBuf = "r" & CStr(iItemNo) & "c32"
                             szBuf = getItemData(szFNameSjis, szBuf)
-                            szBuf2 = "r" & CStr(iCol) & "c33"
+                            szBuf2 = "r" & CStr(iItemNo) & "c33"
                             szBuf2 = getItemData(szFNameSjis, szBuf2)
                             If szBuf.Length > 0 And szBuf2.Length > 0 Then
                                 ' The date is written only when both the year and the month are
@@ -301,9 +301,9 @@ Module ModKojikeirekiKyoto
                                 .Cells(r_occ, "K") = szBuf & "年" & szBuf2 & "月"
                             End If
 
-                            szBuf = "r" & CStr(iCol) & "c35"
+                            szBuf = "r" & CStr(iItemNo) & "c35"
                             szBuf = getItemData(szFNameSjis, szBuf)
-                            szBuf2 = "r" & CStr(iCol) & "c36"
+                            szBuf2 = "r" & CStr(iItemNo) & "c36"
                             szBuf2 = getItemData(szFNameSjis, szBuf2)
                             If szBuf.Length > 0 And szBuf2.Length > 0 Then
                                 .Cells(r_occ, "L") = szBuf & "年" & szBuf2 & "月"
@@ -316,11 +316,11 @@ Module ModKojikeirekiKyoto
                     r_occ = 26
                     '完成工事高
                     .Cells(r_occ, "H") = dispNum(CStr(iGokeiJoho)) & " 件"
-                    .Cells(r_occ, "I") = dispNum(CStr(TotalUchiGaiku)) & "千円"
-                    .Cells(r_occ, "J") = dispNum(CStr(TotalYosanTaniShu)) & "千円"
+                    .Cells(r_occ, "I") = dispNum(CStr(TotalKingaku)) & "千円"
+                    .Cells(r_occ, "J") = dispNum(CStr(TotalKingakuUci)) & "千円"
                     'ジェーヴィー施工高
-                    .Cells(r_occ + 1, "K") = dispNum(CStr(TotalUchiMotoUke)) & "千円"
-                    .Cells(r_occ + 1, "L") = dispNum(CStr(TotalYosanTaniShuUchi)) & "千円"
+                    .Cells(r_occ + 1, "K") = dispNum(CStr(TotalKingakuMoto)) & "千円"
+                    .Cells(r_occ + 1, "L") = dispNum(CStr(TotalKingakuMotoUci)) & "千円"
 
                     iSheetNumCnt = iSheetNumCnt + 1
                     ' The exit check comes after the subtotals, so the last sheet is filled before

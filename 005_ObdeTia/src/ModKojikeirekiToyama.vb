@@ -23,7 +23,7 @@ Module ModKojikeirekiToyama
     ''' Copies the template to the output path and fills the copy in a visible Excel. An existing
     ''' output file is deleted only after the user confirms with OK.
     ''' </summary>
-    Public Sub 工事経歴書宮富山県ExOutMain()
+    Public Sub 工事経歴書富山県ExOutMain()
         Dim bRet As Boolean
         Dim objExcel As Object
 
@@ -78,7 +78,7 @@ Module ModKojikeirekiToyama
         Dim s As String = ""
         Dim sVal As String = ""
         Dim i As Integer = 0        'エクセルの行用
-        Dim igKenNum As Integer = 0
+        Dim iSheetNo As Integer = 0
         Dim iNumSheet As Integer = 0    '必要なシートの数
         Dim iLoop As Integer = 0
         Dim iRowOfs As Integer = 0  'テキストデータの行位置用
@@ -186,8 +186,8 @@ Module ModKojikeirekiToyama
                 ' The 13 offsets fill rows 15 through 27. Row 28 stays empty and row 29 holds the
                 ' subtotal.
                 For iRowOfs = 0 To 12
-                    ' Example: the second sheet (igKenNum = 1) at offset 0 reads item r13.
-                    iLoop = iRowOfs + igKenNum * 13
+                    ' Example: the second sheet (iSheetNo = 1) at offset 0 reads item r13.
+                    iLoop = iRowOfs + iSheetNo * 13
 
                     s = "r" & iLoop & "c4"
                     sVal = getItemData(szfname, s)
@@ -325,13 +325,13 @@ Module ModKojikeirekiToyama
                 osht.Cells(i + 1, "K") = dispNum(decgMoto) & "千円"
                 osht.Cells(i + 1, "L") = dispNum(decgMotoUchi) & "千円"
 
-                igKenNum = igKenNum + 1
+                iSheetNo = iSheetNo + 1
                 ' With no data rows iNumSheet is 0, yet the first sheet is still filled once
                 ' before this exit.
-                If igKenNum >= iNumSheet Then
+                If iSheetNo >= iNumSheet Then
                     Exit Do
                 End If
-                szSheet = getSheetName(igKenNum)
+                szSheet = getSheetName(iSheetNo)
             Loop
 
             ''総計の値を入れる

@@ -43,10 +43,10 @@ Module ModSaitamaGiryaku
         Dim szFnameSjis As String
         Dim sheet As Object = Nothing
         Dim szValue As String = ""
-        Dim wYear As String = ""
         Dim wGengo As String = ""
         Dim wDay As String = ""
         Dim wMonth As String = ""
+        Dim wYear As String = ""
         Dim i As Integer = 0
         Dim r As Integer = 0
         Dim iYosiNo As Integer = 0
@@ -134,28 +134,28 @@ Module ModSaitamaGiryaku
                         ' 1) reads items 9 to 17.
                         i = iYosiNo * 9 + iGyo
                         '開始年月日（現場）
-                        wYear = "k" & i & "c0"
-                        wYear = getItemData(szFnameSjis, wYear)
-                        wMonth = "k" & i & "c1"
-                        wMonth = getItemData(szFnameSjis, wMonth)
-                        wDay = "k" & i & "c2"
-                        wDay = getItemData(szFnameSjis, wDay)
-                        wGengo = "k" & i & "c3"
+                        wGengo = "k" & i & "c0"
                         wGengo = getItemData(szFnameSjis, wGengo)
+                        wYear = "k" & i & "c1"
+                        wYear = getItemData(szFnameSjis, wYear)
+                        wMonth = "k" & i & "c2"
+                        wMonth = getItemData(szFnameSjis, wMonth)
+                        wDay = "k" & i & "c3"
+                        wDay = getItemData(szFnameSjis, wDay)
                         ' The text reads c0, c1, 年, c2, 月, c3, 日 in that order. The date cells are
                         ' written even when the keys are absent, whereas the name and amount cells
                         ' keep the template text when their value is empty.
-                        .cells(r, "V") = wYear & " " & wMonth & " 年 " & wDay & " 月 " & wGengo & " 日"
+                        .cells(r, "V") = wGengo & " " & wYear & " 年 " & wMonth & " 月 " & wDay & " 日"
                         '完成年月日（現場）
-                        wYear = "k" & i & "c4"
-                        wYear = getItemData(szFnameSjis, wYear)
-                        wMonth = "k" & i & "c5"
-                        wMonth = getItemData(szFnameSjis, wMonth)
-                        wDay = "k" & i & "c6"
-                        wDay = getItemData(szFnameSjis, wDay)
-                        wGengo = "k" & i & "c7"
+                        wGengo = "k" & i & "c4"
                         wGengo = getItemData(szFnameSjis, wGengo)
-                        .cells(r + 4, "V") = wYear & " " & wMonth & " 年 " & wDay & " 月 " & wGengo & " 日"
+                        wYear = "k" & i & "c5"
+                        wYear = getItemData(szFnameSjis, wYear)
+                        wMonth = "k" & i & "c6"
+                        wMonth = getItemData(szFnameSjis, wMonth)
+                        wDay = "k" & i & "c7"
+                        wDay = getItemData(szFnameSjis, wDay)
+                        .cells(r + 4, "V") = wGengo & " " & wYear & " 年 " & wMonth & " 月 " & wDay & " 日"
                         '工事名
                         szValue = "k" & i & "c8"
                         szValue = getItemData(szFnameSjis, szValue)

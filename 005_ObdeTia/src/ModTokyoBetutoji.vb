@@ -41,7 +41,6 @@ Module ModTokyoBetutoji
     ''' </summary>
     Private Sub TokyoBetutojiExOut(ByRef objExcel As Object, bVisible As Boolean)
         Dim sheet As Object = Nothing
-        Dim szTmp As String = ""
 
         Try
             ' If the workbook has no sheet named 都知事, the error is caught and only the generic
@@ -50,8 +49,7 @@ Module ModTokyoBetutoji
             DeleteAddShape(sheet)
 
             With sheet
-                szTmp = szgCorp
-                .Cells(6, "C") = szTmp
+                .Cells(6, "C") = szgCorp
             End With
 
             If bVisible Then 'TrueならVisible

@@ -48,9 +48,7 @@ Module ModXmlFenvovexEtc
     ''' index 1.
     ''' </summary>
     Private Function itemExp(ByRef xw As System.Xml.XmlWriter, ByRef srPage As System.IO.StreamReader, ByVal szCntName As String) As Boolean
-        Dim szTmp As String = ""
-        szTmp = srPage.ReadLine.Split(","c)(1)
-        xw.WriteElementString(szCntName, szTmp)
+        xw.WriteElementString(szCntName, srPage.ReadLine.Split(","c)(1))
         Return True
     End Function
 
@@ -85,7 +83,6 @@ Module ModXmlFenvovexEtc
         itemExp(xw, srPage, "建設工事に従事する者の就業履歴を蓄積するために必要な措置の実施状況")
 
         itemExp(xw, srPage, "営業年数")
-        '   #5699
         itemExp(xw, srPage, "初めて許可登録を受けた年月日")
 
         '（休業等期間）年月
@@ -93,7 +90,6 @@ Module ModXmlFenvovexEtc
         ' The year and month of the suspension period come from two consecutive lines.
         itemExp(xw, srPage, "休業等期間_月")
 
-        '   #5599
         itemExp(xw, srPage, "備考")
 
         itemExp(xw, srPage, "民事再生法又は会社更生法の適用の有無")

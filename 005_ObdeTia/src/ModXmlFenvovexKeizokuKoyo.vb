@@ -49,9 +49,7 @@ Module ModXmlFenvovexKeizokuKoyo
     End Function
 
     Private Function itemExp(ByRef xw As System.Xml.XmlWriter, ByRef srPage As System.IO.StreamReader, ByVal szCntName As String) As Boolean
-        Dim szTmp As String = ""
-        szTmp = srPage.ReadLine.Split(","c)(1)
-        xw.WriteElementString(szCntName, szTmp)
+        xw.WriteElementString(szCntName, srPage.ReadLine.Split(","c)(1))
         Return True
     End Function
 

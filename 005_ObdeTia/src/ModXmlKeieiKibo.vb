@@ -62,14 +62,14 @@ Module ModXmlKeieiKibo
         Else
             MsgBox("「経営規模等評価申請書」XMLファイルがありませんでした", vbInformation, "JCIP XML出力")
         End If
-        Dim sHeader As String =
+        Dim sKankodaka As String =
                                 fnameKobetu & "25_11_1_KeieiKiboKankodaka.xml"
-        If System.IO.File.Exists(sHeader) Then
-            If checkXmlContent(sHeader, "申請書",
+        If System.IO.File.Exists(sKankodaka) Then
+            If checkXmlContent(sKankodaka, "申請書",
                                 "工事種類別完成工事高工事種類別元請完成工事高") = False Then
                 MsgBox("「工事種類別完成工事高」XMLファイルが異常です", vbInformation, "JCIP XML出力")
             Else
-                If ModXmlWriter.appendXmlFile(sw, sHeader) = False Then
+                If ModXmlWriter.appendXmlFile(sw, sKankodaka) = False Then
                     MsgBox("「工事種類別完成工事高」のXML追加に失敗しました", vbInformation, "JCIP XML出力")
                 End If
             End If
@@ -91,14 +91,14 @@ Module ModXmlKeieiKibo
             MsgBox("「技術職員名簿」XMLファイルがありませんでした", vbInformation, "JCIP XML出力")
         End If
 
-        Dim s292 As String =
+        Dim sSonota As String =
                                 fnameKobetu & "25_11_3_KeieiKibosonota.xml"
-        If System.IO.File.Exists(s292) Then
-            If checkXmlContent(s292, "申請書",
+        If System.IO.File.Exists(sSonota) Then
+            If checkXmlContent(sSonota, "申請書",
                                 "その他の審査項目社会性等") = False Then
                 MsgBox("「その他の審査項目」XMLファイルが異常です", vbInformation, "JCIP XML出力")
             Else
-                If ModXmlWriter.appendXmlFile(sw, s292) = False Then
+                If ModXmlWriter.appendXmlFile(sw, sSonota) = False Then
                     MsgBox("「その他の審査項目申請書」XML追加に失敗しました", vbInformation, "JCIP XML出力")
                 End If
             End If
@@ -154,12 +154,12 @@ Module ModXmlKeieiKibo
             Dim d As Date = CDate(szgKimatubi)
             Dim day As Date = New Date(2023, 8, 14)
             If d >= day Then
-                Dim YsmJisseki As String = fnameKobetu & "6_ShugyoRireki.xml"
-                If System.IO.File.Exists(YsmJisseki) Then
-                    If checkXmlContent(YsmJisseki, "申請書", "建設工事に従事する者の就業履歴を蓄積するために必要な措置を実施した旨の誓約書及び情報共有に関する同意書") = False Then
+                Dim sShugyoRireki As String = fnameKobetu & "6_ShugyoRireki.xml"
+                If System.IO.File.Exists(sShugyoRireki) Then
+                    If checkXmlContent(sShugyoRireki, "申請書", "建設工事に従事する者の就業履歴を蓄積するために必要な措置を実施した旨の誓約書及び情報共有に関する同意書") = False Then
                         MsgBox("「就業履歴蓄積の同意書」XMLファイルが異常です", vbInformation, "JCIP XML出力")
                     Else
-                        If ModXmlWriter.appendXmlFile(sw, YsmJisseki) = False Then
+                        If ModXmlWriter.appendXmlFile(sw, sShugyoRireki) = False Then
                             MsgBox("「就業履歴蓄積の同意書」XML追加に失敗しました", vbInformation, "JCIP XML出力")
                         End If
                     End If

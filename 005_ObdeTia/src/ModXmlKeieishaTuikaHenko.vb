@@ -20,7 +20,6 @@ Module ModXmlKeieishaTuikaHenko
         Dim szFolder As String
         Dim szFnameHeader As String
 
-        Dim res As Boolean
 
         szXmlFileName = szgXmlFname
 
@@ -77,8 +76,7 @@ Module ModXmlKeieishaTuikaHenko
 
         sw.Close()
 
-        res = True
-        Return res
+        Return True
     End Function
 
     ''' <summary>
@@ -95,7 +93,6 @@ Module ModXmlKeieishaTuikaHenko
         Dim szFolder As String
         Dim szFnameHeader As String
 
-        Dim res As Boolean
 
         szXmlFileName = szgXmlFname
 
@@ -142,8 +139,7 @@ Module ModXmlKeieishaTuikaHenko
 
         sw.Close()
 
-        res = True
-        Return res
+        Return True
     End Function
 
 #Region "経営業務の管理責任者に準ずる地位にあつて経営業務を補佐した経験の認定に関する調書"

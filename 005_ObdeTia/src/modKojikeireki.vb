@@ -25,7 +25,7 @@ Module ModKojiKeireki
                 Call 工事経歴書宮城県ExOutMain()
                 Exit Sub
             Case "富山県"
-                Call 工事経歴書宮富山県ExOutMain()
+                Call 工事経歴書富山県ExOutMain()
                 Exit Sub
             Case "京都府"
                 Call 工事経歴書京都府ExOutMain()
