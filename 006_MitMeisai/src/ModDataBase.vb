@@ -34,10 +34,8 @@ Module ModDataBase
     Private Function GetCnString(ByVal bServer As Boolean, ByVal szDbName As String) As String
 
         If bServer Then
-            Dim szFName As String
             'Local
-            szFName = "server=localhost\" + szgLocalInstance + "; database=" + szDbName + "; Integrated Security=SSPI;"
-            GetCnString = szFName
+            GetCnString = "server=localhost\" + szgLocalInstance + "; database=" + szDbName + "; Integrated Security=SSPI;"
         Else
             'Remote
             GetCnString = "server=" + szgRemoteServer + "\" + szgRemoteInstance + "; database=" + szDbName + "; user id=sa; password=" + szgPassword + ";"

@@ -51,7 +51,7 @@ Module ModIniFile
         End If
 
         bgAllUser = GetPrivateProfileBool("Env", "All User", True, szIniFname)
-        igMode = GetPrivateProfileInt("Env", "Mode", 2, szIniFname)
+        igMode = GetPrivateProfileInt("Env", "Mode", VB25MITMEISAIMODE_MEISAI, szIniFname)
         bgServer = GetPrivateProfileBool("Env", "Server", True, szIniFname)
 
         ' A key that is present but empty returns "" rather than the default, so the empty case is
@@ -83,7 +83,7 @@ Module ModIniFile
         igCorpID = GetPrivateProfileInt("Env", "CorpID", 1, szIniFname)
         ' MeishoKikaku is read only in mode 1; in other modes igMeishoKikaku keeps its earlier
         ' value.
-        If igMode = 1 Then
+        If igMode = VB25MITMEISAIMODE_KAISO Then
             igMeishoKikaku = GetPrivateProfileInt("Env", "MeishoKikaku", 1, szIniFname)
         End If
         GetPrivateProfileString("Env", "MitumoriFolder", "", szFld, szFld.Capacity, szIniFname)

@@ -75,7 +75,7 @@ Module ModMitumori
         szSQL = szSQL & "Format, Arari, ArariRitu, Tekiyo, TekiyoFont "
         ' Only rows with RowCat = 1 are copied, in RowNo order. Each RowNo is written into the No
         ' column of t_MitMeisai.
-        szSQL = szSQL & "FROM tblMeisaiTmp WHERE RowCat = " & (1).ToString & " AND MitID = " & iMitID.ToString & " "
+        szSQL = szSQL & "FROM tblMeisaiTmp WHERE RowCat = " & ROWCAT_MIT.ToString & " AND MitID = " & iMitID.ToString & " "
         szSQL = szSQL & " ORDER BY RowNo"
 
         Dim cnn As SqlClient.SqlConnection = Nothing
@@ -664,10 +664,10 @@ Module ModMitumori
                             ", 1, 1, 0, 0, " & _
                             "0, 0, 1, 1, "
             szSQL = szSQL & "10, 10, 2, 2, 10, 10, 2, 2, "
-            ' The three totals-format columns start at 1, the value of PRNGOUKEI_YENBAR.
+            ' The three totals-format columns start at PRNGOUKEI_YENBAR.
             ' ShiftCount and KikakuShiftCount start at 4, and BcsCsv starts at 0.
-            szSQL = szSQL & "0, '-', 0, " & igMeishoKikaku & ", " & iTankaNo & ", " & 1 & ", " & _
-                            1 & ", " & 1 & ", 4, 4, " & 0 & ", " & _
+            szSQL = szSQL & "0, '-', 0, " & igMeishoKikaku & ", " & iTankaNo & ", " & PRNGOUKEI_YENBAR & ", " & _
+                            PRNGOUKEI_YENBAR & ", " & PRNGOUKEI_YENBAR & ", 4, 4, " & 0 & ", " & _
                             GetNullStringSQ(GetHostName()) & ", "
             ' New = 1 marks the row as new. UpdateRecordExHyoFromTmpBody sets it back to 0 on
             ' save.
@@ -716,7 +716,7 @@ Module ModMitumori
         Try
             ' Category 2 rows are the ones counted as layers. Any row found returns True, and any
             ' error returns False.
-            Dim szSQL As String = "SELECT Category FROM t_MitMeisai WHERE MitID = " & iID & " AND Category = " & 2
+            Dim szSQL As String = "SELECT Category FROM t_MitMeisai WHERE MitID = " & iID & " AND Category = " & MITMCAT_OYA
             cnn = New SqlClient.SqlConnection(GetCnStringMitumori(bgServer))
             Dim cmd As New SqlClient.SqlCommand(szSQL, cnn)
 

@@ -86,13 +86,13 @@ Module ModTable
     Public Function GetMeishoFromCategory(ByVal iCategory As Integer) As String
         Dim szMeisho As String = ""
         Select Case iCategory
-            Case 5
+            Case MITMCAT_KINGAKUNOTAX
                 szMeisho = "税抜合計金額"
 
-            Case 6
+            Case MITMCAT_TAX
                 szMeisho = "消費税"
 
-            Case 7
+            Case MITMCAT_KINGAKUTAX
                 szMeisho = "税込合計金額"
 
         End Select

@@ -260,7 +260,7 @@ Module ModTableCopy
                 ' connection busy until it is closed.
                 Call UpdateTblMeisaiCopyRowNoRow(dr("ID"), iRowStart)
 
-                If dr("RowCat") = 2 Then iRowStart = iRowStart + 1
+                If dr("RowCat") = ROWCAT_GEN Then iRowStart = iRowStart + 1
             End While
             dr.Close()
             cn.Close()

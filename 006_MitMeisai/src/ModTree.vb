@@ -4,7 +4,7 @@ Module ModTree
     ''' Returns True if any descendant at any depth is checked. The node's own Checked state is
     ''' ignored. The search is depth first and stops at the first hit.
     ''' </summary>
-    Private Function HasChildNodes(ByVal node As TreeNode) As Boolean
+    Private Function HasCheckedChildNodes(ByVal node As TreeNode) As Boolean
         Dim checkNode As TreeNode
 
         ' Childノードを持っていないなら False を返す。
@@ -20,7 +20,7 @@ Module ModTree
             End If
 
             ' さらに下位ノードを持っていたら、再起処理（循環処理）
-            If HasChildNodes(checkNode) Then
+            If HasCheckedChildNodes(checkNode) Then
                 Return True
             End If
         Next checkNode

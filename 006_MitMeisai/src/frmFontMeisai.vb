@@ -41,7 +41,7 @@ Public Class frmFontMeisai
         igFontID = iFontID
         bgChgFlag = False
 
-        Dim bBoldFlag As Boolean
+        Dim bSameFontSetting As Boolean
         Dim iSize As Integer = 0
         Dim sAlign As String
         Dim sFul As String = ""
@@ -52,7 +52,7 @@ Public Class frmFontMeisai
         sSize = ""
         sAlign = ""
 
-        bBoldFlag = False
+        bSameFontSetting = False
 
         lstName.Items.Clear()
         lstName.Items.Add("明朝")
@@ -64,7 +64,7 @@ Public Class frmFontMeisai
 
         lstSize.Items.Clear()
         ' Sizes 5 through 40 inclusive, 36 entries.
-        For iSize = 5 To 40
+        For iSize = FONTSIZEMIN To FONTSIZEMAX
             lstSize.Items.Add(iSize)
         Next
 
@@ -75,7 +75,7 @@ Public Class frmFontMeisai
 
         sFul = GetFontInfoMeisaiFromSqlData(iMeisaiID, iFontID)
         ' When no stored setting can be unpacked, the dialog shows 明朝, 標準, size 11, left aligned.
-        If Not (UnpackFontInf(sFul, sName, sStyle, sSize, sAlign, bBoldFlag)) Then
+        If Not (UnpackFontInf(sFul, sName, sStyle, sSize, sAlign, bSameFontSetting)) Then
             lstName.Text = "明朝"
             lstStyle.Text = "標準"
             lstSize.Text = "11"
@@ -119,7 +119,7 @@ Public Class frmFontMeisai
             Exit Sub
         End If
 
-        Dim sBold As Boolean
+        Dim bSameFontSetting As Boolean
         Dim sAlign As String
         Dim sFul As String = ""
         Dim sName As String = lstName.Text
@@ -128,17 +128,17 @@ Public Class frmFontMeisai
 
         sSize = lstSize.Text
         sAlign = lstAlign.Text
-        sBold = False
+        bSameFontSetting = False
 
-        ' sBold holds the all-lines checkbox state and decides which update runs below.
+        ' The all-lines checkbox decides which update runs below.
         If chkAll.Checked Then
-            sBold = True
+            bSameFontSetting = True
         End If
 
-        Call PackFontInf(sName, sStyle, sSize, sAlign, sBold, sFul)
+        Call PackFontInf(sName, sStyle, sSize, sAlign, bSameFontSetting, sFul)
         ' The all-lines update is keyed by igMitID and bgLayerMitumori, not by the line ID given
         ' to ResetAll.
-        If sBold Then
+        If bSameFontSetting Then
             '内訳明細を更新する
             Call UpdatFontSettingMeisaiAll(igMitID, igFontID, sFul, bgLayerMitumori)
         Else

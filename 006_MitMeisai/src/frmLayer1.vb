@@ -45,10 +45,10 @@ Public Class frmLayer1
             MsgBox("追加する場所が選択されていません", MsgBoxStyle.Information, "追加")
             Exit Sub
         End If
-        Dim NewNode As TreeNode = tv1.SelectedNode
+        Dim selNode As TreeNode = tv1.SelectedNode
         ' A node at level 6 cannot get children, so the tree never goes deeper than the six Layer
         ' columns written by SaveLayer.
-        If GetNodeDepth(NewNode.FullPath) >= 6 Then
+        If GetNodeDepth(selNode.FullPath) >= 6 Then
             MsgBox("6階層以上は作成できません", MsgBoxStyle.Information, "追加")
             Exit Sub
         End If
@@ -64,8 +64,8 @@ Public Class frmLayer1
             Exit Sub
         End If
 
-        NewNode.Nodes.Add(New TreeNode(Str1))
-        NewNode.Expand()
+        selNode.Nodes.Add(New TreeNode(Str1))
+        selNode.Expand()
         bgChgFlag = True
     End Sub
 
@@ -167,8 +167,8 @@ Public Class frmLayer1
             MsgBox("編集する場所が選択されていません", MsgBoxStyle.Information, "編集")
             Exit Sub
         End If
-        Dim NewNode As TreeNode = tv1.SelectedNode
-        NewNode.BeginEdit()
+        Dim selNode As TreeNode = tv1.SelectedNode
+        selNode.BeginEdit()
     End Sub
 
     Private Sub 追加AToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 追加AToolStripMenuItem.Click
@@ -176,8 +176,8 @@ Public Class frmLayer1
             MsgBox("追加する場所が選択されていません", MsgBoxStyle.Information, "追加")
             Exit Sub
         End If
-        Dim NewNode As TreeNode = tv1.SelectedNode
-        If GetNodeDepth(NewNode.FullPath) >= 6 Then
+        Dim selNode As TreeNode = tv1.SelectedNode
+        If GetNodeDepth(selNode.FullPath) >= 6 Then
             MsgBox("6階層以上は作成できません", MsgBoxStyle.Information, "追加")
             Exit Sub
         End If
@@ -188,8 +188,8 @@ Public Class frmLayer1
         If Str1.Length = 0 Then
             Exit Sub
         End If
-        NewNode.Nodes.Add(New TreeNode(Str1))
-        NewNode.Expand()
+        selNode.Nodes.Add(New TreeNode(Str1))
+        selNode.Expand()
         bgChgFlag = True
     End Sub
 

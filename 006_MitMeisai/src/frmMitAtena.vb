@@ -135,7 +135,7 @@ Public Class frmMitAtena
             .Columns("Eigyo").HeaderText = "営業所"
             .Columns("Tanto").HeaderText = "担当者"
 
-            For i = 0 To .ColumnCount.ToString - 1
+            For i = 0 To .ColumnCount - 1
                 .Columns(i).HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter
                 .Columns(i).HeaderCell.Style.Font = New Font("ＭＳ ゴシック", 9)
             Next

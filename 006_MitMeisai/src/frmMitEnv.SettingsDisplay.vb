@@ -128,9 +128,9 @@ Partial Public Class frmMitEnv
         ' A value other than 1 or 2 leaves both radio buttons as they are. On save, anything but
         ' "tax out" is stored as 2.
         Select Case igTaxKubun
-            Case 1
+            Case TAXKUBUN_OUT
                 Me.rbTaxOut.Checked = True
-            Case 2
+            Case TAXKUBUN_IN
                 Me.rbTaxIn.Checked = True
         End Select
 
@@ -199,9 +199,9 @@ Partial Public Class frmMitEnv
         bgSetItemNo = bgRowNoAuto
 
         If Me.rbTaxOut.Checked Then
-            igTaxKubun = 1
+            igTaxKubun = TAXKUBUN_OUT
         Else
-            igTaxKubun = 2
+            igTaxKubun = TAXKUBUN_IN
         End If
 
         ' Text converts implicitly to Integer; the listed items are only the whole numbers 0 to
@@ -273,11 +273,11 @@ Partial Public Class frmMitEnv
         ' Codes 1 to 3 map to indexes 0 to 2. Any other code leaves no selection, and saving that
         ' back gives 0.
         Select Case igGoukeiTaxFmt
-            Case 1
+            Case PRNGOUKEI_YENBAR
                 Me.cmbTaxFmt.SelectedIndex = 0
-            Case 2
+            Case PRNGOUKEI_YEN
                 Me.cmbTaxFmt.SelectedIndex = 1
-            Case 3
+            Case PRNGOUKEI_NONE
                 Me.cmbTaxFmt.SelectedIndex = 2
         End Select
 
@@ -287,11 +287,11 @@ Partial Public Class frmMitEnv
         Me.cmbGoukeiNoTaxFmt.Items.Add("\1,234")
         Me.cmbGoukeiNoTaxFmt.Items.Add("1,234")
         Select Case igGoukeiKingakuNoTaxFmt
-            Case 1
+            Case PRNGOUKEI_YENBAR
                 Me.cmbGoukeiNoTaxFmt.SelectedIndex = 0
-            Case 2
+            Case PRNGOUKEI_YEN
                 Me.cmbGoukeiNoTaxFmt.SelectedIndex = 1
-            Case 3
+            Case PRNGOUKEI_NONE
                 Me.cmbGoukeiNoTaxFmt.SelectedIndex = 2
         End Select
 
@@ -301,11 +301,11 @@ Partial Public Class frmMitEnv
         Me.cmbGoukeiTaxFmt.Items.Add("\1,234")
         Me.cmbGoukeiTaxFmt.Items.Add("1,234")
         Select Case igGoukeiKingakuTaxFmt
-            Case 1
+            Case PRNGOUKEI_YENBAR
                 Me.cmbGoukeiTaxFmt.SelectedIndex = 0
-            Case 2
+            Case PRNGOUKEI_YEN
                 Me.cmbGoukeiTaxFmt.SelectedIndex = 1
-            Case 3
+            Case PRNGOUKEI_NONE
                 Me.cmbGoukeiTaxFmt.SelectedIndex = 2
         End Select
 

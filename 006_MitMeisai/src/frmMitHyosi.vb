@@ -1004,7 +1004,7 @@ Public Class frmMitHyosi
         変更あり(True)
     End Sub
 
-    Private Sub TextBox1_TextChanged(sender As System.Object, e As System.EventArgs) Handles txtUrl.TextChanged
+    Private Sub txtUrl_TextChanged(sender As System.Object, e As System.EventArgs) Handles txtUrl.TextChanged
         If bgmInitEnd = False Then Exit Sub
         変更あり(True)
     End Sub

@@ -7,7 +7,7 @@ Partial Public Class frmMitMeisai
     Private Sub UpdateArariSameFormat(ByVal iMitID As Integer)
         Dim strSQL As String
         strSQL = " SELECT ID, MitKingaku, GenKingaku FROM tblMeisaiTmp " & _
-                 "WHERE MitID = @MitID AND RowCat = " & (1).ToString
+                 "WHERE MitID = @MitID AND RowCat = " & ROWCAT_MIT.ToString
         Dim iCount As Integer = 0
         Using cn As New SqlClient.SqlConnection(GetCnStringMitumori(True))
             Dim cm_info_sub As New SqlClient.SqlCommand(strSQL, cn)
@@ -72,15 +72,15 @@ Partial Public Class frmMitMeisai
     'できる入力機能が同じ場合、値引額かの比率計算か行基準の売上額がよくわからないので、マイナス金額を入力
     'できるのは入力する場所を数量と単価金額に限定するのではなく単位を除くすべての入力項目にする
     Private Function IsNebikiKingakuInput(ByVal iRowUp As Integer) As Boolean
-        Dim strCategory As String = ""
+        Dim szFormat As String = ""
         Dim bAutoSetCRLF As Boolean = False
         Dim iWidthShoubin As Integer = 0
         Dim iWidthTanka As Integer = 0
         Dim iWidthKingaku As Integer = 0
         Dim iKeisanHouhou As Integer = 0
         Dim iMaxRowHyouji As Integer = 0
-        strCategory = dv1.Rows(iRowUp).Cells("Format").Value.ToString
-        GetMitMeisaiEnv(strCategory, bAutoSetCRLF, iWidthShoubin, iWidthTanka, iWidthKingaku, iKeisanHouhou, iMaxRowHyouji)
+        szFormat = dv1.Rows(iRowUp).Cells("Format").Value.ToString
+        GetMitMeisaiEnv(szFormat, bAutoSetCRLF, iWidthShoubin, iWidthTanka, iWidthKingaku, iKeisanHouhou, iMaxRowHyouji)
         ' Only calculation method 9 means a category-15 row holds a discount amount. The other
         ' settings read here are not used.
         If iKeisanHouhou = 9 Then

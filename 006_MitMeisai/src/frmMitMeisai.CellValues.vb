@@ -47,7 +47,7 @@ Partial Public Class frmMitMeisai
         Dim retString As String
         ' Only category 3 rows return their Kingaku. Any other category gives an empty string, the
         ' same result as an empty amount.
-        If dv1.Rows(iRowUp).Cells("Category").Value = CInt(3) Then
+        If dv1.Rows(iRowUp).Cells("Category").Value = 3 Then
             retString = dv1.Rows(iRowUp).Cells("Kingaku").Value.ToString
         Else
             retString = ""
@@ -160,28 +160,28 @@ Partial Public Class frmMitMeisai
         Dim I As Integer
         Dim iRowUp As Integer
         Dim SaveRowIndex As Integer
-        Dim iShoukeiRow As Integer
+        Dim iUpperRow As Integer
 
         SaveRowIndex = e.RowIndex
         ' Treated as the upper row of the clicked row's pair, with the pair being that row and the
         ' next one.
-        iShoukeiRow = GetUpperRow(SaveRowIndex)
+        iUpperRow = GetUpperRow(SaveRowIndex)
         iRowUp = 0
         ' With exactly Ctrl held, and no other modifier, clicking either header toggles both rows
         ' of the pair. The decision reads the partner row rather than the clicked one, so both
         ' rows end in the same state.
         If Control.ModifierKeys = (Keys.Control) Then
-            If SaveRowIndex = iShoukeiRow Then
-                iRowUp = iShoukeiRow + 1
+            If SaveRowIndex = iUpperRow Then
+                iRowUp = iUpperRow + 1
             Else
-                iRowUp = iShoukeiRow
+                iRowUp = iUpperRow
             End If
             If dv1.Rows(iRowUp).Selected = True Then
-                dv1.Rows(iShoukeiRow).Selected = False
-                dv1.Rows(iShoukeiRow + 1).Selected = False
+                dv1.Rows(iUpperRow).Selected = False
+                dv1.Rows(iUpperRow + 1).Selected = False
             Else
-                dv1.Rows(iShoukeiRow).Selected = True
-                dv1.Rows(iShoukeiRow + 1).Selected = True
+                dv1.Rows(iUpperRow).Selected = True
+                dv1.Rows(iUpperRow + 1).Selected = True
             End If
         End If
         ' Commits any cell still being edited before the selection is handled.

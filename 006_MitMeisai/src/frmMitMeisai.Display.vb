@@ -18,7 +18,7 @@ Partial Public Class frmMitMeisai
         ' the first matching row is used.
         Dim iloopcount As Integer = 0
         Dim sySql As String = "SELECT MitNum, GenNum FROM t_MitMeisai " &
-                        "WHERE MitID = " & iMitID.ToString & " AND Category = " & 2.ToString
+                        "WHERE MitID = " & iMitID.ToString & " AND Category = " & MITMCAT_OYA.ToString
         ' A level whose igLayNo is 0 or less adds no condition, so that LayNo column matches any
         ' value.
         For iloopcount = 1 To 6
@@ -51,7 +51,7 @@ Partial Public Class frmMitMeisai
         End Try
     End Sub
 
-    Private Sub frmTest1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub frmMitMeisai_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If bgmChgFlag = True Then
             Dim iRetu As Integer
             iRetu = MsgBox("変更を保存して閉じますか？", MsgBoxStyle.YesNoCancel, "変更の保存確認")
@@ -94,7 +94,7 @@ Partial Public Class frmMitMeisai
         UpdateEditFlag(igMitID, False)
     End Sub
 
-    Private Sub frmTest1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMitMeisai_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ResetAll()
     End Sub
 
@@ -111,8 +111,8 @@ Partial Public Class frmMitMeisai
             Dim SelNode As TreeNode
 
             ySql = "SELECT * FROM tblMeisaiTmp WHERE MitID = " &
-                        igMitID.ToString & " AND RowCat = " & 1.ToString &
-                        " AND Category IN ( " & 2.ToString & ", " & 4.ToString & ")  ORDER BY RowNo"
+                        igMitID.ToString & " AND RowCat = " & ROWCAT_MIT.ToString &
+                        " AND Category IN ( " & MITMCAT_OYA.ToString & ", " & MITMCAT_GOUKEI.ToString & ")  ORDER BY RowNo"
             ycn = New SqlConnection(GetCnStringMitumori(True))
             ycm1 = New SqlCommand(ySql, ycn)
             SelNode = Nothing
@@ -354,7 +354,7 @@ Partial Public Class frmMitMeisai
                         If 定型句EToolStripMenuItem.Checked = False Then
                             tv1.Height = dv1.Top + dv1.Height - tv1.Top
                         Else
-                            tv1.Height = CInt(CInt(iHeight * 1 / 5))
+                            tv1.Height = CInt(iHeight * 1 / 5)
                         End If
                     End If
                     iTopPos = iTopPos + tv1.Height
@@ -398,9 +398,7 @@ Partial Public Class frmMitMeisai
             With dvTanka
                 'Gridの設定
                 .AutoGenerateColumns = True
-                Dim dtbyjz As DataTable
-                dtbyjz = GetData(sSel, bgServer)
-                bsTanka.DataSource = dtbyjz
+                bsTanka.DataSource = GetData(sSel, bgServer)
                 .DataSource = bsTanka
                 .AutoSizeRowsMode = DataGridViewAutoSizeRowsMode.None
                 .BorderStyle = BorderStyle.Fixed3D
@@ -445,9 +443,7 @@ Partial Public Class frmMitMeisai
             With dvTeikei
                 'Gridの設定
                 .AutoGenerateColumns = True
-                Dim dtbyjz As DataTable
-                dtbyjz = GetData(sSel, bgServer)
-                bsTeikei.DataSource = dtbyjz
+                bsTeikei.DataSource = GetData(sSel, bgServer)
                 .DataSource = bsTeikei
                 .AutoSizeRowsMode = DataGridViewAutoSizeRowsMode.None
                 .BorderStyle = BorderStyle.Fixed3D

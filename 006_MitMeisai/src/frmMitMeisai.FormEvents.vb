@@ -66,7 +66,7 @@ Partial Public Class frmMitMeisai
 
     End Sub
 
-    Private Sub frmTest1_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+    Private Sub frmMitMeisai_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
         '初期中はＲｅｓｉｚｅが動くので 初期終了後にしてもらう
         If bgmInitEnd = False Then Exit Sub
         ResizeProcess()
@@ -270,11 +270,9 @@ Partial Public Class frmMitMeisai
     Private Sub tv1_AfterSelect(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tv1.AfterSelect
         If bgmInitEnd = False Then Exit Sub
         Dim iMeisaiID As Integer
-        Dim igSelRowCandidat As Integer
         ' Each tree node's Tag holds the item ID stored in the quote row's "ID" cell.
         iMeisaiID = tv1.SelectedNode.Tag
-        igSelRowCandidat = GetRowIndexFromMeisaiID(iMeisaiID)
-        igSelRowIndex = igSelRowCandidat
+        igSelRowIndex = GetRowIndexFromMeisaiID(iMeisaiID)
         ' GetRowIndexFromMeisaiID can return 0 on an empty grid, so the index is checked before
         ' scrolling.
         If igSelRowIndex >= 0 And igSelRowIndex < dv1.Rows.Count Then
@@ -495,7 +493,7 @@ Partial Public Class frmMitMeisai
         End If
     End Sub
 
-    Private Sub frmTest1_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+    Private Sub frmMitMeisai_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         ' Resize is ignored until initialisation ends, so the first layout is done when the form
         ' is first shown.
         ResizeProcess()
@@ -710,9 +708,9 @@ Partial Public Class frmMitMeisai
         End With
     End Sub
     Private Sub ClearSelectedRows()
-        Dim szRGHasValue As System.Windows.Forms.DataGridViewRow
-        For Each szRGHasValue In dv1.SelectedRows
-            dv1.Rows(szRGHasValue.Index).Selected = False
+        Dim selectRow As System.Windows.Forms.DataGridViewRow
+        For Each selectRow In dv1.SelectedRows
+            dv1.Rows(selectRow.Index).Selected = False
         Next
     End Sub
 

@@ -538,7 +538,7 @@ Partial Public Class frmMitMeisai
         SetDvAlign()
     End Sub
 
-    Private Sub AddRow(ByVal iCategory As Integer)
+    Private Sub AddRow(ByVal iRowCat As Integer)
         Dim newRecord As DataRowView
         Dim rowNum As Integer
 
@@ -551,7 +551,7 @@ Partial Public Class frmMitMeisai
         newRecord("ID") = AddNewRecordtblMeisaiTmp(igMitID)
         rowNum = dv1.Rows.Count - 1
         dv1.Rows(rowNum).Cells("RowNo").Value = Int(dv1.Rows.Count / 2) + 1
-        dv1.Rows(rowNum).Cells("RowCat").Value = iCategory
+        dv1.Rows(rowNum).Cells("RowCat").Value = iRowCat
         dv1.Rows(rowNum).Cells("Category").Value = 1
         CopyUpRowDataForAddRow(rowNum)
         BindingSource1.EndEdit()
@@ -567,8 +567,8 @@ Partial Public Class frmMitMeisai
         Dim navset As Integer
         Dim szSpaceString As String
 
-        AddRow(1)
-        AddRow(2)
+        AddRow(ROWCAT_MIT)
+        AddRow(ROWCAT_GEN)
 
         rownow = 0
         laynext = 0

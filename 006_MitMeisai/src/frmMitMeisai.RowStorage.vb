@@ -9,7 +9,7 @@ Partial Public Class frmMitMeisai
 
     Private Sub UpdateRowAllRow(ByVal iRowIndex As Integer)
         Try
-            Dim iMitID As Integer
+            Dim iID As Integer
             Dim iLayNo1 As Integer
             Dim iLayNo2 As Integer
             Dim iLayNo3 As Integer
@@ -29,7 +29,7 @@ Partial Public Class frmMitMeisai
             Dim iRowCat As Integer
             Dim szSql As String
 
-            iMitID = dv1.Rows(iRowIndex).Cells("ID").Value
+            iID = dv1.Rows(iRowIndex).Cells("ID").Value
             iLayNo1 = IIf(dv1.Rows(iRowIndex).Cells("LayNo1").Value Is System.DBNull.Value, 0, dv1.Rows(iRowIndex).Cells("LayNo1").Value)
             iLayNo2 = IIf(dv1.Rows(iRowIndex).Cells("LayNo2").Value Is System.DBNull.Value, 0, dv1.Rows(iRowIndex).Cells("LayNo2").Value)
             iLayNo3 = IIf(dv1.Rows(iRowIndex).Cells("LayNo3").Value Is System.DBNull.Value, 0, dv1.Rows(iRowIndex).Cells("LayNo3").Value)
@@ -85,7 +85,7 @@ Partial Public Class frmMitMeisai
             szSql = szSql & "Arari = " & dArari.ToString & ", "
             szSql = szSql & "Tekiyo = '" & GetStrLenSql(dv1.Rows(iRowIndex).Cells("Biko").Value.ToString, 100) & "', "
             szSql = szSql & "Format = '" & szFormat.Replace("'", "''") & "', Align = " & iAlign.ToString & ", "
-            szSql = szSql & "RowCat = " & iRowCat.ToString & " WHERE ID = " & iMitID.ToString
+            szSql = szSql & "RowCat = " & iRowCat.ToString & " WHERE ID = " & iID.ToString
 
             UpdateRecord(szSql, True)
 
@@ -151,7 +151,7 @@ Partial Public Class frmMitMeisai
 
     End Sub
     Private Sub CopyUpRowDataForAddRow(ByVal iRowIndex As Integer)
-        Dim iUnderRowIndex As Integer = Int(iRowIndex / 2) * 2
+        Dim iRowUp As Integer = Int(iRowIndex / 2) * 2
         Dim iUpRowIndex As Integer
         iUpRowIndex = iRowIndex - 2
         If (iUpRowIndex < 0) Then
@@ -172,18 +172,18 @@ Partial Public Class frmMitMeisai
         End With
     End Sub
     Private Sub SetSelectedRow()
-        Dim iUnderRowIndex As Integer = 0
+        Dim iRowUp As Integer = 0
         Dim r As DataGridViewRow
         If dv1.SelectedRows.Count = 0 Then
-            iUnderRowIndex = Int(dv1.CurrentRow.Index / 2) * 2
-            dv1.Rows(iUnderRowIndex).Selected = True
-            dv1.Rows(iUnderRowIndex + 1).Selected = True
+            iRowUp = Int(dv1.CurrentRow.Index / 2) * 2
+            dv1.Rows(iRowUp).Selected = True
+            dv1.Rows(iRowUp + 1).Selected = True
             Exit Sub
         End If
         For Each r In dv1.SelectedRows
-            iUnderRowIndex = Int(r.Index / 2) * 2
-            dv1.Rows(iUnderRowIndex).Selected = True
-            dv1.Rows(iUnderRowIndex + 1).Selected = True
+            iRowUp = Int(r.Index / 2) * 2
+            dv1.Rows(iRowUp).Selected = True
+            dv1.Rows(iRowUp + 1).Selected = True
         Next
     End Sub
     Private Sub DeleteRow(ByVal iRowIndex As Integer)
@@ -404,13 +404,8 @@ Partial Public Class frmMitMeisai
         Dim iZappiJyouken As Integer = 0
         Dim iNebikiRow As Integer = 0
 
-        Dim dHasuData As Decimal
-        Dim dZappi As Decimal
-
         GetMitMeisaiEnv(szFormat, bHasZappi, iNebikiStart, iNebikiJyouken, iZappiStart, iZappiJyouken, iNebikiRow)
-        dHasuData = GetZappiKingaku(dShoukei, iNebikiRow, igHasuDecimal)
-        dZappi = dHasuData
-        GetZappiTopLayer = dZappi
+        GetZappiTopLayer = GetZappiKingaku(dShoukei, iNebikiRow, igHasuDecimal)
     End Function
     Private Function GetNebikiKingakuTopLayer(ByVal iMeisaiID As Integer, _
                                               ByVal szFormat As String, _

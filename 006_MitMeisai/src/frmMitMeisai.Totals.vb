@@ -119,7 +119,7 @@ Partial Public Class frmMitMeisai
         Dim MitID As Integer
 
         ' A pair without an ID gets no re-indent and no recalculation.
-        If TypeOf dv1.Rows(e.RowIndex).Cells("ID").Value Is DBNull Then         '2012/06/25　黒の６行目見積書の数量を入力するとオレンジのc「新」の積算巻にID=0のレコードが記録されました。不具合　不具合一覧表231
+        If TypeOf dv1.Rows(e.RowIndex).Cells("ID").Value Is DBNull Then         '2012/06/25　黒の６行目見積書の数量を入力するとオレンジのc「新」の積算巻にID=0のレコードが記録されました。
             Exit Sub
         Else
             ' Either row of a pair maps to its even price row. For example, RowIndex 7 gives
@@ -325,7 +325,6 @@ Partial Public Class frmMitMeisai
                         RowUriARari = GetNebikiKingakuRow(i, GoukeiTmpMit, iNebikiKeta)
 
                         If iNebikiKeta = 9 Then
-                            'バグ126
                             RowUriARari = GetKingaku(.Rows(i).Cells(COLKINGAKU).Value)        '値引き(端数処理無し）を大項目荒利とする
                         Else
                             .Rows(i).Cells(COLKINGAKU).Value = RowUriARari                     '端数処理後の値引き（見積金額）を金額への設定
@@ -372,7 +371,7 @@ Partial Public Class frmMitMeisai
                         ' as is and cgGoukeiNoTax is derived with GetZeinukiKingaku. Otherwise the
                         ' running total is cgGoukeiNoTax and cgGoukeiTax is derived with
                         ' GetZeikomiKingaku.
-                        If igTaxKubun = 2 Then
+                        If igTaxKubun = TAXKUBUN_IN Then
                             .Rows(i).Cells(COLKINGAKU).Value = GetZeinukiKingaku(GoukeiTmpMit, igTaxRate, igTaxDecimal)
                             .Rows(i + 1).Cells(COLKINGAKU).Value = GetZeinukiKingaku(GoukeiTmpGen, igTaxRate, igTaxDecimal)
                             cgGoukeiNoTax = GetZeinukiKingaku(GoukeiTmpMit, igTaxRate, igTaxDecimal)
@@ -391,7 +390,7 @@ Partial Public Class frmMitMeisai
                         cgTuboTanka = GetTuboTanka(cgMenseki, cgGoukeiNoTax)
 
                     Case 6   '（税）消費税額
-                        If igTaxKubun = 2 Then
+                        If igTaxKubun = TAXKUBUN_IN Then
                             cgTax = GetTaxIn(GoukeiTmpMit, igTaxRate, igTaxDecimal)
                             .Rows(i).Cells(COLKINGAKU).Value = cgTax
                             .Rows(i + 1).Cells(COLKINGAKU).Value = 0
@@ -401,7 +400,7 @@ Partial Public Class frmMitMeisai
                             .Rows(i + 1).Cells(COLKINGAKU).Value = 0
                         End If
                     Case 7   '（内明細）体）
-                        If igTaxKubun = 2 Then
+                        If igTaxKubun = TAXKUBUN_IN Then
                             .Rows(i).Cells(COLKINGAKU).Value = GoukeiTmpMit
                             .Rows(i + 1).Cells(COLKINGAKU).Value = GoukeiTmpGen  '原価
                             Call CalcSetArari(i)
@@ -436,7 +435,7 @@ Partial Public Class frmMitMeisai
 
     Private Function GetZappiRate(ByVal Row As Integer) As Integer
         Dim bDbl As Boolean
-        Dim i, ShoukeiHyouji, HeritsuZappi As Integer
+        Dim ShoukeiHyouji, HeritsuZappi As Integer
         Dim Id As Integer
         Dim iKitsuki, iShouhi, iZei As Integer
         Dim szFormat As String
@@ -445,17 +444,16 @@ Partial Public Class frmMitMeisai
         ' The rate comes from this row's own Format, whereas the discount and margin code read
         ' Format from GetUpperRow.
         Id = CInt(dv1.Rows(Row).Cells(COLID).Value)
-        szFormat = dv1.Rows(Row).Cells("Format").Value.ToString   '2012/07/05 bug269  書式の取得方法を変更
-        bRes = GetMitMeisaiEnv(szFormat, bDbl, iKitsuki, iZei, ShoukeiHyouji, iShouhi, HeritsuZappi)   '2012/07/05 bug269  書式を元に書式をバラした値を設定する
+        szFormat = dv1.Rows(Row).Cells("Format").Value.ToString   '2012/07/05 書式の取得方法を変更
+        bRes = GetMitMeisaiEnv(szFormat, bDbl, iKitsuki, iZei, ShoukeiHyouji, iShouhi, HeritsuZappi)   '2012/07/05 書式を元に書式をバラした値を設定する
         ' An unreadable Format gives rate 0, so the sundry row becomes 0.
         If bRes = False Then
             HeritsuZappi = 0
         End If
-        i = HeritsuZappi
-        Return i
+        Return HeritsuZappi
     End Function
 
-    '2012/06/26　bug157です。値引き端数の設定を無視した処理になっていました。 ***************************************
+    '2012/06/26　値引き端数の設定を無視した処理になっていました。 ***************************************
     Private Function GetNebikiKingakuRow(ByVal Row As Integer, ByVal cKingaku As Decimal, ByRef iNebiki As Integer) As Decimal
 
         Dim Amari As Decimal
@@ -465,10 +463,9 @@ Partial Public Class frmMitMeisai
         Dim iKitsuki, iShouhi, iZei, RowUpper As Integer
         Dim szFormat As Object
         Dim bRes As Boolean
-        Dim cNebikiKingaku As Decimal
         With dv1
             RowUpper = GetUpperRow(Row)
-            Id = CInt(CLng(.Rows(RowUpper).Cells(COLID).Value))
+            Id = CInt(.Rows(RowUpper).Cells(COLID).Value)
             szFormat = .Rows(RowUpper).Cells("Format").Value
             bRes = GetMitMeisaiEnv(CStr(szFormat), bDbl, iKitsuki, iZei, Keta, iNebiki, iShouhi)
             If bRes = False Then                                                      '書式が取得できない場合
@@ -492,10 +489,9 @@ Partial Public Class frmMitMeisai
         ' total becomes 1,234,000.
         AmariY = 10 ^ iNebiki
         Amari = cKingaku - (Int(cKingaku / AmariY) * AmariY)
-        cNebikiKingaku = -Amari
-        GetNebikiKingakuRow = cNebikiKingaku
+        GetNebikiKingakuRow = -Amari
     End Function
-    '2012/06/26　bug157です。値引き端数の設定を無視した処理になっていました。 ***************************************
+    '2012/06/26　値引き端数の設定を無視した処理になっていました。 ***************************************
 
     Private Sub DispOyaKingaku(ByVal RowOya As Integer, ByVal cMitTmp As Decimal, ByVal cGenTmp As Decimal)
         With dv1

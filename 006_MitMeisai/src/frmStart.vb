@@ -11,7 +11,7 @@ Public Class frmStart
         InitGlobalVar()
 
         ' Mode 2 first deletes and recopies this ID's Tmp data.
-        If igMode = 2 Then
+        If igMode = VB25MITMEISAIMODE_MEISAI Then
             DeleteMitMeisaiTmp(igMitID)
             DeleteMitumoriTmp(igMitID)
             CopyTmpMitumoriTableFromMitumoriTable(False)
