@@ -511,8 +511,7 @@ Module ModKiboH2811Siga
                 End If
                 szItemData = ModExcel.getItemData(szFnameSjisTmp, "saisin")
 
-                ' <br> markers from the data file become line breaks inside the five-row merged
-                ' block.
+                ' <br> markers from the data file become line breaks inside the merged block.
                 .range("B" & CStr(155 + iRowShift) & ":CP" & CStr(159 + iRowShift)).Merge()
                 .cells(155 + iRowShift, "B").Value = szItemData.Replace("<br>", vbNewLine)   '改行
                 .range("B" & CStr(155 + iRowShift)).HorizontalAlignment = xlCenter '中央

@@ -45,9 +45,9 @@ Partial Public Class frmMitMeisai
     '小計の金額を取得する（但し行カテゴリが3区分金額のみ）
     Public Function GetMitShoukei(ByVal iRowUp As Integer) As String
         Dim retString As String
-        ' Only category 3 rows return their Kingaku. Any other category gives an empty string, the
-        ' same result as an empty amount.
-        If dv1.Rows(iRowUp).Cells("Category").Value = 3 Then
+        ' Only 小計 rows return their Kingaku. Any other category gives an empty string, the same
+        ' result as an empty amount.
+        If dv1.Rows(iRowUp).Cells("Category").Value = MITMCAT_SHOUKEI Then
             retString = dv1.Rows(iRowUp).Cells("Kingaku").Value.ToString
         Else
             retString = ""
