@@ -30,13 +30,8 @@ Module ModXmlKyokaShozokuDantai
 
             xw.WriteStartElement("所属建設業者団体")
 
-            ' shozokudantai writes its own element of this name for each record, so the records
-            ' sit one level below this one.
-            xw.WriteStartElement("所属建設業者団体繰り返し")
-
+            ' shozokudantai writes a 所属建設業者団体繰り返し element for each record.
             shozokudantai(xw, sr_Row)
-
-            xw.WriteEndElement()
 
             xw.WriteEndElement()
 

@@ -164,8 +164,8 @@ Module ModXmlSenninGijyutushaSinkiKosin
                 If checkXmlContent(fnameXml, "申請書", "指導監督的実務経験証明書") = False Then
                     MsgBox("「指導監督的実務経験証明書」XMLファイルが異常です", MsgBoxStyle.Information, "JCIP XML出力")
                 Else
-                    ' fcnt_fin stays 0 until a numbered file has been found, so the shared opening
-                    ' tag is written at most once.
+                    ' fcnt_fin stays 0 until a numbered file has passed the check, so the shared
+                    ' opening tag is written at most once.
                     If fcnt_fin = 0 Then
                         sw.Write(vbTab & "<指導監督的実務経験証明書>" & sw.NewLine)
                     End If
@@ -173,14 +173,14 @@ Module ModXmlSenninGijyutushaSinkiKosin
                     If appendSidoKantoku(sw, fnameXml) = False Then
                         MsgBox("「指導監督的実務経験証明書」XML追加に失敗しました", MsgBoxStyle.Information)
                     End If
+                    fcnt_fin += 1
                 End If
-                fcnt_fin += 1
             End If
 
             fcnt += 1
         Loop While fcnt <= nMaxNum
 
-        ' The closing tag is written whenever any numbered file existed.
+        ' The closing tag is written whenever any numbered file passed the check.
         If fcnt_fin > 0 Then
             sw.Write(vbTab & "</指導監督的実務経験証明書>" & sw.NewLine)
         End If
@@ -247,8 +247,8 @@ Module ModXmlSenninGijyutushaSinkiKosin
                     If appendJitumuKeiken(sw, fnameXml) = False Then
                         MsgBox("「実務経験証明書」XML追加に失敗しました", MsgBoxStyle.Information)
                     End If
+                    fcnt_fin += 1
                 End If
-                fcnt_fin += 1
             End If
 
             fcnt += 1

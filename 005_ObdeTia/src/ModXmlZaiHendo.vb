@@ -209,8 +209,8 @@ Module ModXmlZaiHendo
         End If
         '株主資本以外の項目の当期変動額純額
         xw.WriteStartElement("株主資本以外の項目の当期変動額純額")
-        ' This section writes only the valuation columns and 純資産合計; the shareholders' equity
-        ' columns and 新株予約権 are read and dropped.
+        ' This section writes only the valuation columns, 新株予約権 and 純資産合計; the
+        ' shareholders' equity columns are read and dropped.
         getSetKingaku(xw, srRow, "資本金", False)
         getSetKingaku(xw, srRow, "新株式申込証拠金", False)
         getSetKingaku(xw, srRow, "資本準備金", False)
@@ -228,7 +228,7 @@ Module ModXmlZaiHendo
         getSetKingaku(xw, srRow, "繰延ヘッジ損益")
         getSetKingaku(xw, srRow, "土地再評価差額金")
         getSetKingaku(xw, srRow, "評価と換算差額等合計")
-        getSetKingaku(xw, srRow, "新株予約権", False)
+        getSetKingaku(xw, srRow, "新株予約権")
         getSetKingaku(xw, srRow, "純資産合計")
         xw.WriteEndElement()
 
