@@ -580,6 +580,7 @@ Module ModKiboChibaH28
             End If
 
         Catch ex As Exception
+            QuitExcel(objExcel)
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
 
         End Try

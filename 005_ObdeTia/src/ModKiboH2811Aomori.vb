@@ -591,6 +591,7 @@ Module ModKiboH2811Aomori
             End If
 
         Catch ex As Exception
+            QuitExcel(objExcel)
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
         End Try
 

@@ -544,6 +544,7 @@ Module ModKiboR0105Kks
                 objExcel.visible = True
             End If
         Catch ex As Exception
+            QuitExcel(objExcel)
             Call MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
         End Try
 

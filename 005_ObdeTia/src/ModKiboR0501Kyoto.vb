@@ -588,6 +588,7 @@ Module ModKiboR0501Kyoto
             End If
 
         Catch ex As Exception
+            QuitExcel(objExcel)
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
         End Try
     End Sub
