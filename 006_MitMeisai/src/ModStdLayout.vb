@@ -26,7 +26,8 @@ Module ModPrint
         Dim iLM As Integer, iTM As Integer, iRM As Integer, iBM As Integer
 
         ' Standard numbers are decoded from their bits, registered ones come from the preset
-        ' table, and any other number is looked up by ID in t_Layout.
+        ' table by the number below the registered bit, and any other number is looked up by ID
+        ' in t_Layout.
         If (IsStdFormat(iLayoutNo)) Then
             GetStdParameter(iLayoutNo, bKoji, iNumRow, iPageNoFlag, bBiko, iHMFlag, iPaper, iOrien)
             iTM = 10
@@ -35,7 +36,7 @@ Module ModPrint
             iLM = 2
             iSize = iPaper
         ElseIf (IsRegistFormat(iLayoutNo)) Then
-            GetTeikeiParameter(iLayoutNo, szName, iSyube, iHMFlag, iPaper, iOrien, iNumRow, iTM, iBM, iRM, iLM)
+            GetTeikeiParameter(iLayoutNo And Not &H40000000, szName, iSyube, iHMFlag, iPaper, iOrien, iNumRow, iTM, iBM, iRM, iLM)
             iSize = iPaper
         Else
             Dim strSQL As String, cnSQL As SqlConnection, cmSQL As SqlCommand, dr As SqlDataReader
@@ -91,7 +92,7 @@ Module ModPrint
             iLM = 2
             iOrien = iHoko
         ElseIf (IsRegistFormat(iLayoutNo)) Then
-            GetTeikeiParameter(iLayoutNo, szName, iSyube, iHMFlag, iSize, iHoko, iNumRow, iTM, iBM, iRM, iLM)
+            GetTeikeiParameter(iLayoutNo And Not &H40000000, szName, iSyube, iHMFlag, iSize, iHoko, iNumRow, iTM, iBM, iRM, iLM)
             iOrien = iHoko
         Else
             Dim strSQL As String, cnSQL As SqlConnection, cmSQL As SqlCommand, dr As SqlDataReader

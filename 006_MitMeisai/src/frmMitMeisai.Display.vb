@@ -46,6 +46,7 @@ Partial Public Class frmMitMeisai
             ydr.Close()
             cn.Close()
         Catch oExcept As Exception
+            MsgBox("階層数量取得()に失敗しました", MsgBoxStyle.Exclamation, Nothing)
         Finally
             If cn IsNot Nothing Then cn.Close()
         End Try

@@ -296,7 +296,7 @@ Partial Public Class frmMitMeisai
         InsertRowProcessAtBody(rowsec, rowfirst, szName & "　合計", 4, fmt, 2, False)
         UpdateAllRowItemNo()
         If bgSetItemNo = True Then SetItemNo()
-        currentRow = rowfirst - (iNumMeisai + 2) * 2
+        currentRow = rowfirst - (iNumMeisai + 1) * 2
         If currentRow < dv1.Rows.Count Then
             dv1.CurrentCell = dv1.Rows(currentRow).Cells(COLMEISHO)
         End If

@@ -17,6 +17,8 @@ Public Class RowCommandTests
             Assert.Equal("(3)電気工事", dt.Rows(1)("Meisho").ToString.Trim())
             Assert.Equal(2, CInt(dt.Rows(1)("LayNo")))
             Assert.Equal("(3)電気工事", ed.Form.tv1.Nodes(0).Nodes(0).Text)
+            ' The cursor is on the new layer's parent row.
+            Assert.Equal(6, ed.Form.dv1.CurrentCell.RowIndex)
             ' Cancelling the name inserts nothing.
             ed.LayerName = ""
             ed.Form.階層挿入LToolStripMenuItem.PerformClick()
