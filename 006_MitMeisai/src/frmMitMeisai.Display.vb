@@ -376,9 +376,10 @@ Partial Public Class frmMitMeisai
         BunruiSubID = GetTankaBunruiSubID(BunruiID, cmbBunruiSub.Text)
         Dim sSel As String = "Select ID, Name, Kikaku, Unit, "
         ' Whichever price set is chosen is aliased to Tanka and RomuTanka, so the grid's column
-        ' names are the same for all three.
+        ' names are the same for all three. With none chosen (a stored price-set number of 0) the
+        ' list shows price set 1.
         Select Case cmbTanka.SelectedIndex
-            Case 0
+            Case -1, 0
                 sSel = sSel & "Tanka1 AS Tanka, "
                 sSel = sSel & "RomuTanka1 AS RomuTanka"
             Case 1

@@ -145,4 +145,18 @@ Public Class EstimateTests
         Assert.Equal(szUpdated, Rows("SELECT UpdateDate FROM t_Mitumori"))
     End Sub
 
+    ' An estimate stored with price-set number 0 (the column's default) opens with price set 1 listed.
+    <Fact>
+    Public Sub EstimateWithoutPriceSetListsPriceSetOne()
+        NewStore("Mode=2", "MitID=1")
+        AddEstimate()
+        ModTable.UpdateRecord("UPDATE t_Mitumori SET TankaNo = 0", True)
+        ModTable.UpdateRecord("INSERT INTO t_Bunrui (Code, Name) VALUES ('01', '仮設工事')", True)
+        ModTable.UpdateRecord("INSERT INTO t_Meisai (ID1, Code, Name, Tanka1, Tanka2) VALUES (1, '001', '枠組足場', 1200, 1100)", True)
+        Dim frm As frmMitMeisai = OpenEditor()
+        Assert.Equal(1200D, CDec(frm.dvTanka.Rows(0).Cells("Tanka").Value))
+        frm.Close()
+        Application.DoEvents()
+    End Sub
+
 End Class
