@@ -24,14 +24,18 @@ Module ModKiboChibaH28
         System.IO.File.Copy(szgSrcFullPath, szgDstFullPath)
 
         'エクセルを開く
+        Dim objExcel As Object = Nothing
         Try
             ' Late binding needs no Excel reference at build time. A missing Excel or a failed
-            ' open lands in the Catch. Excel is not closed here.
-            Dim objExcel = CreateObject("Excel.Application")
+            ' open lands in the Catch, which quits an Excel that was started.
+            objExcel = CreateObject("Excel.Application")
             objExcel.workbooks.open(szgDstFullPath)
             FenvovexKeieikiboChibaExOut(objExcel, True)
+            ' An Excel that the fill did not show (no answers file) is quit.
+            If objExcel IsNot Nothing AndAlso Not objExcel.visible Then QuitExcel(objExcel)
 
         Catch ex As Exception
+            QuitExcel(objExcel)
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
 
         End Try

@@ -26,9 +26,9 @@ Module ModKiboH2811Aomori
         '出力先ファイル生成
         File.Copy(szgSrcFullPath, szgDstFullPath)
 
+        'エクセルを開く
+        Dim objExcel As Object = Nothing
         Try
-            'エクセルを開く
-            Dim objExcel As Object
 
             'ブック作成
             objExcel = CreateObject("Excel.Application")
@@ -37,10 +37,13 @@ Module ModKiboH2811Aomori
 
             'データを埋める
             FenvovexKeieiKiboH2811AomoriExOut(objExcel, True)
+            ' An Excel that the fill did not show (no answers file) is quit.
+            If objExcel IsNot Nothing AndAlso Not objExcel.visible Then QuitExcel(objExcel)
 
         Catch ex As Exception
-            ' Any failure while starting Excel or opening the copy ends here. The copied file
-            ' stays in place.
+            ' Any failure while starting Excel or opening the copy ends here, and an Excel that
+            ' was started is quit. The copied file stays in place.
+            QuitExcel(objExcel)
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
         End Try
     End Sub

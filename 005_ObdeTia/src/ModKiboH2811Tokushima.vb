@@ -27,10 +27,11 @@ Module ModKiboH2811Tokushima
         '空ファイルをコピー
         System.IO.File.Copy(szgSrcFullPath, szgDstFullPath)
 
+        Dim objExcel As Object = Nothing
         Try
             ' The copy is filled in place. The template at szgSrcFullPath is never opened, so it
             ' stays blank for the next run.
-            Dim objExcel = CreateObject("Excel.Application")
+            objExcel = CreateObject("Excel.Application")
             objExcel.workbooks.open(szgDstFullPath)
             ' Passing True leaves Excel visible once the sheet is filled. The worker also accepts
             ' False so it can run hidden.
@@ -42,6 +43,7 @@ Module ModKiboH2811Tokushima
             End If
 
         Catch ex As Exception
+            QuitExcel(objExcel)
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
 
         End Try

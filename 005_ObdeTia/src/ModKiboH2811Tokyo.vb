@@ -26,12 +26,13 @@ Module ModKiboH2811Tokyo
             Exit Sub
         End Try
 
+        Dim xlObj = Nothing
         Try
 
             ' Late-bound COM object: members are resolved at run time, so a misspelled member
             ' fails only when that line runs. Excel is left open for the user and is not saved
-            ' here; when the transfer did not make it visible, it is quit without saving.
-            Dim xlObj
+            ' here; when the transfer did not make it visible, it is quit without saving, as it
+            ' is after an error.
             'Excelオブジェクト作成
             xlObj = CreateObject("Excel.Application")
 
@@ -47,6 +48,7 @@ Module ModKiboH2811Tokyo
 
 
         Catch ex As Exception
+            QuitExcel(xlObj)
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
             Exit Sub
         End Try

@@ -23,13 +23,18 @@ Module ModKiboR0105Kks
             End If
         End If
         File.Copy(szgSrcFullPath, szgDstFullPath)
+        Dim objExcel As [Object] = Nothing
         Try
-            ' Late-bound COM. A missing Excel and any later failure end in the same message.
-            Dim objExcel As [Object] = CreateObject("Excel.Application")
+            ' Late-bound COM. A missing Excel and any later failure end in the same message, and
+            ' an Excel that was started is quit.
+            objExcel = CreateObject("Excel.Application")
             objExcel.workbooks.open(szgDstFullPath)
             Dim sTodo As String = szgTodo
             FenvovexKeieiKiboR0105KksExOut(objExcel, True)
+            ' An Excel that the fill did not show (no answers file) is quit.
+            If objExcel IsNot Nothing AndAlso Not objExcel.visible Then QuitExcel(objExcel)
         Catch ex As Exception
+            QuitExcel(objExcel)
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
         End Try
 

@@ -3,7 +3,7 @@ Option Explicit On
 
 Module ModKiboR0501Kyoto
     Public Sub FenvovexKeieiKiboR0501KyotoExOutMain()
-        Dim objExcel As Object
+        Dim objExcel As Object = Nothing
 
         If System.IO.File.Exists(szgSrcFullPath) = False Then
             MsgBox("元になるエクセルファイルがありませんでした", MsgBoxStyle.Information)
@@ -35,8 +35,11 @@ Module ModKiboR0501Kyoto
                 Case Else
                     Call FenvovexKeieiKiboR0501KyotoExOut(objExcel, True)
             End Select
+            ' An Excel that the fill did not show (no answers file) is quit.
+            If objExcel IsNot Nothing AndAlso Not objExcel.visible Then QuitExcel(objExcel)
 
         Catch ex As Exception
+            QuitExcel(objExcel)
             MsgBox("エクセルがインストールされていないか、エラーが発生しました。")
         End Try
     End Sub
